@@ -1,0 +1,52 @@
+Partial Class UC_SymbolicaMainUI
+    Inherits System.Windows.Forms.UserControl
+
+    Friend WithEvents CMD_ElvoniaInternal_AttAllMove As System.Windows.Forms.Button
+    Friend WithEvents CMD_ElvoniaInternal_AttAllRotate As System.Windows.Forms.Button
+    Friend WithEvents CMD_ElvoniaInternal_Text2FirstAtt As System.Windows.Forms.Button
+    Friend WithEvents CMD_ElvoniaInternal_delEmptyText As System.Windows.Forms.Button
+    Friend WithEvents CMD_ElvoniaInternal_AttAllMoveRotate_Reduktion As System.Windows.Forms.Button
+    Friend WithEvents CMD_ElvoniaInternal_Rotate90_BasePoint As System.Windows.Forms.Button
+    Friend WithEvents CMD_ElvoniaInternal_Rotate90_GeomCenter As System.Windows.Forms.Button
+    Friend WithEvents CMD_ElvoniaInternal_LtgBlkSet As System.Windows.Forms.Button
+    Friend WithEvents CMD_ElvoniaInternal_LtgLayerSet As System.Windows.Forms.Button
+    Friend WithEvents CMD_ElvoniaInternal_NeighboursLayerSet As System.Windows.Forms.Button
+    Friend WithEvents CMD_ElvoniaInternal_LtgBlockSet2 As System.Windows.Forms.Button
+    Friend WithEvents CMD_ElvoniaInternal_ExtendLineToSymbol As System.Windows.Forms.Button
+    Friend WithEvents CMD_AttVisibleOFF As System.Windows.Forms.Button
+    Friend WithEvents CMD_AttVisibleON As System.Windows.Forms.Button
+    Friend WithEvents CMD_XRefBordersVisibleON As System.Windows.Forms.Button
+    Friend WithEvents CMD_XRefBordersVisibleOFF As System.Windows.Forms.Button
+    Friend WithEvents CMD_LayerStrukturDialog As System.Windows.Forms.Button
+    Friend WithEvents L_ELVONIAInd_AttributeHandling As System.Windows.Forms.Label
+    Friend WithEvents L_ELVONIAInd_SPIAHandling As System.Windows.Forms.Label
+    Friend WithEvents L_ELVONIAInd_LayerHandling As System.Windows.Forms.Label
+    Friend WithEvents L_ELVONIAInd_BlockHandling As System.Windows.Forms.Label
+    Friend WithEvents CMD_XRefLayerColorDialog As System.Windows.Forms.Button
+    Friend WithEvents CMD_ElvoniaInternal_BlockDefUpdate As System.Windows.Forms.Button
+    Friend WithEvents CMD_PDS_Import As System.Windows.Forms.Button
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents CMD_PdsImport_DirectorySourceSelect As System.Windows.Forms.Button
+    Friend WithEvents TXT_PdsImport_DirectorySource As System.Windows.Forms.TextBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents CMD_PdsImport_DirectoryDestSelect As System.Windows.Forms.Button
+    Friend WithEvents TXT_PdsImport_DirectoryDest As System.Windows.Forms.TextBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents CHK_PdsImport_CurrentFileOnly As System.Windows.Forms.CheckBox
+    Friend WithEvents PAN_PdsImport_Type As System.Windows.Forms.Panel
+    Friend WithEvents COMB_PdsImport_Type As System.Windows.Forms.ComboBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents CMD_TransferANLCODEtoSymbols As System.Windows.Forms.Button
+    Friend WithEvents PAN_Interfaces As System.Windows.Forms.Panel
+    Friend WithEvents L_PlantCodeHandling As System.Windows.Forms.Label
+    Friend WithEvents L_DataExchange As System.Windows.Forms.Label
+    Friend WithEvents Panel12 As System.Windows.Forms.Panel
+    Friend WithEvents CMD_TransferCODETYPEtoSymbols As System.Windows.Forms.Button
+    Friend WithEvents CMD_HCLayoutCreate As System.Windows.Forms.Button
+    Friend WithEvents PAN_HeatCircuit As System.Windows.Forms.Panel
+    Friend WithEvents L_HeatingCircuit As System.Windows.Forms.Label
+    Friend WithEvents OPT_HCLanguage_EN As System.Windows.Forms.RadioButton
+    Friend WithEvents OPT_HCLanguage_DE As System.Windows.Forms.RadioButton
+    Friend WithEvents PAN_HCLanguage_DE As System.Windows.Forms.Panel
+    Friend WithEvents CMD_HCBlockInsert_HCDivDescription As System.Windows.Forms.Button
+End Class
