@@ -369,6 +369,22 @@ Partial Public Class DocEvents
     Shared psetObjsUnderlayingGripped_EventHandler_IsSet As Boolean = False
 
     ''' <summary>
+    ''' Adds the ids to the objects to grip and attaches the one-shot quiescent-state handler
+    ''' once; the handler sets them as the implied selection.
+    ''' </summary>
+    Private Shared Sub setObjsUnderlayingGripped(Doc As Bricscad.ApplicationServices.Document, ObjIds As ObjectIdCollection)
+        Dim Ids As New List(Of ObjectId)(pObjsToGrip)
+        For Each Id As ObjectId In ObjIds
+            If Not Ids.Contains(Id) Then Ids.Add(Id)
+        Next
+        pObjsToGrip = Ids.ToArray
+        If Not psetObjsUnderlayingGripped_EventHandler_IsSet Then
+            AddHandler Doc.Editor.EnteringQuiescentState, AddressOf setObjsUnderlayingGripped_EventHandler
+            psetObjsUnderlayingGripped_EventHandler_IsSet = True
+        End If
+    End Sub
+
+    ''' <summary>
     ''' A one-shot handler. It removes itself at the first quiescent state and only then sets the
     ''' implied selection. The flag is reset so that it can be attached again.
     ''' </summary>

@@ -26,6 +26,10 @@ Partial Public Class UC_SymbolicaELVONIAExport
     Private Class DwgProps
         Inherits TORTERIOTypeDesc
         Private pCfgLineColl As Microsoft.VisualBasic.Collection
+        ' PLACEHOLDER (issue 8 writes the constructor)
+        Friend Sub New(ByVal CfgFullDirName As String)
+            Throw New NotImplementedException()
+        End Sub
         Friend ReadOnly Property CfgLineColl() As Microsoft.VisualBasic.Collection
             Get
                 Return pCfgLineColl

@@ -89,7 +89,7 @@ Public Class Symbolica_UiMain
     ''' <summary>
     ''' Always returns True. Needs pResStrings to be set.
     ''' </summary>
-    Public Shared Function translateForm(ByRef FormObj As Windows.Forms.Form, ByRef ToolTips As Windows.Forms.ToolTip()) As Boolean
+    Public Shared Function translateForm(ByRef FormObj As Windows.Forms.Form, Optional ByRef ToolTips As Windows.Forms.ToolTip() = Nothing) As Boolean
         Dim ret As Boolean = True
 
         pResStrings.translateControls(FormObj, ToolTips)

@@ -1,0 +1,7 @@
+#!/usr/bin/env bash
+# Builds the plug-in, the stand-ins and the tests, then runs the tests under Mono and Xvfb.
+set -euo pipefail
+cd "$(dirname "$0")/.."
+dotnet build tests/SymbolicaTests.vbproj -nologo -v q
+runner="$(dotnet nuget locals global-packages --list | sed 's/^global-packages: //')xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
+MONO_IOMAP=all xvfb-run -a mono "$runner" tests/bin/Debug/net48/SymbolicaTests.dll "$@"
