@@ -5,7 +5,7 @@ Imports TORTERIO.Symbolica.SymbolicaAcad.Symbolica_UiMain
 Partial Public Class UC_SymbolicaMainUI
     Inherits System.Windows.Forms.UserControl
 
-  Private Sub UC_SymbolicaMainUI_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+  Private Sub UC_SymbolicaMainUI_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
     ' Set while loading so the CheckedChanged handlers fired by the assignments below do not write
     ' the values just read back into the settings. It is cleared at the end of this method.
     pIsLoading = True

@@ -26,8 +26,9 @@ Partial Public Class UC_SymbolicaMainUI
     Friend WithEvents L_WinGuard As System.Windows.Forms.Label
 
     ''' <summary>
-    ''' Like any Boolean field, this starts as False, and its declaration assigns no other value.
+    ''' True from construction until the end of UC_SymbolicaMainUI_Load, so the values the designer
+    ''' sets do not fire handlers that overwrite the stored settings.
     ''' </summary>
-    Private pIsLoading As Boolean
+    Private pIsLoading As Boolean = True
 
 End Class

@@ -76,7 +76,7 @@ Public Class Symbolica_UiMain
         ' The tooltip arrays are passed along so tooltip texts are translated as well as the
         ' control captions.
         pResStrings.translateControls(pSymbolicaMainUI, {pSymbolicaMainUI.ToolTipMain, pSymbolicaMainUI.ToolTipSubInfo})
-        pResStrings.translateControls(pSymbolicaELVONIAExport, {pSymbolicaELVONIAExport.ToolTipMain, pSymbolicaMainUI.ToolTipSubInfo})
+        pResStrings.translateControls(pSymbolicaELVONIAExport, {pSymbolicaELVONIAExport.ToolTipMain, pSymbolicaELVONIAExport.ToolTipSubInfo})
         pResStrings.translateControls(pSymbolicaProperties)
         pResStrings.translateControls(pSymbolicaDevEnv)
         If isRegisteredOMVinternalTools Then
@@ -658,6 +658,10 @@ Public Class Symbolica_UiMain
                 pSymbolicaPalette.Close()
                 pSymbolicaPalette.Dispose()
                 pSymbolicaPalette = Nothing
+            End If
+            If Not pSymbolicaELVONIADwgToPartner Is Nothing Then
+                pSymbolicaELVONIADwgToPartner.myFinalize()
+                pSymbolicaELVONIADwgToPartner = Nothing
             End If
             If Not pSymbolicaDevEnv Is Nothing Then
                 pSymbolicaDevEnv.myFinalize()
