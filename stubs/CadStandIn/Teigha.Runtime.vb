@@ -1,9 +1,4 @@
 ' Stand-in for the CAD host's API, namespace Teigha.Runtime: only the members the plug-in calls.
-Imports Teigha.DatabaseServices
-Imports Teigha.Geometry
-Imports Teigha.Runtime
-Imports Bricscad.ApplicationServices
-Imports Bricscad.EditorInput
 Namespace Global.Teigha.Runtime
     Public Enum CommandFlags
         UsePickSet = 2
@@ -12,26 +7,41 @@ Namespace Global.Teigha.Runtime
         NoBlockEditor = 33554432
     End Enum
 
+    <AttributeUsage(AttributeTargets.Method, AllowMultiple:=True)>
     Public Class CommandMethodAttribute
         Inherits System.Attribute
         Public Sub New(globalName As String)
+            Me.GlobalName = globalName
         End Sub
         Public Sub New(globalName As String, flags As CommandFlags)
+            Me.GlobalName = globalName
+            Me.Flags = flags
         End Sub
+        Public ReadOnly Property GlobalName As String
+        Public ReadOnly Property Flags As CommandFlags
     End Class
 
     Public MustInherit Class DisposableWrapper
         Implements System.IDisposable
         Public ReadOnly Property UnmanagedObject As IntPtr
+            Get
+                Return If(IsDisposed, IntPtr.Zero, New IntPtr(1))
+            End Get
+        End Property
         Public ReadOnly Property IsDisposed As Boolean
         Public Sub Dispose() Implements IDisposable.Dispose
-            Throw New NotImplementedException()
+            If IsDisposed Then Return
+            DeleteUnmanagedObject()
+            _IsDisposed = True
+        End Sub
+        Protected Overridable Sub DeleteUnmanagedObject()
         End Sub
     End Class
 
     Public Class Exception
         Inherits System.Exception
         Public Sub New(message As String)
+            MyBase.New(message)
         End Sub
     End Class
 
@@ -40,18 +50,25 @@ Namespace Global.Teigha.Runtime
         Sub Terminate()
     End Interface
 
+    ''' <summary>Run-time class of a drawing object; DxfName is its DXF type ("TEXT", "INSERT", ...).</summary>
     Public Class RXClass
         Inherits Teigha.Runtime.RXObject
+        Friend Sub New(dxfName As String, name As String)
+            Me.DxfName = dxfName
+            Me.Name = name
+        End Sub
         Public ReadOnly Property DxfName As String
+        Public ReadOnly Property Name As String
     End Class
 
     Public Class RXObject
         Inherits Teigha.Runtime.DisposableWrapper
+        ''' <summary>Copies the other object's data into this one (the drawing objects override it).</summary>
         Public Overridable Sub CopyFrom(other As RXObject)
-            Throw New NotImplementedException()
+            Throw New Teigha.Runtime.Exception("eNotApplicable")
         End Sub
         Public Overridable Function Clone() As Object
-            Throw New NotImplementedException()
+            Return MemberwiseClone()
         End Function
     End Class
 
