@@ -691,6 +691,27 @@ Partial Public Class ELVONIAAttributeTranslate
     End Function
 
     ''' <summary>
+    ''' position of a block or text in the pixels of the TIFF plot
+    ''' </summary>
+    ''' <param name="Obj">BlockReference, DBText or MText</param>
+    ''' <param name="PlotOrigin">lower-left corner of the plotted window</param>
+    ''' <param name="PlotSizePixel">width and height of the plot in pixels</param>
+    ''' <param name="ScaleToPixel">pixels per drawing unit</param>
+    ''' <returns>X from the left edge, Y from the top edge of the image</returns>
+    ''' <remarks></remarks>
+    Private Shared Function getTiffCoords(ByVal Obj As DBObject, ByVal PlotOrigin As Point3d, ByVal PlotSizePixel() As Double, ByVal ScaleToPixel As Double) As Point3d
+        Dim Pos As Point3d
+        If TypeOf Obj Is BlockReference Then
+            Pos = DirectCast(Obj, BlockReference).Position
+        ElseIf TypeOf Obj Is DBText Then
+            Pos = DirectCast(Obj, DBText).Position
+        Else
+            Pos = DirectCast(Obj, MText).Location
+        End If
+        Return New Point3d((Pos.X - PlotOrigin.X) * ScaleToPixel, PlotSizePixel(1) - (Pos.Y - PlotOrigin.Y) * ScaleToPixel, 0)
+    End Function
+
+    ''' <summary>
     ''' find the first Block-attribute with the given EndOfAttributeTag
     ''' </summary>
     ''' <param name="TrAct"></param>

@@ -12,6 +12,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
     ''' <summary>Export von PDF/A und CSV von diesem Drawing.
     ''' </summary>
     Public Function ExportDms(ByVal CSVOnly As Boolean) As Boolean
+        ensureConfigVersions()
 
         ' This id is passed to both exportMessages calls at the end as the point from which
         ' messages are exported.
@@ -76,6 +77,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
     ''' 2) für jeden Dwg wird eine Layout mit passendem FormatNamen erstellt
     ''' </remarks>
     Public Function ExportDmsBRICS(ByVal DwgNames As List(Of String)) As Boolean
+        ensureConfigVersions()
 
         ' Messages after this id go to the two logs written at the end.
         Dim lastID As Long = TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIOTools.TORTERIOMessaging.MsgTypes.All)

@@ -200,6 +200,8 @@ Partial Public Class UC_SymbolicaELVONIAExport
             ' The shortened value is written back to the selected object, so the grid shows the
             ' truncated text instead of the typed one.
             CType(PG_DwgProps.SelectedObject, DwgProps)(PG_DwgProps.SelectedGridItem.PropertyDescriptor.Name) = lastCFGline.PropValue
+        ElseIf lastCFGline IsNot Nothing Then
+            lastCFGline.PropValue = e.ChangedItem.Value.ToString
         End If
     End Sub
 

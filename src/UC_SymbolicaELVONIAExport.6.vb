@@ -26,10 +26,33 @@ Partial Public Class UC_SymbolicaELVONIAExport
     Private Class DwgProps
         Inherits TORTERIOTypeDesc
         Private pCfgLineColl As Microsoft.VisualBasic.Collection
-        ' PLACEHOLDER (issue 8 writes the constructor)
+        ''' <summary>
+        ''' One grid row per config file of the folder, named after the file; rows with a pick list
+        ''' offer it as a drop-down. A folder that cannot be read leaves isInitialized False.
+        ''' </summary>
         Friend Sub New(ByVal CfgFullDirName As String)
-            Throw New NotImplementedException()
+            Try
+                pCfgLineColl = getConfigFiles(CfgFullDirName)
+                For Each Line As CfgLine In pCfgLineColl
+                    Me.AddProperty(Line.PropName, Line.PropName, GetType(String), Line.PropDesc, Line.PropValue, "", Nothing,
+                                   If(Line.SelList Is Nothing, Nothing, GetType(SelListConverter)), False)
+                Next
+            Catch exp As System.Exception
+                pCfgLineColl = Nothing
+            End Try
         End Sub
+        ''' <summary>
+        ''' Offers the pick list of the row's config line in the grid.
+        ''' </summary>
+        Private Class SelListConverter
+            Inherits System.ComponentModel.StringConverter
+            Public Overrides Function GetStandardValuesSupported(context As System.ComponentModel.ITypeDescriptorContext) As Boolean
+                Return True
+            End Function
+            Public Overrides Function GetStandardValues(context As System.ComponentModel.ITypeDescriptorContext) As StandardValuesCollection
+                Return New StandardValuesCollection(CType(CType(context.Instance, DwgProps).CfgLineColl(context.PropertyDescriptor.Name), CfgLine).SelList)
+            End Function
+        End Class
         Friend ReadOnly Property CfgLineColl() As Microsoft.VisualBasic.Collection
             Get
                 Return pCfgLineColl

@@ -862,21 +862,17 @@ Public Class Symbolica_UiMain
                     My.Settings.OMVspec_TagDbConnectType = dlg.COMB_ConnectionType.Text
                     Select Case dlg.COMB_ConnectionType.Text
                         Case "R1_MDB"
-                            My.Settings.Symbolica_PdsImport_Type = "R1_MDB"
                             TORTERIOMessaging.MessageAdd("R1_MDB not supported currently",
                                                     "TORTERIO.Symbolica.SymbolicaAcad.Symbolica_UiMain.SymbolicaCommands.ExportDms_SetDbConnection",
                                                     Nothing, MsgTypes.mfilter_Files, False, Nothing)
                         Case "R1_SQLITE"
-                            My.Settings.Symbolica_PdsImport_Type = "R1_SQLITE"
                             TORTERIOMessaging.MessageAdd("R1_SQLITE not supported currently",
                                                     "TORTERIO.Symbolica.SymbolicaAcad.Symbolica_UiMain.SymbolicaCommands.ExportDms_SetDbConnection",
                                                     Nothing, MsgTypes.mfilter_Files, False, Nothing)
                         Case "R2_SQLITE"
-                            My.Settings.Symbolica_PdsImport_Type = "R2_SQLITE"
                             My.Settings.OMVspec_TagDbConnect_R2QueryStr_SQLite = dlg.TXT_QueryStr.Text
                             My.Settings.Save()
                         Case "R2_ORACLE"
-                            My.Settings.Symbolica_PdsImport_Type = "R2_ORACLE"
                             My.Settings.OMVspec_TagDbConnect_R2ConnStr_Oracle = dlg.TXT_ConnectionString.Text
                             My.Settings.OMVspec_TagDbConnect_R2QueryStr_Oracle = dlg.TXT_QueryStr.Text
                             My.Settings.Save()
