@@ -116,7 +116,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
 
                 Dim AcadDoc_Current As Bricscad.ApplicationServices.Document = TORTERIOAcConn.AcadDocument_Current
 
-                Dim DefaultTemplateFn As String = My.Computer.FileSystem.CombinePath(My.Application.Info.DirectoryPath, "..\..\Symbols\ELVONIA\TITLE_and_BORDERS\DefaultTemplateMM.dwg")
+                Dim DefaultTemplateFn As String = My.Computer.FileSystem.CombinePath(My.Settings.TORTERIOAcadAppsPath, "Symbols\ELVONIA\TITLE_and_BORDERS\DefaultTemplateMM.dwg")
                 Dim activeDB As Teigha.DatabaseServices.Database
 
                 ' With the template, a new document made from it receives the layouts.
@@ -470,7 +470,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
 
         Dim layoutId As Teigha.DatabaseServices.ObjectId = Teigha.DatabaseServices.ObjectId.Null
 
-        Dim DefaultTemplateFn As String = My.Computer.FileSystem.CombinePath(My.Application.Info.DirectoryPath, "..\..\Symbols\ELVONIA\TITLE_and_BORDERS\DMS_LayoutTemplatesE.dwg")
+        Dim DefaultTemplateFn As String = My.Computer.FileSystem.CombinePath(My.Settings.TORTERIOAcadAppsPath, "Symbols\ELVONIA\TITLE_and_BORDERS\DMS_LayoutTemplatesE.dwg")
         ' FormatName "3" selects template layout "A3q". A missing layout makes GetAt throw,
         ' which is logged and leaves layoutId Null.
         Dim FormatLayTempName As String = "A" & FormatName & "q"
