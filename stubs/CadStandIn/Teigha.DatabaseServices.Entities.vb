@@ -5,62 +5,30 @@ Imports Teigha.Runtime
 Namespace Global.Teigha.DatabaseServices
     Public MustInherit Class Entity
         Inherits Teigha.DatabaseServices.DBObject
-        Friend LayerName As String = "0"
-        Friend ColorData As Teigha.Colors.Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByLayer, 256)
-        Friend LinetypeName As String = "ByLayer"
-        Friend VisibleValue As Boolean = True
 
-        Public Property Layer As String
-            Get
-                Return LayerName
-            End Get
-            Set(value As String)
-                LayerName = value
-            End Set
-        End Property
+        Public Property Layer As String = "0"
         ''' <summary>The layer record of Layer in the entity's database (the working database while detached).</summary>
         Public Property LayerId As ObjectId
             Get
                 Dim db = If(Database, HostApplicationServices.WorkingDatabase)
-                If db Is Nothing OrElse Not db.Table(db.LayerTableId).Has(LayerName) Then Return ObjectId.Null
-                Return db.Table(db.LayerTableId)(LayerName)
+                If db Is Nothing OrElse Not db.Table(db.LayerTableId).Has(Layer) Then Return ObjectId.Null
+                Return db.Table(db.LayerTableId)(Layer)
             End Get
             Set(value As ObjectId)
-                LayerName = DirectCast(value.Target, LayerTableRecord).Name
+                Layer = DirectCast(value.Target, LayerTableRecord).Name
             End Set
         End Property
-        Public Property Color As Teigha.Colors.Color
-            Get
-                Return ColorData
-            End Get
-            Set(value As Teigha.Colors.Color)
-                ColorData = value
-            End Set
-        End Property
+        Public Property Color As Teigha.Colors.Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByLayer, 256)
         Public Property ColorIndex As Integer
             Get
-                Return ColorData.ColorIndex
+                Return Color.ColorIndex
             End Get
             Set(value As Integer)
-                ColorData = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, CShort(value))
+                Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, CShort(value))
             End Set
         End Property
-        Public Property Linetype As String
-            Get
-                Return LinetypeName
-            End Get
-            Set(value As String)
-                LinetypeName = value
-            End Set
-        End Property
-        Public Property Visible As Boolean
-            Get
-                Return VisibleValue
-            End Get
-            Set(value As Boolean)
-                VisibleValue = value
-            End Set
-        End Property
+        Public Property Linetype As String = "ByLayer"
+        Public Property Visible As Boolean = True
 
         Public Sub TransformBy(m As Matrix3d)
             UpgradeOpen()
@@ -117,10 +85,10 @@ Namespace Global.Teigha.DatabaseServices
         End Sub
 
         Friend Overrides Sub File(f As DwgFiler)
-            f.Item("Layer", LayerName)
-            f.Item("Color", ColorData)
-            f.Item("Linetype", LinetypeName)
-            f.Item("Visible", VisibleValue)
+            f.Item("Layer", Layer)
+            f.Item("Color", Color)
+            f.Item("Linetype", Linetype)
+            f.Item("Visible", Visible)
         End Sub
     End Class
 
@@ -175,13 +143,6 @@ Namespace Global.Teigha.DatabaseServices
     Public Class DBText
         Inherits Teigha.DatabaseServices.Entity
         Friend TextValue As String = ""
-        Friend PositionValue As Point3d
-        Friend AlignmentValue As Point3d
-        Friend HeightValue As Double = 2.5
-        Friend WidthValue As Double = 1
-        Friend RotationValue As Double
-        Friend HMode As TextHorizontalMode
-        Friend VMode As TextVerticalMode
         Friend StyleId As ObjectId
 
         Friend Overrides ReadOnly Property DxfName As String
@@ -198,61 +159,12 @@ Namespace Global.Teigha.DatabaseServices
             End Set
         End Property
         Public Property Position As Point3d
-            Get
-                Return PositionValue
-            End Get
-            Set(value As Point3d)
-                PositionValue = value
-            End Set
-        End Property
         Public Property AlignmentPoint As Point3d
-            Get
-                Return AlignmentValue
-            End Get
-            Set(value As Point3d)
-                AlignmentValue = value
-            End Set
-        End Property
-        Public Property Height As Double
-            Get
-                Return HeightValue
-            End Get
-            Set(value As Double)
-                HeightValue = value
-            End Set
-        End Property
-        Public Property WidthFactor As Double
-            Get
-                Return WidthValue
-            End Get
-            Set(value As Double)
-                WidthValue = value
-            End Set
-        End Property
+        Public Property Height As Double = 2.5
+        Public Property WidthFactor As Double = 1
         Public Property Rotation As Double
-            Get
-                Return RotationValue
-            End Get
-            Set(value As Double)
-                RotationValue = value
-            End Set
-        End Property
         Public Property HorizontalMode As TextHorizontalMode
-            Get
-                Return HMode
-            End Get
-            Set(value As TextHorizontalMode)
-                HMode = value
-            End Set
-        End Property
         Public Property VerticalMode As TextVerticalMode
-            Get
-                Return VMode
-            End Get
-            Set(value As TextVerticalMode)
-                VMode = value
-            End Set
-        End Property
         ''' <summary>The text style; the database's current style while none is set.</summary>
         Public Property TextStyleId As ObjectId
             Get
@@ -265,35 +177,35 @@ Namespace Global.Teigha.DatabaseServices
 
         ''' <summary>Copies the text values (not the tag or the identity) from another text.</summary>
         Friend Sub CopyTextFrom(src As DBText)
-            LayerName = src.LayerName : ColorData = src.ColorData : LinetypeName = src.LinetypeName : VisibleValue = src.VisibleValue
-            TextValue = src.TextValue : PositionValue = src.PositionValue : AlignmentValue = src.AlignmentValue
-            HeightValue = src.HeightValue : WidthValue = src.WidthValue : RotationValue = src.RotationValue
-            HMode = src.HMode : VMode = src.VMode : StyleId = src.StyleId
+            Layer = src.Layer : Color = src.Color : Linetype = src.Linetype : Visible = src.Visible
+            TextValue = src.TextValue : Position = src.Position : AlignmentPoint = src.AlignmentPoint
+            Height = src.Height : WidthFactor = src.WidthFactor : Rotation = src.Rotation
+            HorizontalMode = src.HorizontalMode : VerticalMode = src.VerticalMode : StyleId = src.StyleId
         End Sub
 
         Friend Overrides Sub Transform(m As Matrix3d)
             Dim scale As Double
-            RotationValue = Geometry2d.TransformAngle(RotationValue, m, scale)
-            HeightValue *= scale
-            PositionValue = PositionValue.TransformBy(m)
-            AlignmentValue = AlignmentValue.TransformBy(m)
+            Rotation = Geometry2d.TransformAngle(Rotation, m, scale)
+            Height *= scale
+            Position = Position.TransformBy(m)
+            AlignmentPoint = AlignmentPoint.TransformBy(m)
         End Sub
 
         ''' <summary>The text box from Position, each character taken as 0.8 of the height wide.</summary>
         Friend Overrides Function Points() As List(Of Point3d)
-            Return Geometry2d.Box(PositionValue, Math.Max(TextValue.Length, 1) * HeightValue * WidthValue * 0.8, HeightValue, RotationValue)
+            Return Geometry2d.Box(Position, Math.Max(TextValue.Length, 1) * Height * WidthFactor * 0.8, Height, Rotation)
         End Function
 
         Friend Overrides Sub File(f As DwgFiler)
             MyBase.File(f)
             f.Item("Text", TextValue)
-            f.Item("Position", PositionValue)
-            f.Item("Alignment", AlignmentValue)
-            f.Item("Height", HeightValue)
-            f.Item("WidthFactor", WidthValue)
-            f.Item("Rotation", RotationValue)
-            f.Item("HorizontalMode", HMode)
-            f.Item("VerticalMode", VMode)
+            f.Item("Position", Position)
+            f.Item("Alignment", AlignmentPoint)
+            f.Item("Height", Height)
+            f.Item("WidthFactor", WidthFactor)
+            f.Item("Rotation", Rotation)
+            f.Item("HorizontalMode", HorizontalMode)
+            f.Item("VerticalMode", VerticalMode)
             f.Item("Style", StyleId)
         End Sub
     End Class
@@ -374,16 +286,13 @@ Namespace Global.Teigha.DatabaseServices
 
     Public Class BlockReference
         Inherits Teigha.DatabaseServices.Entity
-        Friend PositionValue As Point3d
-        Friend ScaleValue As New Scale3d(1)
-        Friend RotationValue As Double
         Friend BlockId As ObjectId
         Friend AttributeIds As New List(Of ObjectId)
 
         Friend Sub New()
         End Sub
         Public Sub New(position As Point3d, blockTableRecord As ObjectId)
-            PositionValue = position
+            Me.Position = position
             BlockId = blockTableRecord
         End Sub
         Friend Overrides ReadOnly Property DxfName As String
@@ -392,29 +301,8 @@ Namespace Global.Teigha.DatabaseServices
             End Get
         End Property
         Public Property Position As Point3d
-            Get
-                Return PositionValue
-            End Get
-            Set(value As Point3d)
-                PositionValue = value
-            End Set
-        End Property
-        Public Property ScaleFactors As Scale3d
-            Get
-                Return ScaleValue
-            End Get
-            Set(value As Scale3d)
-                ScaleValue = value
-            End Set
-        End Property
+        Public Property ScaleFactors As Scale3d = New Scale3d(1)
         Public Property Rotation As Double
-            Get
-                Return RotationValue
-            End Get
-            Set(value As Double)
-                RotationValue = value
-            End Set
-        End Property
         ''' <summary>The name of the block definition.</summary>
         Public ReadOnly Property Name As String
             Get
@@ -435,9 +323,9 @@ Namespace Global.Teigha.DatabaseServices
         ''' <summary>Definition coordinates to drawing coordinates: scale, then rotate, then move to Position.</summary>
         Public ReadOnly Property BlockTransform As Matrix3d
             Get
-                Return Matrix3d.Displacement(Point3d.Origin.GetVectorTo(PositionValue)) *
-                    Matrix3d.Rotation(RotationValue, Vector3d.ZAxis, Point3d.Origin) *
-                    Matrix3d.Scaling(ScaleValue, Point3d.Origin)
+                Return Matrix3d.Displacement(Point3d.Origin.GetVectorTo(Position)) *
+                    Matrix3d.Rotation(Rotation, Vector3d.ZAxis, Point3d.Origin) *
+                    Matrix3d.Scaling(ScaleFactors, Point3d.Origin)
             End Get
         End Property
 
@@ -452,9 +340,9 @@ Namespace Global.Teigha.DatabaseServices
         ''' <summary>Position, rotation and scale follow the transform, and so do the attributes.</summary>
         Friend Overrides Sub Transform(m As Matrix3d)
             Dim scale As Double
-            RotationValue = Geometry2d.TransformAngle(RotationValue, m, scale)
-            ScaleValue = New Scale3d(ScaleValue.X * scale, ScaleValue.Y * scale, ScaleValue.Z * scale)
-            PositionValue = PositionValue.TransformBy(m)
+            Rotation = Geometry2d.TransformAngle(Rotation, m, scale)
+            ScaleFactors = New Scale3d(ScaleFactors.X * scale, ScaleFactors.Y * scale, ScaleFactors.Z * scale)
+            Position = Position.TransformBy(m)
             For Each a In Attributes()
                 a.TransformBy(m)
             Next
@@ -510,9 +398,9 @@ Namespace Global.Teigha.DatabaseServices
         Friend Overrides Sub File(f As DwgFiler)
             MyBase.File(f)
             f.Item("Block", BlockId)
-            f.Item("Position", PositionValue)
-            f.Item("Scale", ScaleValue)
-            f.Item("Rotation", RotationValue)
+            f.Item("Position", Position)
+            f.Item("Scale", ScaleFactors)
+            f.Item("Rotation", Rotation)
             f.Item("Attributes", AttributeIds)
         End Sub
     End Class
@@ -520,10 +408,6 @@ Namespace Global.Teigha.DatabaseServices
     Public Class MText
         Inherits Teigha.DatabaseServices.Entity
         Friend ContentsValue As String = ""
-        Friend LocationValue As Point3d
-        Friend HeightValue As Double = 2.5
-        Friend WidthValue As Double
-        Friend RotationValue As Double
 
         Friend Overrides ReadOnly Property DxfName As String
             Get
@@ -550,61 +434,33 @@ Namespace Global.Teigha.DatabaseServices
             End Get
         End Property
         Public Property Location As Point3d
-            Get
-                Return LocationValue
-            End Get
-            Set(value As Point3d)
-                LocationValue = value
-            End Set
-        End Property
-        Public Property TextHeight As Double
-            Get
-                Return HeightValue
-            End Get
-            Set(value As Double)
-                HeightValue = value
-            End Set
-        End Property
+        Public Property TextHeight As Double = 2.5
         Public Property Width As Double
-            Get
-                Return WidthValue
-            End Get
-            Set(value As Double)
-                WidthValue = value
-            End Set
-        End Property
         Public Property Rotation As Double
-            Get
-                Return RotationValue
-            End Get
-            Set(value As Double)
-                RotationValue = value
-            End Set
-        End Property
 
         Friend Overrides Sub Transform(m As Matrix3d)
             Dim scale As Double
-            RotationValue = Geometry2d.TransformAngle(RotationValue, m, scale)
-            HeightValue *= scale
-            WidthValue *= scale
-            LocationValue = LocationValue.TransformBy(m)
+            Rotation = Geometry2d.TransformAngle(Rotation, m, scale)
+            TextHeight *= scale
+            Width *= scale
+            Location = Location.TransformBy(m)
         End Sub
 
         ''' <summary>The box hanging below Location (top left), lines 5/3 of the height apart.</summary>
         Friend Overrides Function Points() As List(Of Point3d)
             Dim lines = Text.Split({vbCrLf}, StringSplitOptions.None)
-            Dim w = If(WidthValue > 0, WidthValue, Math.Max(1, lines.Max(Function(l) l.Length)) * HeightValue * 0.8)
-            Dim h = lines.Length * HeightValue * 5 / 3
-            Return Geometry2d.Box(LocationValue, w, h, RotationValue, h)
+            Dim w = If(Width > 0, Width, Math.Max(1, lines.Max(Function(l) l.Length)) * TextHeight * 0.8)
+            Dim h = lines.Length * TextHeight * 5 / 3
+            Return Geometry2d.Box(Location, w, h, Rotation, h)
         End Function
 
         Friend Overrides Sub File(f As DwgFiler)
             MyBase.File(f)
             f.Item("Contents", ContentsValue)
-            f.Item("Location", LocationValue)
-            f.Item("Height", HeightValue)
-            f.Item("Width", WidthValue)
-            f.Item("Rotation", RotationValue)
+            f.Item("Location", Location)
+            f.Item("Height", TextHeight)
+            f.Item("Width", Width)
+            f.Item("Rotation", Rotation)
         End Sub
     End Class
 
@@ -730,7 +586,6 @@ Namespace Global.Teigha.DatabaseServices
     Public Class Polyline
         Inherits Teigha.DatabaseServices.Curve
         Friend VertexList As New List(Of Point3d)
-        Friend ClosedValue As Boolean
         Public Sub New()
         End Sub
         Friend Overrides ReadOnly Property DxfName As String
@@ -744,13 +599,6 @@ Namespace Global.Teigha.DatabaseServices
             End Get
         End Property
         Public Property Closed As Boolean
-            Get
-                Return ClosedValue
-            End Get
-            Set(value As Boolean)
-                ClosedValue = value
-            End Set
-        End Property
         Public Sub AddVertexAt(index As Integer, pt As Point2d, bulge As Double, startWidth As Double, endWidth As Double)
             VertexList.Insert(index, New Point3d(pt.X, pt.Y, If(VertexList.Count > 0, VertexList(0).Z, 0)))
         End Sub
@@ -762,7 +610,7 @@ Namespace Global.Teigha.DatabaseServices
         End Function
         Friend Overrides Function Vertices() As List(Of Point3d)
             Dim v = New List(Of Point3d)(VertexList)
-            If ClosedValue AndAlso v.Count > 1 Then v.Add(v(0))
+            If Closed AndAlso v.Count > 1 Then v.Add(v(0))
             Return v
         End Function
         Friend Overrides Sub Transform(m As Matrix3d)
@@ -776,19 +624,12 @@ Namespace Global.Teigha.DatabaseServices
         Friend Overrides Sub File(f As DwgFiler)
             MyBase.File(f)
             f.Item("Vertices", VertexList)
-            f.Item("Closed", ClosedValue)
+            f.Item("Closed", Closed)
         End Sub
     End Class
 
     Public Class Viewport
         Inherits Teigha.DatabaseServices.Entity
-        Friend CenterValue As Point3d
-        Friend WidthValue As Double
-        Friend HeightValue As Double
-        Friend ViewCenterValue As Point2d
-        Friend DirectionValue As Vector3d = Vector3d.ZAxis
-        Friend ScaleValue As Double = 1
-        Friend OnValue As Boolean
         Public Sub New()
         End Sub
         Friend Overrides ReadOnly Property DxfName As String
@@ -797,61 +638,12 @@ Namespace Global.Teigha.DatabaseServices
             End Get
         End Property
         Public Property CenterPoint As Point3d
-            Get
-                Return CenterValue
-            End Get
-            Set(value As Point3d)
-                CenterValue = value
-            End Set
-        End Property
         Public Property Width As Double
-            Get
-                Return WidthValue
-            End Get
-            Set(value As Double)
-                WidthValue = value
-            End Set
-        End Property
         Public Property Height As Double
-            Get
-                Return HeightValue
-            End Get
-            Set(value As Double)
-                HeightValue = value
-            End Set
-        End Property
         Public Property ViewCenter As Point2d
-            Get
-                Return ViewCenterValue
-            End Get
-            Set(value As Point2d)
-                ViewCenterValue = value
-            End Set
-        End Property
-        Public Property ViewDirection As Vector3d
-            Get
-                Return DirectionValue
-            End Get
-            Set(value As Vector3d)
-                DirectionValue = value
-            End Set
-        End Property
-        Public Property CustomScale As Double
-            Get
-                Return ScaleValue
-            End Get
-            Set(value As Double)
-                ScaleValue = value
-            End Set
-        End Property
+        Public Property ViewDirection As Vector3d = Vector3d.ZAxis
+        Public Property CustomScale As Double = 1
         Public Property [On] As Boolean
-            Get
-                Return OnValue
-            End Get
-            Set(value As Boolean)
-                OnValue = value
-            End Set
-        End Property
         ''' <summary>1 for the first viewport of its layout (the paper-space view), then 2, 3...; -1 while detached.</summary>
         Public ReadOnly Property Number As Integer
             Get
@@ -868,22 +660,67 @@ Namespace Global.Teigha.DatabaseServices
         Friend Overrides Sub Transform(m As Matrix3d)
             Dim scale As Double
             Geometry2d.TransformAngle(0, m, scale)
-            WidthValue *= scale
-            HeightValue *= scale
-            CenterValue = CenterValue.TransformBy(m)
+            Width *= scale
+            Height *= scale
+            CenterPoint = CenterPoint.TransformBy(m)
         End Sub
         Friend Overrides Function Points() As List(Of Point3d)
-            Return Geometry2d.Box(CenterValue - New Vector3d(WidthValue / 2, HeightValue / 2, 0), WidthValue, HeightValue, 0)
+            Return Geometry2d.Box(CenterPoint - New Vector3d(Width / 2, Height / 2, 0), Width, Height, 0)
         End Function
         Friend Overrides Sub File(f As DwgFiler)
             MyBase.File(f)
-            f.Item("Center", CenterValue)
-            f.Item("Width", WidthValue)
-            f.Item("Height", HeightValue)
-            f.Item("ViewCenter", ViewCenterValue)
-            f.Item("ViewDirection", DirectionValue)
-            f.Item("CustomScale", ScaleValue)
-            f.Item("On", OnValue)
+            f.Item("Center", CenterPoint)
+            f.Item("Width", Width)
+            f.Item("Height", Height)
+            f.Item("ViewCenter", ViewCenter)
+            f.Item("ViewDirection", ViewDirection)
+            f.Item("CustomScale", CustomScale)
+            f.Item("On", [On])
+        End Sub
+    End Class
+
+    ''' <summary>A dimension (what the code does with them is erase them).</summary>
+    Public MustInherit Class Dimension
+        Inherits Teigha.DatabaseServices.Entity
+        Public Property DimensionText As String = ""
+        Friend Overrides ReadOnly Property DxfName As String
+            Get
+                Return "DIMENSION"
+            End Get
+        End Property
+        Friend Overrides Sub File(f As DwgFiler)
+            MyBase.File(f)
+            f.Item("Text", _DimensionText)
+        End Sub
+    End Class
+
+    ''' <summary>A dimension along the line between two points, its line through DimLinePoint.</summary>
+    Public Class AlignedDimension
+        Inherits Teigha.DatabaseServices.Dimension
+        Public Sub New()
+        End Sub
+        Public Sub New(xLine1Point As Point3d, xLine2Point As Point3d, dimLinePoint As Point3d, dimensionText As String, dimensionStyle As ObjectId)
+            Me.XLine1Point = xLine1Point
+            Me.XLine2Point = xLine2Point
+            Me.DimLinePoint = dimLinePoint
+            Me.DimensionText = dimensionText
+        End Sub
+        Public Property XLine1Point As Point3d
+        Public Property XLine2Point As Point3d
+        Public Property DimLinePoint As Point3d
+        Friend Overrides Sub Transform(m As Matrix3d)
+            XLine1Point = XLine1Point.TransformBy(m)
+            XLine2Point = XLine2Point.TransformBy(m)
+            DimLinePoint = DimLinePoint.TransformBy(m)
+        End Sub
+        Friend Overrides Function Points() As List(Of Point3d)
+            Return New List(Of Point3d) From {XLine1Point, XLine2Point, DimLinePoint}
+        End Function
+        Friend Overrides Sub File(f As DwgFiler)
+            MyBase.File(f)
+            f.Item("XLine1", _XLine1Point)
+            f.Item("XLine2", _XLine2Point)
+            f.Item("DimLine", _DimLinePoint)
         End Sub
     End Class
 

@@ -73,6 +73,7 @@ Namespace Global.Teigha.DatabaseServices
                 Case "LINE" : Return New Line
                 Case "LWPOLYLINE" : Return New Polyline
                 Case "VIEWPORT" : Return New Viewport
+                Case "DIMENSION" : Return New AlignedDimension
                 Case "SEQEND" : Return New SequenceEnd
             End Select
             Throw New Teigha.Runtime.Exception("eBadDwgFile: unknown object type " & type)

@@ -224,7 +224,7 @@ Namespace Global.Teigha.DatabaseServices
                 If xlayer.IsDependent OrElse xlayer.Name = "0" Then Continue For
                 Dim name = NameValue & "|" & xlayer.Name
                 If Not layers.Has(name) Then
-                    layers.Add(New LayerTableRecord With {.Name = name, .ColorData = xlayer.ColorData, .IsFrozen = xlayer.IsFrozen, .IsOff = xlayer.IsOff, .IsLocked = xlayer.IsLocked})
+                    layers.Add(New LayerTableRecord With {.Name = name, .Color = xlayer.Color, .IsFrozen = xlayer.IsFrozen, .IsOff = xlayer.IsOff, .IsLocked = xlayer.IsLocked})
                 End If
                 DirectCast(layers(name).Target, LayerTableRecord).ResolvedValue = True
             Next
@@ -275,20 +275,12 @@ Namespace Global.Teigha.DatabaseServices
 
     Public Class LayerTableRecord
         Inherits Teigha.DatabaseServices.SymbolTableRecord
-        Friend ColorData As Teigha.Colors.Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, 7)
         Friend Overrides ReadOnly Property DxfName As String
             Get
                 Return "LAYER"
             End Get
         End Property
-        Public Property Color As Teigha.Colors.Color
-            Get
-                Return ColorData
-            End Get
-            Set(value As Teigha.Colors.Color)
-                ColorData = value
-            End Set
-        End Property
+        Public Property Color As Teigha.Colors.Color = Teigha.Colors.Color.FromColorIndex(Teigha.Colors.ColorMethod.ByAci, 7)
         Public Property IsFrozen As Boolean
         Public Property IsLocked As Boolean
         Public Property IsOff As Boolean
@@ -296,7 +288,7 @@ Namespace Global.Teigha.DatabaseServices
         Public Property LineWeight As LineWeight = LineWeight.ByLineWeightDefault
         Friend Overrides Sub File(f As DwgFiler)
             MyBase.File(f)
-            f.Item("Color", ColorData)
+            f.Item("Color", _Color)
             f.Item("Frozen", _IsFrozen)
             f.Item("Locked", _IsLocked)
             f.Item("Off", _IsOff)

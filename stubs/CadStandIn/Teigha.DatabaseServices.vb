@@ -457,9 +457,10 @@ Namespace Global.Teigha.DatabaseServices
             End If
         End Sub
 
-        ''' <summary>Opens an object of this database; ForWrite on an erased or unknown object fails.</summary>
+        ''' <summary>Opens an object (of its own database); ForWrite on an erased or unknown object fails.</summary>
         Friend Function Open(id As ObjectId, mode As OpenMode) As DBObject
-            Dim obj = If(id.Database Is Me, id.Target, Nothing)
+            If id.Database IsNot Me AndAlso id.Database IsNot Nothing Then Return id.Database.Open(id, mode)
+            Dim obj = id.Target
             If obj Is Nothing Then Throw New Teigha.Runtime.Exception("eInvalidObjectId")
             If mode = OpenMode.ForWrite Then
                 If obj.IsErased Then Throw New Teigha.Runtime.Exception("eWasErased")
