@@ -9,7 +9,7 @@ Namespace Global.Bricscad.ApplicationServices
     Public Class Application
         Private Shared ReadOnly pDocuments As New DocumentCollection
         Private Shared pMainWindow As Bricscad.Windows.Window
-        Private Shared pAcadApplication As BricscadApp.AcadApplicationClass
+        Private Shared ReadOnly pAcadApplication As New BricscadApp.AcadApplicationClass
         Private Shared ReadOnly pPublisher As New Bricscad.Publishing.Publisher
         ' The system variables the plug-in reads and sets, with the host's defaults.
         Private Shared ReadOnly pSystemVariables As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase) From {
@@ -41,7 +41,6 @@ Namespace Global.Bricscad.ApplicationServices
         ''' <summary>The COM application object (BricscadApp.AcadApplication).</summary>
         Public Shared ReadOnly Property AcadApplication As Object
             Get
-                If pAcadApplication Is Nothing Then pAcadApplication = New BricscadApp.AcadApplicationClass
                 Return pAcadApplication
             End Get
         End Property
