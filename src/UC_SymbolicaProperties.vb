@@ -45,12 +45,12 @@ Public Class UC_SymbolicaProperties
                 Return My.Settings.Symbolica_SymbolBaseDirectory
             End Get
             Set(ByVal Value As String)
-                ' The path is uppercased before the placeholder is replaced, because Replace is
-                ' case-sensitive and this makes "<torterioacadappspath>" match as well. Only the
-                ' existence check uses the expanded path. The unexpanded text, placeholder
+                ' The placeholder is replaced in any case, so "<torterioacadappspath>" matches as
+                ' well, and the rest of the path keeps its case for file systems that heed it. Only
+                ' the existence check uses the expanded path. The unexpanded text, placeholder
                 ' included, is what gets stored. Example: "<TorterioAcadAppsPath>\Symbols" is
-                ' checked as the apps path followed by "\SYMBOLS", but saved exactly as typed.
-                If My.Computer.FileSystem.DirectoryExists(Value.ToUpper.Replace("<TORTERIOAcadAppsPath>".ToUpper, My.Settings.TORTERIOAcadAppsPath)) Then
+                ' checked as the apps path followed by "\Symbols", but saved exactly as typed.
+                If My.Computer.FileSystem.DirectoryExists(Replace(Value, "<TORTERIOAcadAppsPath>", My.Settings.TORTERIOAcadAppsPath, Compare:=CompareMethod.Text)) Then
                     My.Settings.Symbolica_SymbolBaseDirectory = Value
                 Else
                     ' On a missing directory the setting keeps its previous value, and the grid
@@ -120,7 +120,7 @@ Public Class UC_SymbolicaProperties
             Set(ByVal Value As String)
                 ' Same placeholder expansion as the symbol directory, but it checks for an
                 ' existing file. Only the raw text is stored.
-                If My.Computer.FileSystem.FileExists(Value.ToUpper.Replace("<TORTERIOAcadAppsPath>".ToUpper, My.Settings.TORTERIOAcadAppsPath)) Then
+                If My.Computer.FileSystem.FileExists(Replace(Value, "<TORTERIOAcadAppsPath>", My.Settings.TORTERIOAcadAppsPath, Compare:=CompareMethod.Text)) Then
                     My.Settings.Symbolica_PdsImport_ConfigFile = Value
                 Else
                     MsgBox("Die angegebene Datei existiert nicht")
@@ -137,7 +137,7 @@ Public Class UC_SymbolicaProperties
                 Return My.Settings.Symbolica_PdsImport_Template
             End Get
             Set(ByVal Value As String)
-                If My.Computer.FileSystem.FileExists(Value.ToUpper.Replace("<TORTERIOAcadAppsPath>".ToUpper, My.Settings.TORTERIOAcadAppsPath)) Then
+                If My.Computer.FileSystem.FileExists(Replace(Value, "<TORTERIOAcadAppsPath>", My.Settings.TORTERIOAcadAppsPath, Compare:=CompareMethod.Text)) Then
                     My.Settings.Symbolica_PdsImport_Template = Value
                 Else
                     MsgBox("Die angegebene Datei existiert nicht")
@@ -193,7 +193,7 @@ Public Class UC_SymbolicaProperties
                 Return My.Settings.Symbolica_SymbolBaseDirectory
             End Get
             Set(ByVal Value As String)
-                If My.Computer.FileSystem.DirectoryExists(Value.ToUpper.Replace("<TORTERIOAcadAppsPath>".ToUpper, My.Settings.TORTERIOAcadAppsPath)) Then
+                If My.Computer.FileSystem.DirectoryExists(Replace(Value, "<TORTERIOAcadAppsPath>", My.Settings.TORTERIOAcadAppsPath, Compare:=CompareMethod.Text)) Then
                     My.Settings.Symbolica_SymbolBaseDirectory = Value
                 Else
                     MsgBox("Directory does not exist")
@@ -236,7 +236,7 @@ Public Class UC_SymbolicaProperties
                 Return My.Settings.Symbolica_PdsImport_ConfigFile
             End Get
             Set(ByVal Value As String)
-                If My.Computer.FileSystem.FileExists(Value.ToUpper.Replace("<TORTERIOAcadAppsPath>".ToUpper, My.Settings.TORTERIOAcadAppsPath)) Then
+                If My.Computer.FileSystem.FileExists(Replace(Value, "<TORTERIOAcadAppsPath>", My.Settings.TORTERIOAcadAppsPath, Compare:=CompareMethod.Text)) Then
                     My.Settings.Symbolica_PdsImport_ConfigFile = Value
                 Else
                     MsgBox("File does not exist")
@@ -253,7 +253,7 @@ Public Class UC_SymbolicaProperties
                 Return My.Settings.Symbolica_PdsImport_Template
             End Get
             Set(ByVal Value As String)
-                If My.Computer.FileSystem.FileExists(Value.ToUpper.Replace("<TORTERIOAcadAppsPath>".ToUpper, My.Settings.TORTERIOAcadAppsPath)) Then
+                If My.Computer.FileSystem.FileExists(Replace(Value, "<TORTERIOAcadAppsPath>", My.Settings.TORTERIOAcadAppsPath, Compare:=CompareMethod.Text)) Then
                     My.Settings.Symbolica_PdsImport_Template = Value
                 Else
                     MsgBox("File does not exist")

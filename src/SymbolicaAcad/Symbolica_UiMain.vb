@@ -365,8 +365,8 @@ Public Class Symbolica_UiMain
 
         ''' <summary>
         ''' Copies every *.shx file from the apps fonts folder into each support-path entry that
-        ''' ends in \FONTS and lacks it. If no copy happened there, the fonts go to the first user
-        ''' support folder instead. An empty source folder returns False with no message.
+        ''' ends in \FONTS and lacks it. If no such folder holds them afterwards, the fonts go to the
+        ''' first user support folder instead. An empty source folder returns False with no message.
         ''' </summary>
         Public Shared Function InitializeValues_FontFiles() As Boolean
             Dim bRet As Boolean = False
@@ -396,27 +396,18 @@ Public Class Symbolica_UiMain
 
                         If sSuppFolder.EndsWith("\FONTS") Then
                             For Each sFontFilePath As String In collFontFiles
-                                Dim sFontFName As String = My.Computer.FileSystem.GetFileInfo(sFontFilePath).Name
-
-                                If Not My.Computer.FileSystem.FileExists(My.Computer.FileSystem.CombinePath(sSuppFolder, sFontFName)) Then
-                                    ' bCopied holds the result of the last copy made. When every
-                                    ' font is already present, no copy runs and it stays False.
-                                    bCopied = copyFile(sFontFilePath, sSuppFolder)
-                                End If
+                                ' copyFile copies only a missing font and is True whenever the
+                                ' font is there afterwards, so fonts copied at an earlier start count.
+                                bCopied = copyFile(sFontFilePath, sSuppFolder)
                             Next
                         End If
                     Next
 
-                    ' The fallback therefore also runs when the fonts folders already hold every
-                    ' font. If the user folder holds them too, the message below is added.
+                    ' The fallback runs only when no fonts folder holds the fonts.
                     If Not bCopied Then
                         If Not String.IsNullOrEmpty(sUserFontFolder) Then
                             For Each sFontFilePath As String In collFontFiles
-                                Dim sFontFName As String = My.Computer.FileSystem.GetFileInfo(sFontFilePath).Name
-
-                                If Not My.Computer.FileSystem.FileExists(My.Computer.FileSystem.CombinePath(sUserFontFolder, sFontFName)) Then
-                                    bCopied = copyFile(sFontFilePath, sUserFontFolder)
-                                End If
+                                bCopied = copyFile(sFontFilePath, sUserFontFolder)
                             Next
                         End If
                     End If
@@ -700,8 +691,8 @@ Public Class Symbolica_UiMain
                 Try
                     Dim bRet As Boolean = True
 
-                    ' The UI is built only on the first call or after an unload.
-                    If bRet AndAlso (pSymbolicaPalette Is Nothing) Then bRet = SymbolicaInitialize.InitializeValues_UserInterface()
+                    ' The UI is built and translated only on the first call or after an unload.
+                    If bRet AndAlso (pSymbolicaPalette Is Nothing) Then bRet = SymbolicaInitialize.InitializeValues_UserInterface() AndAlso translateUserControls()
 
                     If bRet AndAlso Not (pSymbolicaPalette Is Nothing) Then
                         ' Selects the first tab, the main menu.
