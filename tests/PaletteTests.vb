@@ -1,0 +1,124 @@
+Imports System.ComponentModel
+Imports System.Windows.Forms
+Imports TORTERIO.Symbolica
+Imports TORTERIO.Symbolica.SymbolicaAcad
+Imports TORTERIO.TORTERIOTools
+
+Public Class PaletteTests
+    Private Shared Function TabTitles() As String()
+        Return PaletteTabs().TabPages.Cast(Of TabPage).Select(Function(p) p.Text).ToArray
+    End Function
+
+    Private Shared Function Find(Of T As Control)(parent As Control, name As String) As T
+        Return CType(parent.Controls.Find(name, True).Single, T)
+    End Function
+
+    ''' <summary>The properties tab's grid row for a setting, set as the grid sets it.</summary>
+    Private Shared Sub SetGridValue(propertyName As String, value As Object)
+        PaletteTabs().SelectedIndex = 2
+        Dim grid = Find(Of PropertyGrid)(PaletteTabs().TabPages(2), "PG_Properties")
+        Dim prop = TypeDescriptor.GetProperties(grid.SelectedObject)(propertyName)
+        prop.SetValue(grid.SelectedObject, If(TypeOf value Is String, prop.Converter.ConvertFrom(value), value))
+    End Sub
+
+    <Fact>
+    Public Sub LoadShowsFiveTabsTranslated()
+        Start("de-DE")
+        Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad()
+
+        Assert.True(PaletteTabs().FindForm.Visible)
+        Assert.Equal({"Hauptmenü", "ELVONIA-Export", "Einstellungen", "Entwicklungsumgebung", "DWG-Austausch"}, TabTitles())
+        Dim main = Symbolica_UiMain.MainUI
+        Assert.Equal("Werkzeuge", Find(Of Label)(main, "L_Tools").Text)
+        Assert.Equal("Attribute skalieren", main.ToolTipMain.GetToolTip(Find(Of Button)(main, "CMD_RescaleAttributes_EXEC")))
+        Assert.Equal("Weiter", Find(Of Button)(Symbolica_UiMain.ExportUI, "CMD_DwgPropsNext").Text)
+    End Sub
+
+    <Fact>
+    Public Sub UnLoadThenLoadBringsThePaletteBackWhole()
+        Start()
+        Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad()
+        Dim exchange = Symbolica_UiMain.ExchangeUI
+
+        Symbolica_UiMain.SymbolicaCommands.SymbolicaUnLoad()
+        Assert.True(exchange.IsDisposed)
+        Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad()
+
+        Assert.Equal(5, TabTitles().Length)
+        Assert.False(Symbolica_UiMain.ExchangeUI.IsDisposed)
+        Assert.Same(Symbolica_UiMain.ExchangeUI, PaletteTabs().TabPages(4).Controls(0))
+        Assert.True(PaletteTabs().FindForm.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub LanguageChangeOnThePropertiesTabRetranslatesAllTabs()
+        Start()
+        Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad()
+        Assert.Equal("Main menu", TabTitles()(0))
+
+        SetGridValue("SymbolicaLanguageCode", "German/Deutsch")
+
+        Assert.Equal("de-AT", Settings.SymbolicaLanguageCode)
+        Assert.Equal({"Hauptmenü", "ELVONIA-Export", "Einstellungen", "Entwicklungsumgebung", "DWG-Austausch"}, TabTitles())
+        Assert.Equal("Entwicklungsumgebung", Find(Of Label)(PaletteTabs().TabPages(3), "L_Caption01").Text)
+        Assert.Equal("Version der Exportkonfiguration", Symbolica_UiMain.ExportUI.ToolTipMain.GetToolTip(Find(Of ComboBox)(Symbolica_UiMain.ExportUI, "COMB_ExportConfigVersion")))
+    End Sub
+
+    <Fact>
+    Public Sub PropertiesTabRefusesAMissingSymbolFolderAndKeepsValuesOverARestart()
+        Start()
+        Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad()
+        Dim folder = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "SymbolicaSymbols")).FullName
+
+        Dim shown = ClosingDialogs(Sub() SetGridValue("SymbolBaseDirectory", folder & "/missing"))
+        Assert.Equal({"Directory does not exist"}, shown)
+        Assert.Equal("<TORTERIOAcadAppsPath>\Symbols\ELVONIA", Settings.Symbolica_SymbolBaseDirectory)
+
+        SetGridValue("SymbolBaseDirectory", folder)
+        Symbolica_UiMain.SymbolicaCommands.SymbolicaUnLoad()
+        Settings.Reload()
+
+        Assert.Equal(folder, Settings.Symbolica_SymbolBaseDirectory)
+        Assert.Equal("ELVONIA_TiffFileOut.pc3", Settings.ELVONIATiffPlotPC3Name)
+        Assert.Equal(AppsPath, Settings.TORTERIOAcadAppsPath)
+    End Sub
+
+    <Fact>
+    Public Sub MainTabShowsTheStoredSettingsWithoutOverwritingThem()
+        Start()
+        Settings.OMVspec_HeatingBlockLanguage = "EN"
+        Settings.AppForm_RAD_PlotFunctions_PlotCurrentDwg = False
+        Settings.Symbolica_PlotFunctionsFolder = AppsPath
+        Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad()
+        Dim main = Symbolica_UiMain.MainUI
+
+        Assert.Equal("EN", Settings.OMVspec_HeatingBlockLanguage)
+        Assert.True(Find(Of RadioButton)(main, "OPT_HCLanguage_EN").Checked)
+        Assert.True(Find(Of RadioButton)(main, "RAD_PlotFunctions_PlotMultipleDwgs").Checked)
+        Assert.Equal(AppsPath, Find(Of TextBox)(main, "TXT_PlotFunctions_Directory").Text)
+        Assert.Contains("ELVONIA_TiffFileOut.pc3", Find(Of ComboBox)(main, "COMB_PlotFunctions_PlotterList").Items.Cast(Of String))
+    End Sub
+
+    <Fact>
+    Public Sub MessagesAreShownExportedAndCleared()
+        Start()
+        Dim file = IO.Path.Combine(IO.Path.GetTempPath(), "SymbolicaMessages", "critical.txt")
+        If IO.File.Exists(file) Then IO.File.Delete(file)
+        TORTERIOMessaging.MessageAdd("first message", "PaletteTests", Nothing, TORTERIOMessaging.MsgTypes.mfilter_Files)
+
+        Answering(AddressOf Symbolica_UiMain.SymbolicaCommands.SymbolicaShowMessages)
+        Assert.Contains(Application.OpenForms.Cast(Of Form), Function(f) f.Text = "Messages" AndAlso f.Controls(0).Text.Contains("first message"))
+
+        Answering(AddressOf Symbolica_UiMain.SymbolicaCommands.ExportMessagesCritical, "")
+        Assert.False(IO.File.Exists(file))
+        Assert.NotEqual(0L, TORTERIOMessaging.MessagesLastID())
+
+        Answering(AddressOf Symbolica_UiMain.SymbolicaCommands.ExportMessagesCritical, file)
+        Assert.Contains("first message", IO.File.ReadAllText(file))
+        Assert.Equal(0L, TORTERIOMessaging.MessagesLastID())
+
+        TORTERIOMessaging.MessageAdd("second message", "PaletteTests")
+        Answering(AddressOf Symbolica_UiMain.SymbolicaCommands.ExportMessagesClear)
+        Assert.Equal(0L, TORTERIOMessaging.MessagesLastID())
+    End Sub
+End Class
