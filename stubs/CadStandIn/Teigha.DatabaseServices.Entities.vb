@@ -644,6 +644,7 @@ Namespace Global.Teigha.DatabaseServices
         Public Property ViewDirection As Vector3d = Vector3d.ZAxis
         Public Property CustomScale As Double = 1
         Public Property [On] As Boolean
+        Friend FrozenLayers As New List(Of ObjectId)
         ''' <summary>1 for the first viewport of its layout (the paper-space view), then 2, 3...; -1 while detached.</summary>
         Public ReadOnly Property Number As Integer
             Get
@@ -657,6 +658,20 @@ Namespace Global.Teigha.DatabaseServices
                 Return New BricscadDb.AcadPViewportClass()
             End Get
         End Property
+        ''' <summary>Freezes the layers (ids) in this viewport only.</summary>
+        Public Sub FreezeLayersInViewport(layerIds As IEnumerator)
+            While layerIds.MoveNext()
+                If Not FrozenLayers.Contains(layerIds.Current) Then FrozenLayers.Add(layerIds.Current)
+            End While
+        End Sub
+        Public Function IsLayerFrozenInViewport(layerId As ObjectId) As Boolean
+            Return FrozenLayers.Contains(layerId)
+        End Function
+        Friend Overrides Function CopyState() As DBObject
+            Dim c = DirectCast(MyBase.CopyState(), Viewport)
+            c.FrozenLayers = New List(Of ObjectId)(FrozenLayers)
+            Return c
+        End Function
         Friend Overrides Sub Transform(m As Matrix3d)
             Dim scale As Double
             Geometry2d.TransformAngle(0, m, scale)
@@ -676,6 +691,7 @@ Namespace Global.Teigha.DatabaseServices
             f.Item("ViewDirection", ViewDirection)
             f.Item("CustomScale", CustomScale)
             f.Item("On", [On])
+            f.Item("FrozenLayers", FrozenLayers)
         End Sub
     End Class
 
