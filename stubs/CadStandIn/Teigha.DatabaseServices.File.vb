@@ -183,8 +183,9 @@ Namespace Global.Teigha.DatabaseServices
             If Text(name, s) Then value = s.Split({";"c}, StringSplitOptions.RemoveEmptyEntries).ToList()
         End Sub
 
+        ''' <summary>The handle; a reference into another database (a copied entity's text style) is dropped.</summary>
         Private Function Ref(id As ObjectId) As String
-            Return If(id.IsNull, "", id.Handle.ToString())
+            Return If(id.Database IsNot db, "", id.Handle.ToString())
         End Function
         Private Function Ref(handle As String) As ObjectId
             Return If(handle = "", ObjectId.Null, New ObjectId(db, Long.Parse(handle, NumberStyles.HexNumber)))
