@@ -660,6 +660,7 @@ Namespace Global.Teigha.DatabaseServices
         End Property
         ''' <summary>Freezes the layers (ids) in this viewport only.</summary>
         Public Sub FreezeLayersInViewport(layerIds As IEnumerator)
+            UpgradeOpen()
             While layerIds.MoveNext()
                 If Not FrozenLayers.Contains(layerIds.Current) Then FrozenLayers.Add(layerIds.Current)
             End While
