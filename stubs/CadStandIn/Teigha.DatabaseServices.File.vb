@@ -16,6 +16,7 @@ Namespace Global.Teigha.DatabaseServices
     Friend Module DwgFile
         Private Const Signature As String = "STANDIN-DRAWING 1"
 
+        ''' <summary>Writes the drawing; a file that can't be written fails (Teigha.Runtime.Exception).</summary>
         Sub Write(db As Database, fileName As String)
             Dim lines As New List(Of String) From {Signature}
             Dim header As New DwgFiler(db)
@@ -27,25 +28,33 @@ Namespace Global.Teigha.DatabaseServices
                 obj.File(f)
                 lines.Add(obj.DxfName & vbTab & obj.Handle.ToString() & vbTab & String.Join(vbTab, f.Fields))
             Next
-            IO.File.WriteAllLines(fileName, lines, New Text.UTF8Encoding(False))
+            Try
+                IO.File.WriteAllLines(fileName, lines, New Text.UTF8Encoding(False))
+            Catch ex As Exception When TypeOf ex Is IO.IOException OrElse TypeOf ex Is UnauthorizedAccessException OrElse TypeOf ex Is ArgumentException
+                Throw New Teigha.Runtime.Exception("eFileAccessErr: " & fileName & ": " & ex.Message)
+            End Try
         End Sub
 
-        ''' <summary>Replaces the database's contents with the file's; a missing or foreign file fails.</summary>
+        ''' <summary>Replaces the database's contents with the file's; a missing, foreign or broken file fails (Teigha.Runtime.Exception).</summary>
         Sub Read(db As Database, fileName As String)
             If String.IsNullOrEmpty(fileName) OrElse Not IO.File.Exists(fileName) Then Throw New Teigha.Runtime.Exception("eFileNotFound: " & fileName)
-            Dim lines = IO.File.ReadAllLines(fileName, Text.Encoding.UTF8)
-            If lines.Length < 2 OrElse lines(0) <> Signature OrElse Not lines(1).StartsWith("HEADER") Then Throw New Teigha.Runtime.Exception("eBadDwgHeader: " & fileName)
-            db.Clear()
-            For Each line In lines.Skip(2).Where(Function(l) l <> "")
-                Dim parts = line.Split(ControlChars.Tab)
-                Dim obj = Create(parts(0))
-                Dim f As New DwgFiler(db, parts.Skip(2))
-                Dim owner As ObjectId
-                f.Item("Owner", owner)
-                obj.File(f)
-                db.Insert(obj, Long.Parse(parts(1), NumberStyles.HexNumber), owner)
-            Next
-            db.FileHeader(New DwgFiler(db, lines(1).Split(ControlChars.Tab).Skip(1)))
+            Try
+                Dim lines = IO.File.ReadAllLines(fileName, Text.Encoding.UTF8)
+                If lines.Length < 2 OrElse lines(0) <> Signature OrElse Not lines(1).StartsWith("HEADER") Then Throw New Teigha.Runtime.Exception("eBadDwgHeader: " & fileName)
+                db.Clear()
+                For Each line In lines.Skip(2).Where(Function(l) l <> "")
+                    Dim parts = line.Split(ControlChars.Tab)
+                    Dim obj = Create(parts(0))
+                    Dim f As New DwgFiler(db, parts.Skip(2))
+                    Dim owner As ObjectId
+                    f.Item("Owner", owner)
+                    obj.File(f)
+                    db.Insert(obj, Long.Parse(parts(1), NumberStyles.HexNumber), owner)
+                Next
+                db.FileHeader(New DwgFiler(db, lines(1).Split(ControlChars.Tab).Skip(1)))
+            Catch ex As Exception When TypeOf ex IsNot Teigha.Runtime.Exception
+                Throw New Teigha.Runtime.Exception("eBadDwgFile: " & fileName & ": " & ex.Message)
+            End Try
             db.FileNameValue = fileName
             For Each xref In db.AllObjects.OfType(Of BlockTableRecord)().Where(Function(b) b.XrefFlag).ToList()
                 xref.Resolve()
