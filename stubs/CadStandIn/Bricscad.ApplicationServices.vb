@@ -322,16 +322,17 @@ Namespace Global.CadStandIn
             Return LiveInput.TryTake(line)
         End Function
 
-        ''' <summary>Writes the prompt and returns the answer, echoed; Nothing at the end of input or on "*Cancel*".</summary>
-        Public Shared Function ReadLine(prompt As String) As String
+        ''' <summary>Writes the prompt and returns the answer, echoed; Nothing at the end of input or on "*Cancel*". Windows stay live while it waits.</summary>
+        Public Shared Function ReadLine(prompt As String, Optional whileWaiting As Action = Nothing) As String
             Write(prompt)
             Dim line As String = Nothing
             Do Until TryReadLine(line)
                 System.Windows.Forms.Application.DoEvents()
+                If whileWaiting IsNot Nothing Then whileWaiting()
                 System.Threading.Thread.Sleep(20)
             Loop
             If line Is Nothing OrElse line = "*Cancel*" Then
-                Write("*Cancel*" & vbLf)
+                Write(If(line Is Nothing AndAlso AtEnd, vbLf, "*Cancel*" & vbLf))
                 Return Nothing
             End If
             If Echo Then Write(line & vbLf) Else Transcript.Append(line & vbLf)

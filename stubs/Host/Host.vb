@@ -77,7 +77,8 @@ Namespace Global.SymbolicaHost
 
             Do
                 Cmd.RunSent()
-                Dim line = Cmd.ReadLine(vbLf & "Command: ")
+                ' What the palette's buttons queue runs while the host waits for a command.
+                Dim line = Cmd.ReadLine(vbLf & "Command: ", AddressOf Cmd.RunSent)
                 If line Is Nothing Then
                     If Cmd.AtEnd Then Exit Do
                 ElseIf line.Trim.ToUpper = "QUIT" OrElse line.Trim.ToUpper = "EXIT" Then
