@@ -74,6 +74,7 @@ Namespace Global.Bricscad.ApplicationServices
                 Sub()
                     Dim line As String = Nothing
                     If Not Global.CadStandIn.CommandLine.TryReadLine(line) Then Return
+                    Global.CadStandIn.CommandLine.Write(formToShow.Text & "> " & If(line, "*Cancel*") & vbLf)
                     Dim eq = If(line Is Nothing, -1, line.IndexOf("="c))
                     If eq > 0 Then
                         For Each c In formToShow.Controls.Find(line.Substring(0, eq).Trim, True)
@@ -122,6 +123,14 @@ Namespace Global.Bricscad.ApplicationServices
         Public ReadOnly Property Editor As Bricscad.EditorInput.Editor
         ''' <summary>The full path of a drawing read from a file, "DrawingN.dwg" for a new one.</summary>
         Public Property Name As String
+            Get
+                Return pName
+            End Get
+            Friend Set(value As String)
+                pName = value
+            End Set
+        End Property
+        Private pName As String
 
         ''' <summary>The running command's name in upper case, "" when no command runs.</summary>
         Public ReadOnly Property CommandInProgress As String
