@@ -51,7 +51,8 @@ Namespace Global.TORTERIO.TORTERIOTools
         ''' <summary>Translates the Text of Ctrl and all its children, and their texts in the given ToolTips.</summary>
         Public Sub translateControls(Ctrl As Control, Optional ToolTips As ToolTip() = Nothing)
             If Ctrl Is Nothing Then Return
-            Ctrl.Text = translate(Ctrl, Ctrl.Text)
+            Dim translated As String = translate(Ctrl, Ctrl.Text)
+            If translated <> Ctrl.Text Then Ctrl.Text = translated
             If ToolTips IsNot Nothing Then
                 For Each tt As ToolTip In ToolTips
                     If tt Is Nothing Then Continue For
