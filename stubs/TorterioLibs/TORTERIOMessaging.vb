@@ -101,6 +101,7 @@ Namespace Global.TORTERIO.TORTERIOTools
             list.Lines = found.ConvertAll(Function(m) m.ToString).ToArray
             frm.Controls.Add(list)
             frm.Show()
+            list.Select(0, 0)
         End Sub
 
         Public Shared Sub clearMessages()
