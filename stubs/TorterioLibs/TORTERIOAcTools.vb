@@ -86,7 +86,7 @@ Namespace Global.TORTERIO.TORTERIOAcadConn
 
         ' A tag as a Like pattern that matches only itself.
         Private Shared Function likeLiteral(Tag As String) As String
-            Return System.Text.RegularExpressions.Regex.Replace(Tag, "[\[\]?*#]", "[$0]")
+            Return System.Text.RegularExpressions.Regex.Replace(Tag, "[\[?*#]", "[$0]")
         End Function
 
         ''' <summary>
