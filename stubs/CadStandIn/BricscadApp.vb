@@ -195,11 +195,11 @@ Namespace Global.BricscadApp
         Public Property QuietErrorMode As Boolean Implements IAcadPlot.QuietErrorMode
 
         Private Function Settings(plotConfig As Object) As BricscadDb.AcadPlotConfigurationClass
-            Return If(TryCast(plotConfig, BricscadDb.AcadPlotConfigurationClass), pDoc.GetLayout(LayoutManager.Current.CurrentLayout))
+            Return If(TryCast(plotConfig, BricscadDb.AcadPlotConfigurationClass), pDoc.GetLayout(pDoc.Document.Database.CurrentLayoutName))
         End Function
 
         Public Function PlotToFile(plotFile As String, Optional plotConfig As Object = Nothing) As Boolean Implements IAcadPlot.PlotToFile
-            Global.CadStandIn.PlotRecord.Write(plotFile, pDoc.Document.Database, LayoutManager.Current.CurrentLayout, Settings(plotConfig))
+            Global.CadStandIn.PlotRecord.Write(plotFile, pDoc.Document.Database, pDoc.Document.Database.CurrentLayoutName, Settings(plotConfig))
             Return True
         End Function
 

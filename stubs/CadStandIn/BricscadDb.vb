@@ -274,10 +274,20 @@ Namespace Global.CadStandIn
             Return If(name.Contains("PDF"), ".pdf", If(name.Contains("TIF"), ".tif", ""))
         End Function
 
-        ''' <summary>Writes what the plot of the layout would print.</summary>
+        ''' <summary>Writes what the plot of the layout would print. The folder is found regardless of case, as on the CAD program's file system.</summary>
         Public Shared Sub Write(fileName As String, db As Database, layoutName As String, config As BricscadDb.AcadPlotConfigurationClass)
-            IO.File.WriteAllLines(fileName, Lines(db, layoutName, config))
+            IO.File.WriteAllLines(IO.Path.Combine(FolderIgnoringCase(IO.Path.GetDirectoryName(IO.Path.GetFullPath(fileName))), IO.Path.GetFileName(fileName)), Lines(db, layoutName, config))
         End Sub
+
+        Private Shared Function FolderIgnoringCase(folder As String) As String
+            If IO.Directory.Exists(folder) Then Return folder
+            Dim parent = IO.Path.GetDirectoryName(folder)
+            If parent Is Nothing Then Return folder
+            parent = FolderIgnoringCase(parent)
+            Dim name = IO.Path.GetFileName(folder)
+            Dim found = If(IO.Directory.Exists(parent), IO.Directory.GetDirectories(parent).FirstOrDefault(Function(d) String.Equals(IO.Path.GetFileName(d), name, StringComparison.OrdinalIgnoreCase)), Nothing)
+            Return If(found, IO.Path.Combine(parent, name))
+        End Function
 
         ''' <summary>The record of one plotted sheet: drawing, layout, device, media, window, scale and the model-space entity count.</summary>
         Public Shared Function Lines(db As Database, layoutName As String, config As BricscadDb.AcadPlotConfigurationClass) As List(Of String)
