@@ -824,6 +824,7 @@ Public Class DocCommands
 
 #Region "PlotALL"
     Public Shared Sub SymbolicaPlot()
+        Dim tlastMsgID As Long = MessagesLastID(MsgTypes.All)
         Dim lActive As Boolean = True
         Dim lBackGroundPlot As Integer = 0
 
@@ -872,6 +873,7 @@ Public Class DocCommands
             End Try
         End If
 
+        If MessagesErrOccured(tlastMsgID) Then Call MessagesShow(tlastMsgID, MsgTypes.All, Nothing, False, False)
     End Sub
 
     ''' <summary>
@@ -2135,7 +2137,7 @@ Public Class DocCommands
                 tmpColl = tmpColl & "RasterResolution=300" & vbCrLf
 
                 'Provide a temp filename to hold script file.
-                Dim sTempFileName As String = "C:\TEMP\PdfExport.DSD"
+                Dim sTempFileName As String = My.Computer.FileSystem.CombinePath(My.Computer.FileSystem.SpecialDirectories.Temp, "PdfExport.DSD")
                 ' Write script to a text file.
                 My.Computer.FileSystem.WriteAllText(sTempFileName, tmpColl, False)
 

@@ -209,12 +209,16 @@ Public Class SymbolicaPlot
                             trans = Nothing
                         End If
 
-                        ' The whole path is upper-cased and every ".DWG" in it is replaced,
-                        ' including one in a folder name. Example: "c:\plans\a.dwg" becomes
-                        ' "C:\PLANS\A.PDF".
-                        FullFileName = AcadDoc.Database.Filename.ToUpper.Replace(".DWG", ".PDF")
-
-                        AcadDoc.AcadDocument.Plot.PlotToFile(FullFileName)
+                        ' A plotter prints through its device; otherwise the file is written next
+                        ' to the drawing: ".TIF" for the TIFF configuration, else ".PDF". The whole
+                        ' path is upper-cased and every ".DWG" in it is replaced, including one in
+                        ' a folder name. Example: "c:\plans\a.dwg" becomes "C:\PLANS\A.PDF".
+                        If PlotToPlotter Then
+                            AcadDoc.AcadDocument.Plot.PlotToDevice()
+                        Else
+                            FullFileName = AcadDoc.Database.Filename.ToUpper.Replace(".DWG", If(PlotConfigName.ToUpper = My.Settings.ELVONIATiffPlotPC3Name.ToUpper, ".TIF", ".PDF"))
+                            AcadDoc.AcadDocument.Plot.PlotToFile(FullFileName)
+                        End If
 
                         RetVal = True
                     End If
@@ -250,8 +254,6 @@ Public Class SymbolicaPlot
                 Else
                     TORTERIOMessaging.MessageAdd2(SymbolicaAcad.Symbolica_UiMain.getResStr("Error creating plot-layout"), Nothing, TORTERIOMessaging.MsgTypes.Default, False, Nothing)
                 End If
-
-                RetVal = True
 
             Catch ex As System.Exception
                 TORTERIOMessaging.MessageAdd2("Error while plotting", ex, TORTERIOMessaging.MsgTypes.Default, False, Nothing)

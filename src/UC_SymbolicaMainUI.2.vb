@@ -322,7 +322,9 @@ Partial Public Class UC_SymbolicaMainUI
       Dim layout As BricscadDb.AcadLayout = msLayout.Layout
 
       If Not layout Is Nothing Then
-        ' Plotter einstellen
+        ' Plotter einstellen; the drawing's own plotter and media are set back below
+        Dim OrgConfigName As String = layout.ConfigName
+        Dim OrgMediaName As String = layout.CanonicalMediaName
         layout.RefreshPlotDeviceInfo()
         layout.ConfigName = PlotterName   ' Plotter einstellen
         layout.RefreshPlotDeviceInfo()
@@ -351,6 +353,8 @@ Partial Public Class UC_SymbolicaMainUI
             MessageAdd(getResStr("Error getting papersize-list for plotter: '" & PlotterName & "'"), "TORTERIO.Symbolica.UC_SymbolicaMainUI.fillPageSizes", Nothing, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.Warning, False, Nothing)
           End If
         End If
+        layout.ConfigName = OrgConfigName
+        layout.CanonicalMediaName = OrgMediaName
       Else
         If sendErrMsg Then
           MessageAdd(getResStr("Error getting papersize-list for plotter: '" & PlotterName & "'"), "TORTERIO.Symbolica.UC_SymbolicaMainUI.fillPageSizes", Nothing, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
@@ -371,11 +375,8 @@ Partial Public Class UC_SymbolicaMainUI
   End Function
 
   Private Sub CMD_PlotFunctions_EXEC_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CMD_PlotFunctions_EXEC.Click
-    ' Remembers the last message id, so only messages added after this point are checked.
-    Dim tlastMsgID As Long = MessagesLastID(TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All)
-    ' Internal-Command launch via SendStringToExecute
+    ' Internal-Command launch via SendStringToExecute; DocCommands.SymbolicaPlot shows the plot's messages
     AcadDocument_Current.SendStringToExecute("SymbolicaPlotInternal" & vbCr, True, True, True)
-    If MessagesErrOccured(tlastMsgID) Then Call MessagesShow(tlastMsgID, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, Nothing, False, False)
   End Sub
 #End Region
 

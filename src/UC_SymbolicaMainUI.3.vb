@@ -287,8 +287,7 @@ Partial Public Class UC_SymbolicaMainUI
             My.Settings.Symbolica_PdsImport_CurrentFileOnly = DocCommands.PDSImport_CurrentDwgOnly
             My.Settings.Symbolica_PdsImport_DirectorySource = DocCommands.PDSImport_DirSource
             My.Settings.Symbolica_PdsImport_DirectoryDest = DocCommands.PDSImport_DirDest
-            ' Stored uppercased here, while the combo handler stores the raw text.
-            My.Settings.Symbolica_PdsImport_Type = COMB_PdsImport_Type.Text.ToUpper
+            My.Settings.Symbolica_PdsImport_Type = COMB_PdsImport_Type.Text
 
             DocCommands.PDSImport()
 
