@@ -232,15 +232,15 @@ Partial Public Class UC_SymbolicaELVONIAExport
 
                                         Case "<FileNamePDF_Short_Ext_LeadingBackslash>".ToUpper
                                             'Neu 05.02.2020
-                                            ExpLine = ExpLine & StrDelim & "\" & TORTERIO.TORTERIOTools.TORTERIOString.TORTERIO_StringPart(ThisDrawing.Name, -1, "\").Replace(".DWG", "").Replace(".Dwg", "").Replace(".dwg", "") & ".PDF" & StrDelim & Delimiter
+                                            ExpLine = ExpLine & StrDelim & "\" & IO.Path.GetFileName(ThisDrawing.Name).Replace(".DWG", "").Replace(".Dwg", "").Replace(".dwg", "") & ".PDF" & StrDelim & Delimiter
 
                                         Case "<FileNamePDF_Short_Ext>".ToUpper
                                             'Neu 05.02.2020
-                                            ExpLine = ExpLine & StrDelim & TORTERIO.TORTERIOTools.TORTERIOString.TORTERIO_StringPart(ThisDrawing.Name, -1, "\").Replace(".DWG", "").Replace(".Dwg", "").Replace(".dwg", "") & ".PDF" & StrDelim & Delimiter
+                                            ExpLine = ExpLine & StrDelim & IO.Path.GetFileName(ThisDrawing.Name).Replace(".DWG", "").Replace(".Dwg", "").Replace(".dwg", "") & ".PDF" & StrDelim & Delimiter
 
                                         Case "<FileNamePDF_Short_Ext_LeadingSlash>".ToUpper
                                             'Neu 05.02.2020
-                                            ExpLine = ExpLine & StrDelim & "/" & TORTERIO.TORTERIOTools.TORTERIOString.TORTERIO_StringPart(ThisDrawing.Name, -1, "\").Replace(".DWG", "").Replace(".Dwg", "").Replace(".dwg", "") & ".PDF" & StrDelim & Delimiter
+                                            ExpLine = ExpLine & StrDelim & "/" & IO.Path.GetFileName(ThisDrawing.Name).Replace(".DWG", "").Replace(".Dwg", "").Replace(".dwg", "") & ".PDF" & StrDelim & Delimiter
 
 
                                         Case "<PlantCode>".ToUpper

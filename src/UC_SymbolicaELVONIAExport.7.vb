@@ -41,13 +41,13 @@ Partial Public Class UC_SymbolicaELVONIAExport
         Friend ReadOnly Property CfgFileName As String
             Get
                 If Me.pCfgFullFileName IsNot Nothing AndAlso Me.pCfgFullFileName.Length > 0 Then
-                    Dim LastSlash As Integer = Me.pCfgFullFileName.LastIndexOf("\")
+                    Dim LastSlash As Integer = Me.pCfgFullFileName.LastIndexOfAny("\/".ToCharArray)
                     If LastSlash >= 0 Then
                         ' Mid is 1-based, so +2 starts after the slash. Example:
                         ' "C:\cfg\Title.csv" has its last slash at 6, giving "Title.csv".
                         Return Mid(Me.pCfgFullFileName, LastSlash + 2)
                     Else
-                        ' A path without a backslash yields "", which also empties PropName.
+                        ' A path without a slash or backslash yields "", which also empties PropName.
                         Return ""
                     End If
                 Else

@@ -285,10 +285,10 @@ Partial Public Class UC_SymbolicaELVONIAExport
 
         For Each RoboDir As String In My.Computer.FileSystem.GetDirectories(My.Settings.TORTERIOAcadAppsPath & SymbolicaAppDir, Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly, ConfigDirNamePrefix & "*")
 
-            ' Mid is 1-based, so +2 turns the 0-based backslash index into the position after it,
+            ' Mid is 1-based, so +2 turns the 0-based (back)slash index into the position after it,
             ' and the prefix length skips "config_ELVONIA_". Example: "C:\apps\config_ELVONIA_V2" has its
             ' last backslash at 7, and 7+11+2 = 20 gives "V2".
-            Dim shortname As String = Mid(RoboDir, RoboDir.LastIndexOf("\") + ConfigDirNamePrefix.Length + 2)
+            Dim shortname As String = Mid(RoboDir, RoboDir.LastIndexOfAny("\/".ToCharArray) + ConfigDirNamePrefix.Length + 2)
 
             COMB_ExportConfigVersion.Items.Add(shortname)
 
@@ -470,7 +470,12 @@ Partial Public Class UC_SymbolicaELVONIAExport
         Finally
 
         End Try
+        Dim StopLabel As String = PG_DwgProps.SelectedGridItem.Label
         PG_DwgProps.Refresh()
+        ' Mono's grid selects its first row again on Refresh; the next walk resumes where this one stopped.
+        For Each Item As GridItem In PG_DwgProps.SelectedGridItem.Parent.GridItems
+            If Item.Label = StopLabel Then PG_DwgProps.SelectedGridItem = Item
+        Next
 
         If StartedManually Then
             ' Messages are shown only for manual runs and only when new ones were added.
