@@ -682,22 +682,8 @@ Namespace Global.Teigha.DatabaseServices
         Friend Overrides Function Points() As List(Of Point3d)
             Return Geometry2d.Box(CenterPoint - New Vector3d(Width / 2, Height / 2, 0), Width, Height, 0)
         End Function
-        ''' <summary>Freezes the layers in this viewport only.</summary>
-        Public Sub FreezeLayersInViewport(layerIds As IEnumerator)
-            UpgradeOpen()
-            While layerIds.MoveNext()
-                If Not FrozenLayers.Contains(CType(layerIds.Current, ObjectId)) Then FrozenLayers.Add(CType(layerIds.Current, ObjectId))
-            End While
-        End Sub
-        Friend FrozenLayers As New List(Of ObjectId)
-        Friend Overrides Function CopyState() As DBObject
-            Dim c = DirectCast(MyBase.CopyState(), Viewport)
-            c.FrozenLayers = New List(Of ObjectId)(FrozenLayers)
-            Return c
-        End Function
         Friend Overrides Sub File(f As DwgFiler)
             MyBase.File(f)
-            f.Item("FrozenLayers", FrozenLayers)
             f.Item("Center", CenterPoint)
             f.Item("Width", Width)
             f.Item("Height", Height)
