@@ -195,6 +195,8 @@ Namespace Global.Teigha.DatabaseServices
             Return GetEnumerator()
         End Function
         Public Function GetEnumerator() As BlockTableRecordEnumerator
+            ' A resolved xref holds the model space entities of its drawing.
+            If XrefDatabase IsNot Nothing Then Return DirectCast(XrefDatabase.Table(XrefDatabase.BlockTableId)(ModelSpace).Target, BlockTableRecord).GetEnumerator()
             Return New BlockTableRecordEnumerator(Entities().Select(Function(e) e.Id).ToList())
         End Function
 
