@@ -419,6 +419,8 @@ Namespace Global.CadStandIn
             Try
                 If key.ToUpper = "NETLOAD" Then
                     NetLoad()
+                ElseIf key.ToUpper = "PUBLISH" Then
+                    Publish()
                 ElseIf key.ToUpper = "REGEN" AndAlso doc IsNot Nothing Then
                     doc.Editor.Regen()
                 ElseIf pCommands.TryGetValue(key, method) Then
@@ -441,6 +443,15 @@ Namespace Global.CadStandIn
                 doc.OnCommandEnded(key.ToUpper)
                 If pRunning.Count = 0 Then doc.Editor.OnEnteringQuiescentState()
             End If
+        End Sub
+
+        ''' <summary>-PUBLISH: the sheets of the sheet list (DSD) named at the prompt go to its target file, on the host's PDF device.</summary>
+        Private Shared Sub Publish()
+            Dim path = ReadLine("Enter name of sheet list: ")
+            If String.IsNullOrWhiteSpace(path) Then Return
+            Dim dsd As New Bricscad.PlottingServices.DsdData
+            dsd.ReadDsd(path)
+            Bricscad.ApplicationServices.Application.Publisher.PublishExecute(dsd, New Bricscad.PlottingServices.PlotConfig("Print As PDF.pc3"))
         End Sub
 
         Private Shared Sub NetLoad()

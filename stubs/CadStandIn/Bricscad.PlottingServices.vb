@@ -33,20 +33,20 @@ Namespace Global.Bricscad.PlottingServices
             System.IO.File.WriteAllLines(filePath, lines)
         End Sub
 
-        ''' <summary>Reads a file written by WriteDsd; a missing file throws.</summary>
+        ''' <summary>Reads a file written by WriteDsd or a sheet list with "[DWF6Sheet:name]" sections; a missing file throws.</summary>
         Public Sub ReadDsd(filePath As String)
             Entries.Clear()
             Dim entry As DsdEntry = Nothing
             For Each line In System.IO.File.ReadAllLines(filePath)
-                If line = "[Sheet]" Then
+                If line = "[Sheet]" OrElse line.StartsWith("[DWF6Sheet:") Then
                     entry = New DsdEntry
                     Entries.Add(entry)
                     Continue For
                 End If
                 Dim eq = line.IndexOf("="c)
                 If eq < 0 Then Continue For
-                Dim value = line.Substring(eq + 1)
-                Select Case line.Substring(0, eq)
+                Dim value = line.Substring(eq + 1).Trim
+                Select Case line.Substring(0, eq).Trim
                     Case "DWF" : DestinationName = value
                     Case "Type" : SheetType = CType(CInt(value), SheetType)
                     Case "ProjectPath" : ProjectPath = value
