@@ -210,13 +210,12 @@ Public Class SymbolicaPlot
                         End If
 
                         ' A plotter prints through its device; otherwise the file is written next
-                        ' to the drawing: ".TIF" for the TIFF configuration, else ".PDF". The whole
-                        ' path is upper-cased and every ".DWG" in it is replaced, including one in
-                        ' a folder name. Example: "c:\plans\a.dwg" becomes "C:\PLANS\A.PDF".
+                        ' to the drawing: ".TIF" for the TIFF configuration, else ".PDF". Example:
+                        ' "c:\plans\a.dwg" becomes "c:\plans\a.PDF".
                         If PlotToPlotter Then
                             AcadDoc.AcadDocument.Plot.PlotToDevice()
                         Else
-                            FullFileName = AcadDoc.Database.Filename.ToUpper.Replace(".DWG", If(PlotConfigName.ToUpper = My.Settings.ELVONIATiffPlotPC3Name.ToUpper, ".TIF", ".PDF"))
+                            FullFileName = IO.Path.ChangeExtension(AcadDoc.Database.Filename, If(PlotConfigName.ToUpper = My.Settings.ELVONIATiffPlotPC3Name.ToUpper, ".TIF", ".PDF"))
                             AcadDoc.AcadDocument.Plot.PlotToFile(FullFileName)
                         End If
 
@@ -687,7 +686,7 @@ Public Class SymbolicaPlot
         Dim RetVal As Boolean = False
 
         Dim ManualPlottype As Integer = 0
-        ' File names ending in ".pdf", in any case, go through PlotToDevice and the C:\TEMP
+        ' File names ending in ".pdf", in any case, go through PlotToDevice and the temp folder
         ' pickup. All others go through PlotToFile.
         If PlotFileName.ToUpper.EndsWith(".PDF") Then
             ManualPlottype = 1
@@ -719,9 +718,9 @@ Public Class SymbolicaPlot
             Dim FolderOK As Boolean = True
 
             If (ManualPlottype = 1) Then
-                If Not My.Computer.FileSystem.DirectoryExists("C:\TEMP") Then My.Computer.FileSystem.CreateDirectory("C:\TEMP")
+                If Not My.Computer.FileSystem.DirectoryExists(My.Computer.FileSystem.SpecialDirectories.Temp) Then My.Computer.FileSystem.CreateDirectory(My.Computer.FileSystem.SpecialDirectories.Temp)
 
-                FolderOK = My.Computer.FileSystem.DirectoryExists("C:\TEMP")  ' without the temp folder no PDF plot is possible
+                FolderOK = My.Computer.FileSystem.DirectoryExists(My.Computer.FileSystem.SpecialDirectories.Temp)  ' without the temp folder no PDF plot is possible
             End If
 
             If FolderOK Then
@@ -825,9 +824,9 @@ Public Class SymbolicaPlot
 
                         Else
 
-                            Dim sourcefolder As String = "C:\TEMP\"
+                            Dim sourcefolder As String = My.Computer.FileSystem.SpecialDirectories.Temp
 
-                            ' Snapshot of the PDFs in C:\TEMP before plotting, keyed by
+                            ' Snapshot of the PDFs in the temp folder before plotting, keyed by
                             ' upper-case file name. The device writes its file there, and the
                             ' snapshot is how that file is told apart from older ones.
                             Dim VorherFileList As Collection = myFileInfo.getFileList(sourcefolder, "*.pdf")
@@ -847,7 +846,7 @@ Public Class SymbolicaPlot
                             ' constant also changes this timeout.
                             For i As Integer = 0 To ELVONIA_PlotDPI
 
-                                sourcefolder = "C:\TEMP\"
+                                sourcefolder = My.Computer.FileSystem.SpecialDirectories.Temp
                                 SourceFileList = myFileInfo.getFileList(sourcefolder, "*.pdf")
 
                                 ' If the folder held no PDFs before plotting and now holds
@@ -862,7 +861,7 @@ Public Class SymbolicaPlot
 
                                         ' Otherwise the first file counts that is either new
                                         ' or has a later write time than in the snapshot.
-                                        ' Files changed by other programs in C:\TEMP during
+                                        ' Files changed by other programs in the temp folder during
                                         ' the wait can therefore be picked up.
                                         If VorherFileList.Contains(TmpFileInfo.pKey) Then
                                             Dim VorherFileInfo As myFileInfo = CType(VorherFileList(TmpFileInfo.pKey), myFileInfo)
@@ -931,7 +930,7 @@ Public Class SymbolicaPlot
                                 End If
 
                                 Try
-                                    ' The picked-up file is removed so it is not in C:\TEMP
+                                    ' The picked-up file is removed so it is not in the temp folder
                                     ' the next time the folder is listed.
                                     My.Computer.FileSystem.DeleteFile(sourcefilename)
                                 Catch ex As System.Exception

@@ -322,9 +322,8 @@ Partial Public Class UC_SymbolicaMainUI
       Dim layout As BricscadDb.AcadLayout = msLayout.Layout
 
       If Not layout Is Nothing Then
-        ' Plotter einstellen; the drawing's own plotter and media are set back below
+        ' Plotter einstellen; the drawing's own plotter is set back below
         Dim OrgConfigName As String = layout.ConfigName
-        Dim OrgMediaName As String = layout.CanonicalMediaName
         layout.RefreshPlotDeviceInfo()
         layout.ConfigName = PlotterName   ' Plotter einstellen
         layout.RefreshPlotDeviceInfo()
@@ -354,7 +353,6 @@ Partial Public Class UC_SymbolicaMainUI
           End If
         End If
         layout.ConfigName = OrgConfigName
-        layout.CanonicalMediaName = OrgMediaName
       Else
         If sendErrMsg Then
           MessageAdd(getResStr("Error getting papersize-list for plotter: '" & PlotterName & "'"), "TORTERIO.Symbolica.UC_SymbolicaMainUI.fillPageSizes", Nothing, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
