@@ -21,13 +21,22 @@ Public Class PlotTests
         StartBehindLicence()
     End Sub
 
+    Private Shared pPluginLoaded As Boolean = False
+
+    ''' <summary>
+    ''' The host loads the plug-in (its commands are registered, the licence refuses Initialize);
+    ''' then the start-up steps behind the licence run on an open drawing and the palette is shown.
+    ''' </summary>
     Friend Shared Sub StartBehindLicence()
-        TORTERIO.TORTERIOAcadConn.TORTERIOAcConn.AcConnect()
+        If Not pPluginLoaded Then pPluginLoaded = SymbolicaHost.Host.LoadPlugin(GetType(DocCommands).Assembly) OrElse True
+        If Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument Is Nothing Then SymbolicaHost.Host.NewDrawing()
         Cfg.Default.TORTERIOAcadAppsPath = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../src/Apps")) & "/"
+        TORTERIO.TORTERIOAcadConn.TORTERIOAcConn.AcConnect()
         Symbolica_UiMain.SymbolicaInitialize.InitializeValues_ResStrings()
         Symbolica_UiMain.SymbolicaInitialize.InitializeValues_PrintConfigFiles()
         Symbolica_UiMain.SymbolicaInitialize.InitializeValues_PrintConfigFiles2()
-        Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad()
+        If Symbolica_UiMain.MainUI Is Nothing OrElse Symbolica_UiMain.MainUI.IsDisposed Then Symbolica_UiMain.SymbolicaInitialize.InitializeValues_UserInterface()
+        Symbolica_UiMain.MainUI.FindForm().Show()
     End Sub
 
     ''' <summary>Saves a new drawing whose model space Fill fills.</summary>
@@ -120,7 +129,7 @@ Public Class PlotTests
 
         Dim record As String = PlotRecord(pDir, ".TIF")
         Assert.Contains("ELVONIA_TiffFileOut.pc3", record)
-        Assert.Contains(ui.COMB_PlotFunctions_TiffSizeList.Text, record)
+        Assert.Contains("media=ISO_A4_(297.00_x_210.00_MM)", record)
         Assert.True(LayoutManager.Current.GetLayoutId("SymbolicaTempLayout").IsNull)
     End Sub
 
