@@ -14,7 +14,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
     ''' several matches, or an exception, log an error and return Nothing, so callers must check for
     ''' Nothing.
     ''' </summary>
-    Private Function getTitleBlockRef(ByRef AcadDoc As Bricscad.ApplicationServices.Document,
+    Friend Shared Function getTitleBlockRef(ByRef AcadDoc As Bricscad.ApplicationServices.Document,
                                       ByRef TrAct As Teigha.DatabaseServices.Transaction) As Teigha.DatabaseServices.BlockReference
 
         Dim ret As Teigha.DatabaseServices.BlockReference = Nothing
