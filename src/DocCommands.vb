@@ -143,8 +143,8 @@ Public Class DocCommands
                 End If
             End If
 
-            'Disable Dialog (Perform Command)
-            Symbolica_UiMain.MainUI.Enabled = False
+            'Disable Dialog (Perform Command); CommandAfterEnd enables it again only when the command runs
+            If Res = True Then Symbolica_UiMain.MainUI.Enabled = False
 
             'Fokus setzen
             Call AcSetFocus()
@@ -382,8 +382,8 @@ Public Class DocCommands
                                             ' 5 away, reference 10 away, factor 2 gives 0.5 * 2 =
                                             ' 1, so the attribute stays 10 away.
                                             tmpDist = getTextPositionPoint(AttDef).DistanceTo(Point3d.Origin) / tmpDist
-                                            'Scale Attributeposition based on given scale/original scale
-                                            AttRef.TransformBy(Matrix3d.Scaling(tmpDist * Symbolica_UiMain.MainUI.RescaleAttributes_ScaleFactor, BREF.Position))
+                                            'Scale Attributeposition based on given scale/original scale (one at the insertion point stays there)
+                                            If Not Double.IsInfinity(tmpDist) AndAlso Not Double.IsNaN(tmpDist) Then AttRef.TransformBy(Matrix3d.Scaling(tmpDist * Symbolica_UiMain.MainUI.RescaleAttributes_ScaleFactor, BREF.Position))
                                         End If
                                         'Attribut-Height
                                         If AttRef.Height <> AttDef.Height * Symbolica_UiMain.MainUI.RescaleAttributes_ScaleFactor Then
