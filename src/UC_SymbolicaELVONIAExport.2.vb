@@ -12,6 +12,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
     ''' <summary>Export von PDF/A und CSV von diesem Drawing.
     ''' </summary>
     Public Function ExportDms(ByVal CSVOnly As Boolean) As Boolean
+        ensureConfigVersions()
 
         ' This id is passed to both exportMessages calls at the end as the point from which
         ' messages are exported.
@@ -76,6 +77,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
     ''' 2) für jeden Dwg wird eine Layout mit passendem FormatNamen erstellt
     ''' </remarks>
     Public Function ExportDmsBRICS(ByVal DwgNames As List(Of String)) As Boolean
+        ensureConfigVersions()
 
         ' Messages after this id go to the two logs written at the end.
         Dim lastID As Long = TORTERIOTools.TORTERIOMessaging.MessagesLastID(TORTERIOTools.TORTERIOMessaging.MsgTypes.All)
@@ -114,7 +116,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
 
                 Dim AcadDoc_Current As Bricscad.ApplicationServices.Document = TORTERIOAcConn.AcadDocument_Current
 
-                Dim DefaultTemplateFn As String = My.Computer.FileSystem.CombinePath(My.Application.Info.DirectoryPath, "..\..\Symbols\ELVONIA\TITLE_and_BORDERS\DefaultTemplateMM.dwg")
+                Dim DefaultTemplateFn As String = My.Computer.FileSystem.CombinePath(My.Settings.TORTERIOAcadAppsPath, "Symbols\ELVONIA\TITLE_and_BORDERS\DefaultTemplateMM.dwg")
                 Dim activeDB As Teigha.DatabaseServices.Database
 
                 ' With the template, a new document made from it receives the layouts.
@@ -468,7 +470,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
 
         Dim layoutId As Teigha.DatabaseServices.ObjectId = Teigha.DatabaseServices.ObjectId.Null
 
-        Dim DefaultTemplateFn As String = My.Computer.FileSystem.CombinePath(My.Application.Info.DirectoryPath, "..\..\Symbols\ELVONIA\TITLE_and_BORDERS\DMS_LayoutTemplatesE.dwg")
+        Dim DefaultTemplateFn As String = My.Computer.FileSystem.CombinePath(My.Settings.TORTERIOAcadAppsPath, "Symbols\ELVONIA\TITLE_and_BORDERS\DMS_LayoutTemplatesE.dwg")
         ' FormatName "3" selects template layout "A3q". A missing layout makes GetAt throw,
         ' which is logged and leaves layoutId Null.
         Dim FormatLayTempName As String = "A" & FormatName & "q"
