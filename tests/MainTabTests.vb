@@ -187,6 +187,23 @@ Public Class MainTabTests
     End Sub
 #End Region
 
+#Region "The relay"
+    <Fact>
+    Public Sub SymbolicaCommandTypedAlone_RunsTheLastButtonsCommandOrNothing()
+        Dim doc = Start()
+        GetType(DocCommands).GetField("pLastCommand", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, "")
+
+        ' Before any button: nothing runs, and the tab stays usable.
+        SymbolicaHost.Host.RunCommand("SymbolicaCommand")
+        Assert.True(UI.Enabled)
+
+        Click(UI.CMD_ElvoniaInternal_delEmptyText)
+        Draw(doc, Text(0, 0, " "))
+        Assert.Contains("1 " & Symbolica_UiMain.getResStr("Objects erased"), SymbolicaHost.Host.RunCommand("symbolicacommand"))
+        Assert.Empty(All(Of DBText)(doc))
+    End Sub
+#End Region
+
 #Region "Job 1: single characters to a text line"
     <Fact>
     Public Sub SingleCharToTextLine_JoinsTheCharactersWithinToleranceInXOrder()
