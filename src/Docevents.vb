@@ -290,7 +290,8 @@ Partial Public Class DocEvents
                             getStringsUnderlaying(pAcadDoc, pAppendedObjs)
                             TORTERIOBlockCalcAtt.updateDBObjColl(pAcadDoc, pAppendedObjs, True)
 
-                            If My.Settings.AcEvent_GripAfterAppend Then
+                            ' The properties tab's switch for gripping after an insert.
+                            If My.Settings.Symbolica_GripGeomAfterInsert Then
                                 setObjsUnderlayingGripped(pAcadDoc, pAppendedObjs)
                             End If
                         End If
@@ -369,14 +370,26 @@ Partial Public Class DocEvents
     Shared psetObjsUnderlayingGripped_EventHandler_IsSet As Boolean = False
 
     ''' <summary>
-    ''' Adds the ids to the objects to grip and attaches the one-shot quiescent-state handler
-    ''' once; the handler sets them as the implied selection.
+    ''' Adds the entities lying within the extents of each block reference (the geometry the
+    ''' symbol was set over) to the objects to grip and attaches the one-shot quiescent-state
+    ''' handler once; the handler sets them as the implied selection.
     ''' </summary>
     Private Shared Sub setObjsUnderlayingGripped(Doc As Bricscad.ApplicationServices.Document, ObjIds As ObjectIdCollection)
         Dim Ids As New List(Of ObjectId)(pObjsToGrip)
-        For Each Id As ObjectId In ObjIds
-            If Not Ids.Contains(Id) Then Ids.Add(Id)
-        Next
+        Using Tr As Transaction = Doc.TransactionManager.StartTransaction
+            For Each BlId As ObjectId In ObjIds
+                Dim BlRef As Entity = TORTERIOAcadConn.TORTERIOAcTools.getEntityByObjectID(Tr, BlId, OpenMode.ForRead)
+                Dim BlMin, BlMax, EntMin, EntMax As Point3d
+                If BlRef IsNot Nothing AndAlso TORTERIOAcadConn.TORTERIOAcTools.getObjectExtents(BlRef, BlMin, BlMax) Then
+                    For Each Id As ObjectId In CType(Tr.GetObject(BlRef.OwnerId, OpenMode.ForRead), BlockTableRecord)
+                        If Not ObjIds.Contains(Id) AndAlso Not Ids.Contains(Id) AndAlso
+                           TORTERIOAcadConn.TORTERIOAcTools.getObjectExtents(TORTERIOAcadConn.TORTERIOAcTools.getEntityByObjectID(Tr, Id, OpenMode.ForRead), EntMin, EntMax) AndAlso
+                           EntMin.X >= BlMin.X AndAlso EntMin.Y >= BlMin.Y AndAlso EntMax.X <= BlMax.X AndAlso EntMax.Y <= BlMax.Y Then Ids.Add(Id)
+                    Next
+                End If
+            Next
+            Tr.Commit()
+        End Using
         pObjsToGrip = Ids.ToArray
         If Not psetObjsUnderlayingGripped_EventHandler_IsSet Then
             AddHandler Doc.Editor.EnteringQuiescentState, AddressOf setObjsUnderlayingGripped_EventHandler
