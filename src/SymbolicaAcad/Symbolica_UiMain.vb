@@ -700,6 +700,8 @@ Public Class Symbolica_UiMain
                     If bRet AndAlso (pSymbolicaPalette Is Nothing) Then bRet = SymbolicaInitialize.InitializeValues_UserInterface()
 
                     If bRet AndAlso Not (pSymbolicaPalette Is Nothing) Then
+                        ' Events detached by SymbolicaUnLoad are attached again.
+                        If DocEvents.AcadDocColl Is Nothing Then SymbolicaInitialize.InitializeValues_AcadEvents()
                         ' Selects the first tab, the main menu.
                         pSymbolicaPalette.Activate(0)
                         pSymbolicaPalette.Visible = True
@@ -778,18 +780,22 @@ Public Class Symbolica_UiMain
         <CommandMethod("ExportDms", CommandFlags.Session)>
         Public Shared Sub ExportDms()
             ' Messages are cleared first, so only this export's messages remain. Document event
-            ' handling is switched off and is not switched back on here.
+            ' handling is switched off during the export and restored afterwards.
             TORTERIOMessaging.clearMessages()
+            Dim EventsActiveBefore As Boolean = DocEvents.EventsActive
             DocEvents.EventsActive = False
             ' ExportUI is Nothing until the UI has been built by startup or SymbolicaLoad.
             ExportUI.ExportDms(False)
+            DocEvents.EventsActive = EventsActiveBefore
         End Sub
 
         <CommandMethod("ExportDmsCSVOnly")>
         Public Shared Sub ExportDms_CSVOnly()
             TORTERIOMessaging.clearMessages()
+            Dim EventsActiveBefore As Boolean = DocEvents.EventsActive
             DocEvents.EventsActive = False
             ExportUI.ExportDms(True)
+            DocEvents.EventsActive = EventsActiveBefore
         End Sub
 
         ''' <summary>
@@ -799,6 +805,7 @@ Public Class Symbolica_UiMain
         <CommandMethod("ExportDmsBRICS", CommandFlags.Session)>
         Public Shared Sub ExportDmsBRICS()
             TORTERIOMessaging.clearMessages()
+            Dim EventsActiveBefore As Boolean = DocEvents.EventsActive
             DocEvents.EventsActive = False
             Dim acadEdit As Bricscad.EditorInput.Editor = TORTERIOAcConn.AcadDocEditor_Current
             Dim pstropts As New PromptStringOptions("File to load as XRef: ") With {.AllowSpaces = True}
@@ -838,6 +845,7 @@ Public Class Symbolica_UiMain
                                          Nothing,
                                          MsgTypes.mfilter_Files, False, Nothing)
             End If
+            DocEvents.EventsActive = EventsActiveBefore
         End Sub
 
         ''' <summary>
