@@ -190,10 +190,14 @@ Namespace Global.Bricscad.ApplicationServices
             End Get
         End Property
 
-        Public ReadOnly Property MdiActiveDocument As Document
+        ''' <summary>Setting it switches to that open drawing, as clicking its tab does.</summary>
+        Public Property MdiActiveDocument As Document
             Get
                 Return pActive
             End Get
+            Set(value As Document)
+                Activate(value)
+            End Set
         End Property
 
         Public Function Open(fileName As String, forReadOnly As Boolean) As Document
