@@ -392,7 +392,7 @@ Namespace Global.TORTERIO.TORTERIOAcadConn
                             Dim btr As BlockTableRecord = tr.GetObject(id, OpenMode.ForRead)
                             If Not btr.IsFromExternalReference Then Continue For
                             Dim path As String = btr.PathName
-                            If Not IO.Path.IsPathRooted(path) AndAlso Not path Like "?:*" Then path = getDirName(FullFileName) & "\" & path
+                            If Not IO.Path.IsPathRooted(path) AndAlso Not path Like "?:*" Then path = IO.Path.Combine(getDirName(FullFileName), path)
                             XRefColl.Add(path)
                         Next
                     End Using
