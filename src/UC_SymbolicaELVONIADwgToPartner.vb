@@ -147,10 +147,9 @@ Public Class UC_SymbolicaELVONIADwgToPartner
                             With CHKLstBox_DwgsToPrepare
                                 .SuspendLayout()
                                 For Each File As String In DirList
-                                    ' Mid is 1-based, so LastIndexOf + 2 starts just after the
-                                    ' last backslash, e.g. "C:\a\b.dwg" gives "b.dwg". All entries
-                                    ' start checked.
-                                    .Items.Add(Mid(File, File.LastIndexOf("\") + 2), True)
+                                    ' Only the file name is listed, e.g. "C:\a\b.dwg" gives "b.dwg".
+                                    ' All entries start checked.
+                                    .Items.Add(IO.Path.GetFileName(File), True)
                                 Next
                             End With
                         Catch ex As Exception
@@ -625,9 +624,11 @@ Public Class UC_SymbolicaELVONIADwgToPartner
         ''' <remarks></remarks>
         Public ReadOnly Property DwgFileNameNew_wExt As String
             Get
+                ' Named as DwgItem writes the copy: with the drawing's own description part.
                 Dim ReturnValue As String = pNewProjNr & "_" & getELVONIADwgNr_fromFileName(pDwgFullFileName) & "_00"
-                If pELVONIAFileNameDescriptionPart.Length > 0 Then
-                    ReturnValue = ReturnValue & "_" & pELVONIAFileNameDescriptionPart
+                Dim Description As String = getELVONIADescriptionPart(pDwgFullFileName)
+                If Description.Length > 0 Then
+                    ReturnValue = ReturnValue & "_" & Description
                 End If
                 ReturnValue = ReturnValue & ".dwg"
                 Return ReturnValue
