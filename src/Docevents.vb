@@ -103,11 +103,12 @@ Partial Public Class DocEvents
     End Sub
 
     ''' <summary>
-    ''' Only drops the references and stops the handlers. The queues stay until DocChanged or
-    ''' myFinalize disposes them.
+    ''' Only drops the references and stops the handlers when the drawing they are bound to closes;
+    ''' another drawing closing leaves them. The queues stay until DocChanged or myFinalize disposes
+    ''' them.
     ''' </summary>
     Private Shared Sub pAcadDocColl_DocumentToBeDestroyed(ByVal sender As Object, ByVal e As Bricscad.ApplicationServices.DocumentCollectionEventArgs) Handles pAcadDocColl.DocumentToBeDestroyed
-        Dim bla As Boolean = False
+        If e.Document IsNot pAcadDoc Then Exit Sub
         pAcadDocDB = Nothing
         pAcadDocED = Nothing
         pAcadDoc = Nothing
