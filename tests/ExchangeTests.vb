@@ -1,3 +1,4 @@
+Imports System.Drawing
 Imports System.Windows.Forms
 Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
@@ -23,6 +24,7 @@ Public Class ExchangeTests
 
     ''' <summary>Until the shared TestEnv lands: the apps folder and the start-up steps behind the licence.</summary>
     Friend Shared Sub StartBehindLicence()
+        TORTERIO.Symbolica.My.Settings.Reset()
         TORTERIO.Symbolica.My.Settings.TORTERIOAcadAppsPath = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../src/Apps")) & "/"
         TORTERIO.Symbolica.My.Settings.SymbolicaLanguageCode = "en-US"
         If Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument Is Nothing Then SymbolicaHost.Host.NewDrawing()
@@ -211,6 +213,63 @@ Public Class ExchangeTests
         Assert.Equal("300", ReadDrawing(nested)(TitleBlock & ".ZNR"))
         ' The sources stay as they were.
         Assert.Equal("xref\P1_200_01_Base.dwg", ReadDrawing(IO.Path.Combine(Src, "P1_100_01_Plan.dwg"))("XREF:P1_200_01_Base"))
+    End Sub
+
+    Private Function MessagesSince(id As Long) As String
+        Dim file = IO.Path.Combine(Root, "messages.txt")
+        TORTERIO.TORTERIOTools.TORTERIOMessaging.exportMessages(file, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, False, False, id)
+        Return IO.File.ReadAllText(file)
+    End Function
+
+    <Fact>
+    Public Sub PrepareStopsOnMissingInputsAndLeavesTheDestinationUnlessTheUserAgrees()
+        WriteProject()
+        IO.Directory.CreateDirectory(Dest)
+        IO.File.WriteAllText(IO.Path.Combine(Dest, "old.dwg"), "left from an earlier run")
+        Dim tab = ShowExchangeTab()
+        tab.TXT_Prepare_Directory.Text = Src
+        tab.TXT_Prepare_DestDir.Text = Dest
+        tab.TXT_PrepareProjNr.Text = ""
+        Dim since = TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID()
+        Dim start As Action = Sub() tab.CMD_PrepareStart.PerformClick()
+
+        Assert.Empty(Answering(DialogResult.No, Nothing, start))
+        Assert.Contains("no projectnumber defined", MessagesSince(since))
+
+        tab.TXT_PrepareProjNr.Text = "Q9"
+        Assert.Equal({"Destination-directory contains DWG-files, delete?"}, Answering(DialogResult.No, Nothing, start))
+        Assert.Equal({IO.Path.Combine(Dest, "old.dwg")}, IO.Directory.GetFiles(Dest, "*", IO.SearchOption.AllDirectories))
+
+        tab.TXT_Prepare_DestDir.Text = IO.Path.Combine(Root, "missing")
+        Assert.Equal({"Destination-directory does not exist, create it?"}, Answering(DialogResult.No, Nothing, start))
+        Assert.False(IO.Directory.Exists(IO.Path.Combine(Root, "missing")))
+    End Sub
+
+    <Fact>
+    Public Sub XrefsRenamedToOneNameFromDifferentFoldersAreFlaggedAndCancelThePreparation()
+        IO.Directory.CreateDirectory(IO.Path.Combine(Src, "other"))
+        WriteDrawing(IO.Path.Combine(Src, "xref", "P1_200_01.dwg"), {TitleBlock & "|ZNR=200"})
+        WriteDrawing(IO.Path.Combine(Src, "other", "P1_201_01.dwg"), {TitleBlock & "|ZNR=201"})
+        WriteDrawing(IO.Path.Combine(Src, "P1_100_01.dwg"), {TitleBlock & "|MRP-NR=P1;AE=01"}, "xref\P1_200_01.dwg", "other\P1_201_01.dwg")
+        TORTERIO.Symbolica.My.Settings.Symbolica_DwgPrepare_ContinueOnXRefError = False
+        Dim tab = ShowExchangeTab()
+        tab.TXT_Prepare_Directory.Text = Src
+        tab.TXT_Prepare_DestDir.Text = Dest
+        tab.TXT_PrepareProjNr.Text = "Q9"
+        Dim since = TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID()
+        Dim rowColors As New List(Of Color)
+        Answering(DialogResult.Yes,
+                  Sub(dialog)
+                      Dim grid = CType(dialog, F_ELVONIAXrefOverview).DGV_XRefs
+                      grid.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells(4).Value) = "201").Cells(4).Value = "200"
+                      rowColors.AddRange(grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(0).Style.BackColor))
+                      CType(dialog, F_ELVONIAXrefOverview).CMD_OK.PerformClick()
+                  End Sub,
+                  Sub() tab.CMD_PrepareStart.PerformClick())
+
+        Assert.Equal({Color.Red, Color.Red}, rowColors)
+        Assert.Contains("Dataprepare cancelled due to incorrect filenames/numbers", MessagesSince(since))
+        Assert.Empty(IO.Directory.GetFiles(Dest, "*", IO.SearchOption.AllDirectories))
     End Sub
 
     <Fact>
