@@ -76,7 +76,7 @@ Public Class Symbolica_UiMain
         ' The tooltip arrays are passed along so tooltip texts are translated as well as the
         ' control captions.
         pResStrings.translateControls(pSymbolicaMainUI, {pSymbolicaMainUI.ToolTipMain, pSymbolicaMainUI.ToolTipSubInfo})
-        pResStrings.translateControls(pSymbolicaELVONIAExport, {pSymbolicaELVONIAExport.ToolTipMain, pSymbolicaMainUI.ToolTipSubInfo})
+        pResStrings.translateControls(pSymbolicaELVONIAExport, {pSymbolicaELVONIAExport.ToolTipMain, pSymbolicaELVONIAExport.ToolTipSubInfo})
         pResStrings.translateControls(pSymbolicaProperties)
         pResStrings.translateControls(pSymbolicaDevEnv)
         If isRegisteredOMVinternalTools Then
@@ -659,6 +659,10 @@ Public Class Symbolica_UiMain
                 pSymbolicaPalette.Dispose()
                 pSymbolicaPalette = Nothing
             End If
+            If Not pSymbolicaELVONIADwgToPartner Is Nothing Then
+                pSymbolicaELVONIADwgToPartner.myFinalize()
+                pSymbolicaELVONIADwgToPartner = Nothing
+            End If
             If Not pSymbolicaDevEnv Is Nothing Then
                 pSymbolicaDevEnv.myFinalize()
                 pSymbolicaDevEnv = Nothing
@@ -700,6 +704,8 @@ Public Class Symbolica_UiMain
                     If bRet AndAlso (pSymbolicaPalette Is Nothing) Then bRet = SymbolicaInitialize.InitializeValues_UserInterface()
 
                     If bRet AndAlso Not (pSymbolicaPalette Is Nothing) Then
+                        ' Events detached by SymbolicaUnLoad are attached again.
+                        If DocEvents.AcadDocColl Is Nothing Then SymbolicaInitialize.InitializeValues_AcadEvents()
                         ' Selects the first tab, the main menu.
                         pSymbolicaPalette.Activate(0)
                         pSymbolicaPalette.Visible = True
@@ -778,18 +784,22 @@ Public Class Symbolica_UiMain
         <CommandMethod("ExportDms", CommandFlags.Session)>
         Public Shared Sub ExportDms()
             ' Messages are cleared first, so only this export's messages remain. Document event
-            ' handling is switched off and is not switched back on here.
+            ' handling is switched off during the export and restored afterwards.
             TORTERIOMessaging.clearMessages()
+            Dim EventsActiveBefore As Boolean = DocEvents.EventsActive
             DocEvents.EventsActive = False
             ' ExportUI is Nothing until the UI has been built by startup or SymbolicaLoad.
             ExportUI.ExportDms(False)
+            DocEvents.EventsActive = EventsActiveBefore
         End Sub
 
         <CommandMethod("ExportDmsCSVOnly")>
         Public Shared Sub ExportDms_CSVOnly()
             TORTERIOMessaging.clearMessages()
+            Dim EventsActiveBefore As Boolean = DocEvents.EventsActive
             DocEvents.EventsActive = False
             ExportUI.ExportDms(True)
+            DocEvents.EventsActive = EventsActiveBefore
         End Sub
 
         ''' <summary>
@@ -799,6 +809,7 @@ Public Class Symbolica_UiMain
         <CommandMethod("ExportDmsBRICS", CommandFlags.Session)>
         Public Shared Sub ExportDmsBRICS()
             TORTERIOMessaging.clearMessages()
+            Dim EventsActiveBefore As Boolean = DocEvents.EventsActive
             DocEvents.EventsActive = False
             Dim acadEdit As Bricscad.EditorInput.Editor = TORTERIOAcConn.AcadDocEditor_Current
             Dim pstropts As New PromptStringOptions("File to load as XRef: ") With {.AllowSpaces = True}
@@ -838,6 +849,7 @@ Public Class Symbolica_UiMain
                                          Nothing,
                                          MsgTypes.mfilter_Files, False, Nothing)
             End If
+            DocEvents.EventsActive = EventsActiveBefore
         End Sub
 
         ''' <summary>
@@ -862,21 +874,17 @@ Public Class Symbolica_UiMain
                     My.Settings.OMVspec_TagDbConnectType = dlg.COMB_ConnectionType.Text
                     Select Case dlg.COMB_ConnectionType.Text
                         Case "R1_MDB"
-                            My.Settings.Symbolica_PdsImport_Type = "R1_MDB"
                             TORTERIOMessaging.MessageAdd("R1_MDB not supported currently",
                                                     "TORTERIO.Symbolica.SymbolicaAcad.Symbolica_UiMain.SymbolicaCommands.ExportDms_SetDbConnection",
                                                     Nothing, MsgTypes.mfilter_Files, False, Nothing)
                         Case "R1_SQLITE"
-                            My.Settings.Symbolica_PdsImport_Type = "R1_SQLITE"
                             TORTERIOMessaging.MessageAdd("R1_SQLITE not supported currently",
                                                     "TORTERIO.Symbolica.SymbolicaAcad.Symbolica_UiMain.SymbolicaCommands.ExportDms_SetDbConnection",
                                                     Nothing, MsgTypes.mfilter_Files, False, Nothing)
                         Case "R2_SQLITE"
-                            My.Settings.Symbolica_PdsImport_Type = "R2_SQLITE"
                             My.Settings.OMVspec_TagDbConnect_R2QueryStr_SQLite = dlg.TXT_QueryStr.Text
                             My.Settings.Save()
                         Case "R2_ORACLE"
-                            My.Settings.Symbolica_PdsImport_Type = "R2_ORACLE"
                             My.Settings.OMVspec_TagDbConnect_R2ConnStr_Oracle = dlg.TXT_ConnectionString.Text
                             My.Settings.OMVspec_TagDbConnect_R2QueryStr_Oracle = dlg.TXT_QueryStr.Text
                             My.Settings.Save()
