@@ -335,10 +335,6 @@ Namespace Global.TORTERIO.TORTERIOAcadConn
             Return If(TextObj.HorizontalMode = TextHorizontalMode.TextLeft AndAlso TextObj.VerticalMode = TextVerticalMode.TextBase, TextObj.Position, TextObj.AlignmentPoint)
         End Function
 
-        Public Shared Function getTiffCoords(Obj As DBObject, PlotOrigin As Point3d, PlotSizePixel As Double(), ScaleToPixel As Double) As Point3d
-            Throw New NotImplementedException()
-        End Function
-
         ''' <summary>The angle of P1 to P2 in radians, 0 to 2 pi.</summary>
         Public Shared Function getAngle(P1 As Point3d, P2 As Point3d) As Double
             Dim a As Double = Math.Atan2(P2.Y - P1.Y, P2.X - P1.X)
