@@ -143,8 +143,8 @@ Public Class DocCommands
                 End If
             End If
 
-            'Disable Dialog (Perform Command)
-            Symbolica_UiMain.MainUI.Enabled = False
+            'Disable Dialog (Perform Command); CommandAfterEnd enables it again only when the command runs
+            If Res = True Then Symbolica_UiMain.MainUI.Enabled = False
 
             'Fokus setzen
             Call AcSetFocus()
@@ -382,8 +382,8 @@ Public Class DocCommands
                                             ' 5 away, reference 10 away, factor 2 gives 0.5 * 2 =
                                             ' 1, so the attribute stays 10 away.
                                             tmpDist = getTextPositionPoint(AttDef).DistanceTo(Point3d.Origin) / tmpDist
-                                            'Scale Attributeposition based on given scale/original scale
-                                            AttRef.TransformBy(Matrix3d.Scaling(tmpDist * Symbolica_UiMain.MainUI.RescaleAttributes_ScaleFactor, BREF.Position))
+                                            'Scale Attributeposition based on given scale/original scale (one at the insertion point stays there)
+                                            If Not Double.IsInfinity(tmpDist) AndAlso Not Double.IsNaN(tmpDist) Then AttRef.TransformBy(Matrix3d.Scaling(tmpDist * Symbolica_UiMain.MainUI.RescaleAttributes_ScaleFactor, BREF.Position))
                                         End If
                                         'Attribut-Height
                                         If AttRef.Height <> AttDef.Height * Symbolica_UiMain.MainUI.RescaleAttributes_ScaleFactor Then
@@ -824,6 +824,7 @@ Public Class DocCommands
 
 #Region "PlotALL"
     Public Shared Sub SymbolicaPlot()
+        Dim tlastMsgID As Long = MessagesLastID(MsgTypes.All)
         Dim lActive As Boolean = True
         Dim lBackGroundPlot As Integer = 0
 
@@ -872,6 +873,7 @@ Public Class DocCommands
             End Try
         End If
 
+        If MessagesErrOccured(tlastMsgID) Then Call MessagesShow(tlastMsgID, MsgTypes.All, Nothing, False, False)
     End Sub
 
     ''' <summary>
@@ -2135,7 +2137,7 @@ Public Class DocCommands
                 tmpColl = tmpColl & "RasterResolution=300" & vbCrLf
 
                 'Provide a temp filename to hold script file.
-                Dim sTempFileName As String = "C:\TEMP\PdfExport.DSD"
+                Dim sTempFileName As String = My.Computer.FileSystem.CombinePath(My.Computer.FileSystem.SpecialDirectories.Temp, "PdfExport.DSD")
                 ' Write script to a text file.
                 My.Computer.FileSystem.WriteAllText(sTempFileName, tmpColl, False)
 
