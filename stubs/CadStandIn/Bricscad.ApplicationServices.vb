@@ -354,6 +354,21 @@ Namespace Global.CadStandIn
 
         ''' <summary>Registers the assembly's CommandMethods and calls its IExtensionApplication.Initialize; a failed Initialize is written out and gives False.</summary>
         Public Shared Function Load(asm As Reflection.Assembly) As Boolean
+            Dim types As Type() = Register(asm)
+            For Each t In types.Where(Function(x) GetType(IExtensionApplication).IsAssignableFrom(x) AndAlso x.IsClass AndAlso Not x.IsAbstract)
+                Try
+                    CType(Activator.CreateInstance(t), IExtensionApplication).Initialize()
+                Catch ex As System.Exception
+                    Dim inner = If(TypeOf ex Is Reflection.TargetInvocationException, ex.InnerException, ex)
+                    Write(vbLf & "Failed to load " & asm.GetName.Name & ": " & t.FullName & ".Initialize: " & inner.Message & vbLf)
+                    Return False
+                End Try
+            Next
+            Return True
+        End Function
+
+        ''' <summary>Registers the assembly's CommandMethods only (tests behind the licence: Initialize's refusal would stay for the process); gives its types.</summary>
+        Public Shared Function Register(asm As Reflection.Assembly) As Type()
             Dim types As Type()
             Try
                 types = asm.GetTypes
@@ -367,16 +382,7 @@ Namespace Global.CadStandIn
                     Next
                 Next
             Next
-            For Each t In types.Where(Function(x) GetType(IExtensionApplication).IsAssignableFrom(x) AndAlso x.IsClass AndAlso Not x.IsAbstract)
-                Try
-                    CType(Activator.CreateInstance(t), IExtensionApplication).Initialize()
-                Catch ex As System.Exception
-                    Dim inner = If(TypeOf ex Is Reflection.TargetInvocationException, ex.InnerException, ex)
-                    Write(vbLf & "Failed to load " & asm.GetName.Name & ": " & t.FullName & ".Initialize: " & inner.Message & vbLf)
-                    Return False
-                End Try
-            Next
-            Return True
+            Return types
         End Function
 
         ''' <summary>Queues text as typed input ("\r" or "\n" separate the lines), run after the current command.</summary>
