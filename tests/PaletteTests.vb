@@ -24,7 +24,7 @@ Public Class PaletteTests
     <Fact>
     Public Sub LoadShowsFiveTabsTranslated()
         Start("de-DE")
-        Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad()
+        SymbolicaHost.Host.RunCommand("SymbolicaLoad")
 
         Assert.True(PaletteTabs().FindForm.Visible)
         Assert.Equal({"Hauptmenü", "ELVONIA-Export", "Einstellungen", "Entwicklungsumgebung", "DWG-Austausch"}, TabTitles())
@@ -37,12 +37,12 @@ Public Class PaletteTests
     <Fact>
     Public Sub UnLoadThenLoadBringsThePaletteBackWhole()
         Start()
-        Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad()
+        SymbolicaHost.Host.RunCommand("SymbolicaLoad")
         Dim exchange = Symbolica_UiMain.ExchangeUI
 
-        Symbolica_UiMain.SymbolicaCommands.SymbolicaUnLoad()
+        SymbolicaHost.Host.RunCommand("SymbolicaUnLoad")
         Assert.True(exchange.IsDisposed)
-        Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad()
+        SymbolicaHost.Host.RunCommand("SymbolicaLoad")
 
         Assert.Equal(5, TabTitles().Length)
         Assert.False(Symbolica_UiMain.ExchangeUI.IsDisposed)
@@ -53,7 +53,7 @@ Public Class PaletteTests
     <Fact>
     Public Sub LanguageChangeOnThePropertiesTabRetranslatesAllTabs()
         Start()
-        Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad()
+        SymbolicaHost.Host.RunCommand("SymbolicaLoad")
         Assert.Equal("Main menu", TabTitles()(0))
 
         SetGridValue("SymbolicaLanguageCode", "German/Deutsch")
@@ -67,7 +67,7 @@ Public Class PaletteTests
     <Fact>
     Public Sub PropertiesTabRefusesAMissingSymbolFolderAndKeepsValuesOverARestart()
         Start()
-        Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad()
+        SymbolicaHost.Host.RunCommand("SymbolicaLoad")
         Dim folder = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "SymbolicaSymbols")).FullName
 
         Dim shown = ClosingDialogs(Sub() SetGridValue("SymbolBaseDirectory", folder & "/missing"))
@@ -75,7 +75,7 @@ Public Class PaletteTests
         Assert.Equal("<TORTERIOAcadAppsPath>\Symbols\ELVONIA", Settings.Symbolica_SymbolBaseDirectory)
 
         SetGridValue("SymbolBaseDirectory", folder)
-        Symbolica_UiMain.SymbolicaCommands.SymbolicaUnLoad()
+        SymbolicaHost.Host.RunCommand("SymbolicaUnLoad")
         Settings.Reload()
 
         Assert.Equal(folder, Settings.Symbolica_SymbolBaseDirectory)
@@ -89,7 +89,7 @@ Public Class PaletteTests
         Settings.OMVspec_HeatingBlockLanguage = "EN"
         Settings.AppForm_RAD_PlotFunctions_PlotCurrentDwg = False
         Settings.Symbolica_PlotFunctionsFolder = AppsPath
-        Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad()
+        SymbolicaHost.Host.RunCommand("SymbolicaLoad")
         Dim main = Symbolica_UiMain.MainUI
 
         Assert.Equal("EN", Settings.OMVspec_HeatingBlockLanguage)
@@ -106,19 +106,27 @@ Public Class PaletteTests
         If IO.File.Exists(file) Then IO.File.Delete(file)
         TORTERIOMessaging.MessageAdd("first message", "PaletteTests", Nothing, TORTERIOMessaging.MsgTypes.mfilter_Files)
 
-        Answering(AddressOf Symbolica_UiMain.SymbolicaCommands.SymbolicaShowMessages)
+        SymbolicaHost.Host.RunCommand("SymbolicaShowMessages")
         Assert.Contains(Application.OpenForms.Cast(Of Form), Function(f) f.Text = "Messages" AndAlso f.Controls(0).Text.Contains("first message"))
 
-        Answering(AddressOf Symbolica_UiMain.SymbolicaCommands.ExportMessagesCritical, "")
+        SymbolicaHost.Host.RunCommand("ExportMessagesCritical", "")
         Assert.False(IO.File.Exists(file))
         Assert.NotEqual(0L, TORTERIOMessaging.MessagesLastID())
 
-        Answering(AddressOf Symbolica_UiMain.SymbolicaCommands.ExportMessagesCritical, file)
+        SymbolicaHost.Host.RunCommand("ExportMessagesCritical", file)
         Assert.Contains("first message", IO.File.ReadAllText(file))
         Assert.Equal(0L, TORTERIOMessaging.MessagesLastID())
 
         TORTERIOMessaging.MessageAdd("second message", "PaletteTests")
-        Answering(AddressOf Symbolica_UiMain.SymbolicaCommands.ExportMessagesClear)
+        SymbolicaHost.Host.RunCommand("ExportMessagesClear")
         Assert.Equal(0L, TORTERIOMessaging.MessagesLastID())
+    End Sub
+
+    <Fact>
+    Public Sub HostProgramReportsTheRefusedLicenceAndSymbolicaLoadRefuses()
+        Dim output = RunHostProgram("SymbolicaLoad", "QUIT")
+
+        Assert.Contains("Initialize: Licensing Error", output)
+        Assert.DoesNotContain("SYMBOLICA-Main menu loaded", output)
     End Sub
 End Class

@@ -3,10 +3,11 @@ Imports TORTERIO.Symbolica.SymbolicaAcad
 Imports TORTERIO.TORTERIOAcadConn
 
 ''' <summary>
-''' Shared test setup. The licence stand-in always refuses, so tests start behind it: Start points
-''' the apps folder at the checkout's src/Apps and runs the start-up steps that Initialize would
-''' reach. Host.LoadPlugin runs Initialize, whose refusal makes SymbolicaLoad refuse for the rest of
-''' the process: run the host program in a process of its own for that (RunHostProgram).
+''' Shared test setup. The licence stand-in always refuses, so tests start behind it: Start registers
+''' the plug-in's commands with the host, points the apps folder at the checkout's src/Apps and runs
+''' the start-up steps that Initialize would reach. Host.LoadPlugin runs Initialize, whose refusal
+''' makes SymbolicaLoad refuse for the rest of the process: run the host program in a process of its
+''' own for that (RunHostProgram).
 ''' </summary>
 Public Module TestEnv
     Public ReadOnly Property Checkout As String = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../.."))
@@ -20,6 +21,7 @@ Public Module TestEnv
 
     ''' <summary>Unloads a palette left by an earlier test, resets the settings and runs the start-up steps with a drawing open.</summary>
     Public Sub Start(Optional languageCode As String = "en-US")
+        CadStandIn.CommandLine.Register(GetType(Symbolica_UiMain).Assembly)
         Symbolica_UiMain.SymbolicaCommands.SymbolicaUnLoad()
         For Each f In Application.OpenForms.Cast(Of Form).ToList
             f.Dispose()
@@ -64,16 +66,6 @@ Public Module TestEnv
         End Try
         Return texts
     End Function
-
-    ''' <summary>Runs a command's method with the answers as its prompt input (the commands are not registered: see above).</summary>
-    Public Sub Answering(command As Action, ParamArray answers() As String)
-        CadStandIn.CommandLine.AddInput(answers)
-        Try
-            command()
-        Finally
-            CadStandIn.CommandLine.ClearInput()
-        End Try
-    End Sub
 
     ''' <summary>Runs the host program (SymbolicaHost.exe beside the tests) with the lines as its standard input; returns what it wrote.</summary>
     Public Function RunHostProgram(ParamArray lines() As String) As String
