@@ -22,6 +22,23 @@ Public Class PaletteTests
     End Sub
 
     <Fact>
+    Public Sub StartUpStepsCopyPlotFilesAndFontsWithoutErrorAlsoOnALaterStart()
+        Dim files = TORTERIO.TORTERIOAcadConn.TORTERIOAcConn.AcadAppCOM.Preferences.Files
+        Dim font = IO.Path.Combine(files.SupportPath.Split(";"c).Single(Function(p) p.ToUpper.EndsWith("FONTS")), "ELVONIA.shx")
+        If IO.File.Exists(font) Then IO.File.Delete(font)
+
+        For Each run In {1, 2}
+            TORTERIOMessaging.clearMessages()
+            Start()
+            Assert.False(TORTERIOMessaging.MessagesErrOccured(0))
+        Next
+        Assert.True(IO.File.Exists(font))
+        Assert.True(IO.File.Exists(IO.Path.Combine(files.PrinterConfigPath, "ELVONIA_TiffFileOut.pc3")))
+        Assert.True(IO.File.Exists(IO.Path.Combine(files.PrinterConfigPath, "PMP", "ELVONIA_PdfFileOut_AdobePro9.pmp")))
+        Assert.True(IO.File.Exists(IO.Path.Combine(files.PrinterStyleSheetPath, "ELVONIA_BlackWhite.ctb")))
+    End Sub
+
+    <Fact>
     Public Sub LoadShowsFiveTabsTranslated()
         Start("de-DE")
         SymbolicaHost.Host.RunCommand("SymbolicaLoad")

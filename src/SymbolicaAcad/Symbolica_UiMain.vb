@@ -379,22 +379,24 @@ Public Class Symbolica_UiMain
                     '' get the supportfile-path
                     Dim acad As BricscadApp.AcadApplication = TORTERIOAcConn.AcadAppCOM
                     Dim sSuppPath As String = acad.Preferences.Files.SupportPath
-                    ' Upper-casing and replacing slashes lets the Contains and EndsWith tests
-                    ' below match regardless of case and separator. Entries ending in a backslash
+                    ' The Contains and EndsWith tests below read each entry upper-cased and with
+                    ' slashes replaced, so they match regardless of case and separator, while the
+                    ' fonts are copied into the entry as written. Entries ending in a backslash
                     ' do not match EndsWith.
-                    Dim sSuppPaths() As String = sSuppPath.ToUpper.Replace("/", "\").Split(CChar(";"))
+                    Dim sSuppPaths() As String = sSuppPath.Split(CChar(";"))
                     Dim sUserFontFolder As String = ""
                     Dim bCopied As Boolean = False
 
                     For Each sSuppFolder As String In sSuppPaths
+                        Dim sSuppFolderKey As String = sSuppFolder.ToUpper.Replace("/", "\")
                         ' Only the first support folder under \USERS\ that ends in \SUPPORT is
                         ' kept as the fallback.
-                        If String.IsNullOrWhiteSpace(sUserFontFolder) AndAlso sSuppFolder.Contains("\USERS\") AndAlso
-                           sSuppFolder.EndsWith("\SUPPORT") Then
+                        If String.IsNullOrWhiteSpace(sUserFontFolder) AndAlso sSuppFolderKey.Contains("\USERS\") AndAlso
+                           sSuppFolderKey.EndsWith("\SUPPORT") Then
                             sUserFontFolder = sSuppFolder
                         End If
 
-                        If sSuppFolder.EndsWith("\FONTS") Then
+                        If sSuppFolderKey.EndsWith("\FONTS") Then
                             For Each sFontFilePath As String In collFontFiles
                                 ' copyFile copies only a missing font and is True whenever the
                                 ' font is there afterwards, so fonts copied at an earlier start count.
