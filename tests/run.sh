@@ -4,4 +4,6 @@ set -euo pipefail
 cd "$(dirname "$0")/.."
 dotnet build tests/SymbolicaTests.vbproj -nologo -v q
 runner="$(dotnet nuget locals global-packages --list | sed 's/^global-packages: //')xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
-MONO_IOMAP=all xvfb-run -a mono "$runner" tests/bin/Debug/net48/SymbolicaTests.dll "$@"
+# A fresh home per run: saved settings (user.config) and the host's folders start clean.
+home="$(mktemp -d)"
+HOME="$home" XDG_DATA_HOME="$home/.local/share" MONO_IOMAP=all xvfb-run -a mono "$runner" tests/bin/Debug/net48/SymbolicaTests.dll "$@"
