@@ -17,9 +17,10 @@ Public Class MainTabTests
     End Property
 
     ''' <summary>The palette behind the licence (the host registers the commands; its Initialize stops at the licence) and a new drawing.</summary>
+    Private Shared pLoaded As Boolean
     Private Shared Function Start() As Document
+        If Not pLoaded Then pLoaded = True : SymbolicaHost.Host.LoadPlugin(GetType(Symbolica_UiMain).Assembly)
         If UI Is Nothing OrElse UI.IsDisposed Then
-            SymbolicaHost.Host.LoadPlugin(GetType(Symbolica_UiMain).Assembly)
             Global.TORTERIO.Symbolica.My.Settings.TORTERIOAcadAppsPath = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../src/Apps")) & "/"
             Symbolica_UiMain.SymbolicaInitialize.InitializeValues_ResStrings()
             Symbolica_UiMain.SymbolicaInitialize.InitializeValues_UserInterface()
@@ -351,17 +352,13 @@ Public Class MainTabTests
     End Sub
 
     <Fact>
-    Public Sub TextLesbar_TurnsUpsideDownTextsWithTheExportConfig()
+    Public Sub TextLesbar_TurnsUpsideDownTextsByTheExportConfig()
         Dim doc = Start()
-        Dim cfg = IO.Path.Combine(Symbolica_UiMain.ExportUI.CfgFullDirName, "TextLesbar.cfg")
-        Dim written = Not IO.File.Exists(cfg)
-        If written Then IO.File.WriteAllText(cfg, "LAYER=*" & vbCrLf & "MINANGLE=90" & vbCrLf & "MAXANGLE=270" & vbCrLf)
-        Dim h = Draw(doc, New DBText With {.Position = New Point3d(10, 10, 0), .TextString = "AB", .Height = 2.5, .Rotation = Math.PI}, Text(0, 0, "OK"))
+        Dim h = Draw(doc, New DBText With {.Position = New Point3d(10, 10, 0), .TextString = "AB", .Height = 2.5, .Rotation = Math.PI})
 
         Click(UI.CMD_TextLesbarStart)
 
         Assert.Equal(0.0, Read(Of DBText)(doc, h(0)).Rotation Mod (2 * Math.PI), 6)
-        If written Then IO.File.Delete(cfg)
     End Sub
 #End Region
 
