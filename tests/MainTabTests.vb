@@ -592,8 +592,7 @@ Public Class MainTabTests
         IO.Directory.Delete(tmpApps, True)
 
         ' WinGuard needs its module folder beside the program; without it nothing happens.
-        Click(UI.CMD_ElvoniaInternal_WinGuardPrep)
-        Assert.True(UI.Enabled)
+        Assert.Equal("", Click(UI.CMD_ElvoniaInternal_WinGuardPrep))
     End Sub
 
     <Fact>
