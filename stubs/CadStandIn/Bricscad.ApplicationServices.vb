@@ -198,10 +198,14 @@ Namespace Global.Bricscad.ApplicationServices
             End Get
         End Property
 
-        Public ReadOnly Property MdiActiveDocument As Document
+        ''' <summary>Setting it switches to that open drawing, as clicking its tab does.</summary>
+        Public Property MdiActiveDocument As Document
             Get
                 Return pActive
             End Get
+            Set(value As Document)
+                Activate(value)
+            End Set
         End Property
 
         Public Function Open(fileName As String, forReadOnly As Boolean) As Document
@@ -419,6 +423,8 @@ Namespace Global.CadStandIn
             Try
                 If key.ToUpper = "NETLOAD" Then
                     NetLoad()
+                ElseIf key.ToUpper = "PUBLISH" Then
+                    Publish()
                 ElseIf key.ToUpper = "REGEN" AndAlso doc IsNot Nothing Then
                     doc.Editor.Regen()
                 ElseIf pCommands.TryGetValue(key, method) Then
@@ -441,6 +447,15 @@ Namespace Global.CadStandIn
                 doc.OnCommandEnded(key.ToUpper)
                 If pRunning.Count = 0 Then doc.Editor.OnEnteringQuiescentState()
             End If
+        End Sub
+
+        ''' <summary>-PUBLISH: the sheets of the sheet list (DSD) named at the prompt go to its target file, on the host's PDF device.</summary>
+        Private Shared Sub Publish()
+            Dim path = ReadLine("Enter name of sheet list: ")
+            If String.IsNullOrWhiteSpace(path) Then Return
+            Dim dsd As New Bricscad.PlottingServices.DsdData
+            dsd.ReadDsd(path)
+            Bricscad.ApplicationServices.Application.Publisher.PublishExecute(dsd, New Bricscad.PlottingServices.PlotConfig("Print As PDF.pc3"))
         End Sub
 
         Private Shared Sub NetLoad()
