@@ -355,8 +355,15 @@ Public Class MainTabTests
     Public Sub TextLesbar_TurnsUpsideDownTextsByTheExportConfig()
         Dim doc = Start()
         Dim h = Draw(doc, New DBText With {.Position = New Point3d(10, 10, 0), .TextString = "AB", .Height = 2.5, .Rotation = Math.PI})
-
-        Click(UI.CMD_TextLesbarStart)
+        ' Written here while the export tab's config folder ships none.
+        Dim cfg = IO.Path.Combine(Symbolica_UiMain.ExportUI.CfgFullDirName, "TextLesbar.cfg")
+        Dim written = Not IO.File.Exists(cfg)
+        If written Then IO.File.WriteAllText(cfg, "LAYER=*" & vbCrLf & "MINANGLE=90" & vbCrLf & "MAXANGLE=270" & vbCrLf)
+        Try
+            Click(UI.CMD_TextLesbarStart)
+        Finally
+            If written Then IO.File.Delete(cfg)
+        End Try
 
         Assert.Equal(0.0, Read(Of DBText)(doc, h(0)).Rotation Mod (2 * Math.PI), 6)
     End Sub
