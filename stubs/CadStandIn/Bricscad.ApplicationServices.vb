@@ -423,6 +423,8 @@ Namespace Global.CadStandIn
                     Publish()
                 ElseIf key.ToUpper = "REGEN" AndAlso doc IsNot Nothing Then
                     doc.Editor.Regen()
+                ElseIf key.ToUpper = "UNDO" AndAlso doc IsNot Nothing Then
+                    Undo(doc)
                 ElseIf pCommands.TryGetValue(key, method) Then
                     Dim target As Object = Nothing
                     If Not method.IsStatic AndAlso Not pInstances.TryGetValue(method.DeclaringType, target) Then
@@ -443,6 +445,18 @@ Namespace Global.CadStandIn
                 doc.OnCommandEnded(key.ToUpper)
                 If pRunning.Count = 0 Then doc.Editor.OnEnteringQuiescentState()
             End If
+        End Sub
+
+        ''' <summary>UNDO: takes the number of steps; the drawing goes back to its last undo mark (StartUndoMark).</summary>
+        Private Shared Sub Undo(doc As Bricscad.ApplicationServices.Document)
+            ReadLine("Enter the number of operations to undo <1>: ")
+            Dim com = DirectCast(doc.AcadDocument, BricscadApp.AcadDocumentClass)
+            If com.UndoMark Is Nothing Then Return
+            Dim name = doc.Database.FileNameValue
+            Teigha.DatabaseServices.DwgFile.Read(doc.Database, com.UndoMark)
+            doc.Database.FileNameValue = name
+            IO.File.Delete(com.UndoMark)
+            com.UndoMark = Nothing
         End Sub
 
         ''' <summary>-PUBLISH: the sheets of the sheet list (DSD) named at the prompt go to its target file, on the host's PDF device.</summary>

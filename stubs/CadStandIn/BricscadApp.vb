@@ -179,7 +179,11 @@ Namespace Global.BricscadApp
         Public Sub SendCommand(command As String) Implements IAcadDocument.SendCommand
             Document.SendStringToExecute(command, True, False, True)
         End Sub
+        ''' <summary>The drawing as it was at StartUndoMark, in the stand-in's file form: the host's UNDO goes back to it.</summary>
+        Friend UndoMark As String
         Public Sub StartUndoMark() Implements IAcadDocument.StartUndoMark
+            UndoMark = System.IO.Path.GetTempFileName()
+            Teigha.DatabaseServices.DwgFile.Write(Document.Database, UndoMark)
         End Sub
         Public Sub EndUndoMark() Implements IAcadDocument.EndUndoMark
         End Sub
