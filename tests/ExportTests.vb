@@ -49,7 +49,7 @@ Partial Public Class ExportTests
     ''' PT 4711 with the SAP GUID given, a text TT4712 on the COO text layer and a block with a text
     ''' and no attributes. Saved under name in the test folder; opened when open is True.
     ''' </summary>
-    Private Shared Function MakeDrawing(name As String, Optional titleAtts As String = "F=3", Optional sapGuid As String = "", Optional open As Boolean = True) As String
+    Private Shared Function MakeDrawing(name As String, Optional titleAtts As String = "F=3;M=1:1", Optional sapGuid As String = "", Optional open As Boolean = True) As String
         Directory.CreateDirectory(Dir)
         Dim file = Path.Combine(Dir, name)
         For Each old In Directory.GetFiles(Dir, Path.GetFileNameWithoutExtension(name) & "*")
@@ -68,7 +68,7 @@ Partial Public Class ExportTests
                     Append(tr, ms, New Line(corners(i), corners((i + 1) Mod 4)))
                 Next
                 If titleAtts IsNot Nothing Then
-                    Insert(tr, bt, ms, TitleBlock, New Point3d(240, 0, 0), "BEZEICHNUNG=RUI Fließbild Anlage 1;ZNR=H4711-001;MRP-NR=0ABD002.07;AE=01;ANLCODE=AT01;AG=M1;M=1:1;AUSFUEHRUNGSQUALITAET=Standard;TAGNR=;" & titleAtts)
+                    Insert(tr, bt, ms, TitleBlock, New Point3d(240, 0, 0), "BEZEICHNUNG=RUI Fließbild Anlage 1;ZNR=H4711-001;MRP-NR=0ABD002.07;AE=01;ANLCODE=AT01;AG=M1;AUSFUEHRUNGSQUALITAET=Standard;TAGNR=;" & titleAtts)
                 End If
                 Insert(tr, bt, ms, "SK-EDMS_AENDERUNG_BLOCK", New Point3d(240, 60, 0), "G_AE=02")
                 Insert(tr, bt, ms, "ELV_MESS", New Point3d(100, 150, 0), "MESSGROESSE_ELVONIA01=PT;NUMMER_ELVONIA02=4711;TAG_NUMMER_NORM=;SAPGUID_ELVONIA=" & sapGuid)
@@ -180,7 +180,11 @@ Partial Public Class ExportTests
         Dim csv = DmsCsv(file)
         Assert.Equal({"PDF_A3.PDF", "RUI Fließbild Anlage 1"}, csv.Take(2))
         Assert.Contains("5F0C2A1E-0001", csv(9))
-        Using tr = Host.OpenDrawing(file).Database.TransactionManager.StartTransaction()
+        Dim db = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
+        Using tr = db.TransactionManager.StartTransaction()
+            Dim bt As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
+            Assert.Equal(1, CType(tr.GetObject(bt("ELV_LABEL"), OpenMode.ForRead), BlockTableRecord).GetBlockReferenceIds(True, False).Count)
+            Assert.Equal("", CType(tr.GetObject(db.Textstyle, OpenMode.ForRead), TextStyleTableRecord).Font.TypeFace)
         End Using
     End Sub
 
@@ -211,7 +215,11 @@ Partial Public Class ExportTests
             Using tr = db.TransactionManager.StartTransaction()
                 Dim layouts As DBDictionary = tr.GetObject(db.LayoutDictionaryId, OpenMode.ForRead)
                 Assert.True(layouts.Contains("P1-RUI_AT01_4711_A"))
-                Assert.True(layouts.Contains("P1-RUI_AT01_4712_A"))
+                Dim lay As Layout = tr.GetObject(layouts.GetAt("P1-RUI_AT01_4712_A"), OpenMode.ForRead)
+                Assert.Equal("ISO_A3_(420.00_x_297.00_MM)", lay.CanonicalMediaName)
+                Dim xref As BlockReference = (From id As ObjectId In CType(tr.GetObject(lay.BlockTableRecordId, OpenMode.ForRead), BlockTableRecord)
+                                              Select tr.GetObject(id, OpenMode.ForRead)).OfType(Of BlockReference).Single
+                Assert.Equal(0.5, xref.ScaleFactors.X)
             End Using
         End Using
     End Sub
@@ -244,7 +252,7 @@ Partial Public Class ExportTests
     <Fact>
     Public Sub PdfIsRefusedWhenThePaperFormatDoesNotFitTheSheet()
         Tab()
-        Dim file = MakeDrawing("FMT_A3.dwg", "F=2")
+        Dim file = MakeDrawing("FMT_A3.dwg", "F=2;M=1:1")
         Run(AddressOf Symbolica_UiMain.SymbolicaCommands.ExportDms)
         Assert.False(IO.File.Exists(Left(file, file.Length - 4) & ".pdf"))
         Assert.Contains("Invalid PageFormat", IO.File.ReadAllText(Left(file, file.Length - 4) & "_ExportAll.log"))
