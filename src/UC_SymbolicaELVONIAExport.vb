@@ -152,7 +152,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
         '
         resources.ApplyResources(Me.PAN_ExportConfigVersion, "PAN_ExportConfigVersion")
         Me.PAN_ExportConfigVersion.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.PAN_ExportConfigVersion.Bounds = New System.Drawing.Rectangle(100, 20, 154, 23)
+        Me.PAN_ExportConfigVersion.Bounds = New System.Drawing.Rectangle(100, 20, 94, 23)
         Me.PAN_ExportConfigVersion.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
         Me.PAN_ExportConfigVersion.Controls.Add(Me.COMB_ExportConfigVersion)
         Me.PAN_ExportConfigVersion.Name = "PAN_ExportConfigVersion"

@@ -9,7 +9,7 @@ Imports SymbolicaHost
 Imports Settings = TORTERIO.Symbolica.My.MySettings
 
 ''' <summary>The ELVONIA export tab and the DMS export commands (issue 8), on drawings made for them.</summary>
-Partial Public Class ExportTests
+Public Class ExportTests
     Private Shared pStarted As Boolean
     Private Shared ReadOnly Dir As String = Path.Combine(Path.GetTempPath, "SymbolicaExportTests")
     Private Const TitleBlock As String = "SK-EDMS_ELVONIA-PK_STANDARD_OHNE-AENDERUNGEN"
