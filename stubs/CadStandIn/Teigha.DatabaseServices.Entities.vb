@@ -191,9 +191,21 @@ Namespace Global.Teigha.DatabaseServices
             AlignmentPoint = AlignmentPoint.TransformBy(m)
         End Sub
 
-        ''' <summary>The text box from Position, each character taken as 0.8 of the height wide.</summary>
+        ''' <summary>
+        ''' The text box, each character taken as 0.8 of the height wide: from Position for left, aligned
+        ''' and fitted text (the last two as wide as Position to AlignmentPoint), else placed about AlignmentPoint.
+        ''' </summary>
         Friend Overrides Function Points() As List(Of Point3d)
-            Return Geometry2d.Box(Position, Math.Max(TextValue.Length, 1) * Height * WidthFactor * 0.8, Height, Rotation)
+            Dim w = Math.Max(TextValue.Length, 1) * Height * WidthFactor * 0.8
+            If HorizontalMode = TextHorizontalMode.TextAlign OrElse HorizontalMode = TextHorizontalMode.TextFit Then
+                If AlignmentPoint <> Position Then w = Position.DistanceTo(AlignmentPoint)
+                Return Geometry2d.Box(Position, w, Height, Rotation)
+            End If
+            If HorizontalMode = TextHorizontalMode.TextLeft AndAlso VerticalMode = TextVerticalMode.TextBase Then Return Geometry2d.Box(Position, w, Height, Rotation)
+            Dim across = {0, 0.5, 1, 0, 0.5}(HorizontalMode) * w
+            Dim up = If(HorizontalMode = TextHorizontalMode.TextMid, 0.5, {0, 0, 0.5, 1}(VerticalMode)) * Height
+            Dim start = AlignmentPoint + New Vector3d(-across * Math.Cos(Rotation) + up * Math.Sin(Rotation), -across * Math.Sin(Rotation) - up * Math.Cos(Rotation), 0)
+            Return Geometry2d.Box(start, w, Height, Rotation)
         End Function
 
         Friend Overrides Sub File(f As DwgFiler)
