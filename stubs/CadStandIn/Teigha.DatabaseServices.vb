@@ -284,11 +284,11 @@ Namespace Global.Teigha.DatabaseServices
                 Return FileNameValue
             End Get
         End Property
-        Public Property BlockTableId As ObjectId
-        Public Property LayerTableId As ObjectId
-        Public Property TextStyleTableId As ObjectId
-        Public Property LinetypeTableId As ObjectId
-        Public Property LayoutDictionaryId As ObjectId
+        Public ReadOnly Property BlockTableId As ObjectId
+        Public ReadOnly Property LayerTableId As ObjectId
+        Public ReadOnly Property TextStyleTableId As ObjectId
+        Public ReadOnly Property LinetypeTableId As ObjectId
+        Public ReadOnly Property LayoutDictionaryId As ObjectId
         Public Property Clayer As ObjectId
         Public Property Celtype As ObjectId
         Public Property Textstyle As ObjectId
@@ -402,11 +402,11 @@ Namespace Global.Teigha.DatabaseServices
         ''' <summary>The header values of the drawing file.</summary>
         Friend Sub FileHeader(f As DwgFiler)
             f.Item("HandSeed", NextHandle)
-            f.Item("BlockTable", BlockTableId)
-            f.Item("LayerTable", LayerTableId)
-            f.Item("TextStyleTable", TextStyleTableId)
-            f.Item("LinetypeTable", LinetypeTableId)
-            f.Item("LayoutDictionary", LayoutDictionaryId)
+            f.Item("BlockTable", _BlockTableId)
+            f.Item("LayerTable", _LayerTableId)
+            f.Item("TextStyleTable", _TextStyleTableId)
+            f.Item("LinetypeTable", _LinetypeTableId)
+            f.Item("LayoutDictionary", _LayoutDictionaryId)
             f.Item("Clayer", Clayer)
             f.Item("Celtype", Celtype)
             f.Item("Textstyle", Textstyle)
@@ -471,11 +471,11 @@ Namespace Global.Teigha.DatabaseServices
 
         ''' <summary>The default drawing: tables, layer "0", style "Standard", linetypes, model and paper space with their layouts.</summary>
         Private Sub BuildDefault()
-            BlockTableId = AddObject(New BlockTable, ObjectId.Null)
-            LayerTableId = AddObject(New LayerTable, ObjectId.Null)
-            TextStyleTableId = AddObject(New TextStyleTable, ObjectId.Null)
-            LinetypeTableId = AddObject(New LinetypeTable, ObjectId.Null)
-            LayoutDictionaryId = AddObject(New DBDictionary, ObjectId.Null)
+            _BlockTableId = AddObject(New BlockTable, ObjectId.Null)
+            _LayerTableId = AddObject(New LayerTable, ObjectId.Null)
+            _TextStyleTableId = AddObject(New TextStyleTable, ObjectId.Null)
+            _LinetypeTableId = AddObject(New LinetypeTable, ObjectId.Null)
+            _LayoutDictionaryId = AddObject(New DBDictionary, ObjectId.Null)
             Dim linetypes = DirectCast(Table(LinetypeTableId), LinetypeTable)
             linetypes.Add(New LinetypeTableRecord With {.Name = "ByBlock"})
             Celtype = linetypes.Add(New LinetypeTableRecord With {.Name = "ByLayer"})
