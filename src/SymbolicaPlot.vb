@@ -53,7 +53,12 @@ Public Class SymbolicaPlot
             DwgIsOpen = True
         Else
             ' The second argument opens the drawing read-only.
-            AcadDoc = Application.DocumentManager.Open(FileName, True)
+            Try
+                AcadDoc = Application.DocumentManager.Open(FileName, True)
+            Catch ex As System.Exception
+                TORTERIOMessaging.MessageAdd2("Error while plotting", ex, TORTERIOMessaging.MsgTypes.Default, False, Nothing)
+                Return False
+            End Try
             DwgIsOpen = False
         End If
 
