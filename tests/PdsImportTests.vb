@@ -28,7 +28,7 @@ Public Class PdsImportTests
                               End Sub)
     End Sub
 
-    ''' <summary>A PDS drawing: a pipe line, a text and a valve block with its line number.</summary>
+    ''' <summary>A PDS drawing: a pipe line, a text, a dimension and a valve block with its line number.</summary>
     Private Function MakePdsDrawing(name As String) As String
         Dim fileName As String = Path.Combine(pDir, "source", name)
         Directory.CreateDirectory(Path.GetDirectoryName(fileName))
@@ -41,6 +41,10 @@ Public Class PdsImportTests
                                   Dim note As New DBText With {.TextString = "ISO 4711", .Position = New Point3d(10, 10, 0), .LayerId = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.createLayer(tr, db, "TEXT")}
                                   ms.AppendEntity(note)
                                   tr.AddNewlyCreatedDBObject(note, True)
+
+                                  Dim dimension As New AlignedDimension(New Point3d(0, 0, 0), New Point3d(300, 0, 0), New Point3d(150, -20, 0), "", ObjectId.Null)
+                                  ms.AppendEntity(dimension)
+                                  tr.AddNewlyCreatedDBObject(dimension, True)
 
                                   Dim bt As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForWrite)
                                   Dim valveDef As New BlockTableRecord With {.Name = "GATEVALVE"}
@@ -97,8 +101,23 @@ Public Class PdsImportTests
         Assert.Equal("X_TXT_PDS", ents.OfType(Of DBText)().Single().Layer)
         Dim symbol As BlockReference = ents.OfType(Of BlockReference)().Single()
         Assert.Equal("ELVONIA_WF1F01", symbol.Name)
+        Assert.Single(ents.OfType(Of Dimension)())
         Assert.True(File.Exists(Path.Combine(dest, "ISO1.pdf")))
         Assert.Equal("PDS", Cfg.Default.Symbolica_PdsImport_Type)
+    End Sub
+
+    <Fact>
+    Public Sub DimensionErase_DropsDimensions_AndTheSmallestFittingFormatIsPublished()
+        SymbolicaHost.Host.OpenDrawing(MakePdsDrawing("ISO4.dwg"))
+        Dim dest As String = Path.Combine(pDir, "dest")
+        Directory.CreateDirectory(dest)
+
+        ClickImport(True, "", dest, "PDS (Dimension erase)")
+
+        Dim ents As List(Of Entity) = ReadModelSpace(Path.Combine(dest, "ISO4.dwg"))
+        Assert.Empty(ents.OfType(Of Dimension)())
+        Assert.Equal("X_GRA_PDS", ents.OfType(Of Line)().Single().Layer)
+        Assert.Contains("Setup=ELVONIA_Model_A3_BC|", File.ReadAllText(Path.Combine(Path.GetTempPath(), "PdfExport.DSD")))
     End Sub
 
     <Fact>

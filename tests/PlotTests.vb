@@ -150,9 +150,16 @@ Public Class PlotTests
         Directory.CreateDirectory(folder)
         SaveLineDrawing("plans/a.dwg")
         SaveLineDrawing("plans/b.dwg")
+        ui.COMB_PlotFunctions_PlotterList.SelectedItem = "Print As PDF.pc3"
+        ui.COMB_PlotFunctions_PaperSizeList.SelectedItem = "ISO A3 (420.00 x 297.00 mm)"
         ui.TXT_PlotFunctions_Directory.Text = folder
-        SymbolicaHost.Host.RunCommand("SymbolicaPlotInternal")
-        Assert.Equal(2, Directory.GetFiles(folder, "*.dwg").Length)
+        ui.CMD_PlotFunctions_EXEC.PerformClick()
+        SymbolicaHost.Host.RunCommand("")
+        For Each name As String In {"a.pdf", "b.pdf"}
+            Dim record As String = File.ReadAllText(Path.Combine(folder, name))
+            Assert.Contains("device=Print As PDF.pc3", record)
+            Assert.Contains("media=ISO_A3_(420.00_x_297.00_MM)", record)
+        Next
     End Sub
 
     <Fact>
@@ -171,16 +178,21 @@ Public Class PlotTests
     End Sub
 
     <Fact>
-    Public Sub Failures_AreReported_PaperFormatWithoutSizeAndDrawingWithoutExtents()
+    Public Sub Failures_AreReported_PaperFormatWithoutSize_UnreadableDrawing_DrawingWithoutExtents()
         Dim doc = SymbolicaHost.Host.OpenDrawing(SaveLineDrawing("fail.dwg"))
         Dim sizePixel As Double() = Nothing
         Dim scaleToPixel As Double
         Assert.False(SymbolicaPlot.WriteTIFFFile(doc.AcadDocument, Path.Combine(pDir, "fail.tif"), "A5", 1, {0, 0}, {400, 200}, sizePixel, scaleToPixel))
         Assert.False(File.Exists(Path.Combine(pDir, "fail.tif")))
 
+        File.WriteAllText(Path.Combine(pDir, "broken.dwg"), "no drawing")
+        Dim lastId As Long = TORTERIOMessaging.MessagesLastID()
+        Assert.False(SymbolicaPlot.execPlotSingle(Path.Combine(pDir, "broken.dwg"), "ELVONIA_TiffFileOut.pc3", "", False, False))
+        Assert.Contains(MessagesSince(lastId), Function(m) m.Contains("Error while plotting"))
+
         Dim empty As String = SaveDrawing(Path.Combine(pDir, "empty.dwg"), Sub(tr, ms) Return)
         SymbolicaHost.Host.OpenDrawing(empty)
-        Dim lastId As Long = TORTERIOMessaging.MessagesLastID()
+        lastId = TORTERIOMessaging.MessagesLastID()
         Assert.False(SymbolicaPlot.execPlotSingle(empty, "ELVONIA_TiffFileOut.pc3", "", False, False))
         Assert.Contains(MessagesSince(lastId), Function(m) m.Contains("Failure to calculate plot-margins"))
     End Sub
