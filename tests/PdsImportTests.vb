@@ -103,11 +103,10 @@ Public Class PdsImportTests
         Assert.Equal("ELVONIA_WF1F01", symbol.Name)
         Assert.Single(ents.OfType(Of Dimension)())
         Assert.True(File.Exists(Path.Combine(dest, "ISO1.pdf")))
-        Assert.Equal("PDS", Cfg.Default.Symbolica_PdsImport_Type)
     End Sub
 
     <Fact>
-    Public Sub DimensionErase_DropsDimensions_AndTheSmallestFittingFormatIsPublished()
+    Public Sub DimensionErase_DropsDimensions_PublishesTheSmallestFittingFormat_RemembersTheType()
         SymbolicaHost.Host.OpenDrawing(MakePdsDrawing("ISO4.dwg"))
         Dim dest As String = Path.Combine(pDir, "dest")
         Directory.CreateDirectory(dest)
@@ -118,6 +117,7 @@ Public Class PdsImportTests
         Assert.Empty(ents.OfType(Of Dimension)())
         Assert.Equal("X_GRA_PDS", ents.OfType(Of Line)().Single().Layer)
         Assert.Contains("Setup=ELVONIA_Model_A3_BC|", File.ReadAllText(Path.Combine(Path.GetTempPath(), "PdfExport.DSD")))
+        Assert.Equal("PDS (Dimension erase)", Cfg.Default.Symbolica_PdsImport_Type)
     End Sub
 
     <Fact>

@@ -108,12 +108,15 @@ Public Class PlotTests
 
         ui.RAD_PlotFunctions_PlotMultipleDwgs.PerformClick()
         Assert.False(Cfg.Default.AppForm_RAD_PlotFunctions_PlotCurrentDwg)
+        Assert.True(ui.PAN_PlotFunctions_DirSelect.Visible)
         Assert.False(ui.RAD_PlotFunctions_ToTiff.Enabled)
         ui.TXT_PlotFunctions_Directory.Text = pDir
         Assert.Equal(pDir, Cfg.Default.Symbolica_PlotFunctionsFolder)
         ui.RAD_PlotFunctions_PlotCurrentDwg.PerformClick()
         ui.RAD_PlotFunctions_ToTiff.PerformClick()
         Assert.False(Cfg.Default.AppForm_RAD_PlotFunctions_ToPlotter)
+        Assert.True(ui.PAN_PlotFunctions_TiffSelect.Visible)
+        Assert.False(ui.PAN_PlotFunctions_PlotterSelect.Visible)
     End Sub
 
     <Fact>
