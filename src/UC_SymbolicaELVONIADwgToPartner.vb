@@ -6,7 +6,6 @@ Imports TORTERIO.Symbolica.SymbolicaAcad.Symbolica_UiMain
 Imports TORTERIO.TORTERIOAcadConn
 
 Imports Teigha.DatabaseServices
-Imports Teigha.Runtime
 Imports System.Collections.ObjectModel
 
 
@@ -1154,8 +1153,8 @@ Public Class UC_SymbolicaELVONIADwgToPartner
                     Dim OrigXRefLoc As String = AcadBlDef.PathName
                     Dim OrigXRefFullName As String = ""
 
-                    If OrigXRefLoc.StartsWith("\\") OrElse OrigXRefLoc.Substring(2, 1) = ":" Then
-                        ' network
+                    If OrigXRefLoc.StartsWith("\\") OrElse OrigXRefLoc.IndexOf(":") = 1 Then
+                        ' network or drive path (the colon after the drive letter)
                         OrigXRefFullName = OrigXRefLoc.ToUpper
                     Else
                         ' relative path
@@ -1480,7 +1479,7 @@ Public Class UC_SymbolicaELVONIADwgToPartner
                             If BlockName Like BlName AndAlso updateRevisionBlockAttributes(AcadTrAct, AcadBlDef, AttNamesArr) Then AttModified = True
                         Else
                             ' no wildcards
-                            If BlockName Like BlName AndAlso updateRevisionBlockAttributes(AcadTrAct, AcadBlDef, AttNamesArr) Then AttModified = True
+                            If BlockName = BlName AndAlso updateRevisionBlockAttributes(AcadTrAct, AcadBlDef, AttNamesArr) Then AttModified = True
                         End If
                     End If
                 Next
