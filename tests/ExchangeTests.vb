@@ -76,7 +76,7 @@ Public Class ExchangeTests
 
     ''' <summary>
     ''' Writes a drawing holding one reference of each block ("NAME|TAG=value;TAG=value") with its
-    ''' attributes, and the given xrefs attached under the path names given.
+    ''' attributes, and the given xrefs attached under the path names given ("NAME=path" to name one).
     ''' </summary>
     Private Shared Sub WriteDrawing(path As String, blocks As String(), ParamArray xrefs() As String)
         Using db As New Database(True, False)
@@ -110,7 +110,7 @@ Public Class ExchangeTests
                 tr.Commit()
             End Using
             For Each xref In xrefs
-                db.AttachXref(xref, IO.Path.GetFileNameWithoutExtension(xref))
+                If xref.Contains("=") Then db.AttachXref(xref.Split("="c)(1), xref.Split("="c)(0)) Else db.AttachXref(xref, IO.Path.GetFileNameWithoutExtension(xref))
             Next
             db.SaveAs(path, DwgVersion.Current)
         End Using
@@ -270,6 +270,22 @@ Public Class ExchangeTests
         Assert.Equal({Color.Red, Color.Red}, rowColors)
         Assert.Contains("Dataprepare cancelled due to incorrect filenames/numbers", MessagesSince(since))
         Assert.Empty(IO.Directory.GetFiles(Dest, "*", IO.SearchOption.AllDirectories))
+    End Sub
+
+    <Fact>
+    Public Sub AnXrefWithoutPathOrABracketInARevisionBlockNameDoNotSpoilTheCopy()
+        WriteDrawing(IO.Path.Combine(Src, "xref", "P1_200_01.dwg"), {TitleBlock & "|ZNR=200"})
+        WriteDrawing(IO.Path.Combine(Src, "P1_100_01.dwg"), {TitleBlock & "|MRP-NR=P1;AE=01", "REV[A]|DAT=2026-01-01"}, "LOST=", "xref\P1_200_01.dwg")
+        TORTERIO.Symbolica.My.Settings.OMVspec_RevisionBlockNames = "REV[A]"
+        Dim tab = ShowExchangeTab()
+        tab.TXT_Prepare_Directory.Text = Src
+        tab.TXT_Prepare_DestDir.Text = Dest
+        tab.TXT_PrepareProjNr.Text = "Q9"
+        Answering(DialogResult.Yes, Sub(dialog) CType(dialog, F_ELVONIAXrefOverview).CMD_OK.PerformClick(), Sub() tab.CMD_PrepareStart.PerformClick())
+
+        Dim written = ReadDrawing(IO.Path.Combine(Dest, "Q9_100_00.dwg"))
+        Assert.Equal(IO.Path.Combine(Dest, "XRef", "P1_200_01.dwg"), written("XREF:P1_200_01"))
+        Assert.Equal("", written("REV[A].DAT"))
     End Sub
 
     <Fact>
