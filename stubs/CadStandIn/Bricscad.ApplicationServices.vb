@@ -74,6 +74,7 @@ Namespace Global.Bricscad.ApplicationServices
                 Sub()
                     Dim line As String = Nothing
                     If Not Global.CadStandIn.CommandLine.TryReadLine(line) Then Return
+                    Global.CadStandIn.CommandLine.Write(formToShow.Text & "> " & If(line, "*Cancel*") & vbLf)
                     Dim eq = If(line Is Nothing, -1, line.IndexOf("="c))
                     If eq > 0 Then
                         For Each c In formToShow.Controls.Find(line.Substring(0, eq).Trim, True)
@@ -122,6 +123,14 @@ Namespace Global.Bricscad.ApplicationServices
         Public ReadOnly Property Editor As Bricscad.EditorInput.Editor
         ''' <summary>The full path of a drawing read from a file, "DrawingN.dwg" for a new one.</summary>
         Public Property Name As String
+            Get
+                Return pName
+            End Get
+            Friend Set(value As String)
+                pName = value
+            End Set
+        End Property
+        Private pName As String
 
         ''' <summary>The running command's name in upper case, "" when no command runs.</summary>
         Public ReadOnly Property CommandInProgress As String
@@ -326,16 +335,17 @@ Namespace Global.CadStandIn
             Return LiveInput.TryTake(line)
         End Function
 
-        ''' <summary>Writes the prompt and returns the answer, echoed; Nothing at the end of input or on "*Cancel*".</summary>
-        Public Shared Function ReadLine(prompt As String) As String
+        ''' <summary>Writes the prompt and returns the answer, echoed; Nothing at the end of input or on "*Cancel*". Windows stay live while it waits.</summary>
+        Public Shared Function ReadLine(prompt As String, Optional whileWaiting As Action = Nothing) As String
             Write(prompt)
             Dim line As String = Nothing
             Do Until TryReadLine(line)
                 System.Windows.Forms.Application.DoEvents()
+                If whileWaiting IsNot Nothing Then whileWaiting()
                 System.Threading.Thread.Sleep(20)
             Loop
             If line Is Nothing OrElse line = "*Cancel*" Then
-                Write("*Cancel*" & vbLf)
+                Write(If(line Is Nothing AndAlso AtEnd, vbLf, "*Cancel*" & vbLf))
                 Return Nothing
             End If
             If Echo Then Write(line & vbLf) Else Transcript.Append(line & vbLf)
@@ -413,6 +423,8 @@ Namespace Global.CadStandIn
             Try
                 If key.ToUpper = "NETLOAD" Then
                     NetLoad()
+                ElseIf key.ToUpper = "PUBLISH" Then
+                    Publish()
                 ElseIf key.ToUpper = "REGEN" AndAlso doc IsNot Nothing Then
                     doc.Editor.Regen()
                 ElseIf pCommands.TryGetValue(key, method) Then
@@ -435,6 +447,15 @@ Namespace Global.CadStandIn
                 doc.OnCommandEnded(key.ToUpper)
                 If pRunning.Count = 0 Then doc.Editor.OnEnteringQuiescentState()
             End If
+        End Sub
+
+        ''' <summary>-PUBLISH: the sheets of the sheet list (DSD) named at the prompt go to its target file, on the host's PDF device.</summary>
+        Private Shared Sub Publish()
+            Dim path = ReadLine("Enter name of sheet list: ")
+            If String.IsNullOrWhiteSpace(path) Then Return
+            Dim dsd As New Bricscad.PlottingServices.DsdData
+            dsd.ReadDsd(path)
+            Bricscad.ApplicationServices.Application.Publisher.PublishExecute(dsd, New Bricscad.PlottingServices.PlotConfig("Print As PDF.pc3"))
         End Sub
 
         Private Shared Sub NetLoad()
