@@ -96,6 +96,8 @@ Namespace Global.TORTERIO.TORTERIOAcadConn
         ''' </summary>
         Public Shared Function BlockRefInsert(Tr As Transaction, Space As BlockTableRecord, BlockName As String, Position As Point3d, LayerId As ObjectId, Scale As Scale3d, Rotation As Double, WithAttributes As Boolean, MsgType As TORTERIOMessaging.MsgTypes) As ObjectId
             Dim bt As BlockTable = Tr.GetObject(Space.Database.BlockTableId, OpenMode.ForRead)
+            ' A drawing file's name is inserted as the block named like the file.
+            If Not bt.Has(BlockName) AndAlso IO.File.Exists(BlockName) Then Return BlockRefInsert(Tr, Nothing, Space, BlockName, Position, LayerId, Scale, Rotation, WithAttributes)
             If Not bt.Has(BlockName) Then
                 TORTERIOMessaging.MessageAdd("Block definition '" & BlockName & "' not found", "TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefInsert", Nothing, MsgType)
                 Return ObjectId.Null
