@@ -219,7 +219,7 @@ Namespace Global.Teigha.DatabaseServices
             End Get
         End Property
         Public Sub UpgradeOpen()
-            If Not IsWriteEnabled Then Database.Touch(Me, False)
+            If Not Id.IsNull Then Database.Touch(Me, False)
         End Sub
         Public Sub DowngradeOpen()
         End Sub
@@ -464,7 +464,7 @@ Namespace Global.Teigha.DatabaseServices
             If obj Is Nothing Then Throw New Teigha.Runtime.Exception("eInvalidObjectId")
             If mode = OpenMode.ForWrite Then
                 If obj.IsErased Then Throw New Teigha.Runtime.Exception("eWasErased")
-                If Not obj.WriteEnabled Then Touch(obj, False)
+                Touch(obj, False)
             End If
             Return obj
         End Function
@@ -555,9 +555,9 @@ Namespace Global.Teigha.DatabaseServices
             If isNew Then
                 If Not firstStates.ContainsKey(h) Then firstStates(h) = Nothing
                 created.Add(h)
-            Else
-                If Not firstStates.ContainsKey(h) Then firstStates(h) = obj.CopyState()
-                If Not modified.Contains(h) Then modified.Add(h)
+            ElseIf Not firstStates.ContainsKey(h) Then
+                firstStates(h) = obj.CopyState()
+                modified.Add(h)
             End If
             obj.WriteEnabled = True
         End Sub
