@@ -100,8 +100,12 @@ Namespace Global.Teigha.DatabaseServices
         Friend ReadOnly Fields As New List(Of String)
         Private Shared ReadOnly Inv As CultureInfo = CultureInfo.InvariantCulture
 
-        Friend Sub New(db As Database)
+        Private ReadOnly keepErased As Boolean
+
+        ''' <summary>For writing; keepErased keeps references to erased objects (a transaction's saved state).</summary>
+        Friend Sub New(db As Database, Optional keepErased As Boolean = False)
             Me.db = db
+            Me.keepErased = keepErased
         End Sub
         Friend Sub New(db As Database, fields As IEnumerable(Of String))
             Me.db = db
@@ -178,9 +182,9 @@ Namespace Global.Teigha.DatabaseServices
             Dim s = Ref(value)
             If Text(name, s) Then value = Ref(s)
         End Sub
-        ''' <summary>Ids of erased or missing objects are left out.</summary>
+        ''' <summary>Ids of missing objects, and of erased ones unless keepErased, are left out.</summary>
         Sub Item(name As String, ByRef value As List(Of ObjectId))
-            Dim s = String.Join(" ", value.Where(Function(i) i.IsValid AndAlso Not i.IsErased).Select(Function(i) Ref(i)))
+            Dim s = String.Join(" ", value.Where(Function(i) i.IsValid AndAlso (keepErased OrElse Not i.IsErased)).Select(Function(i) Ref(i)))
             If Text(name, s) Then value = s.Split({" "c}, StringSplitOptions.RemoveEmptyEntries).Select(Function(h) Ref(h)).ToList()
         End Sub
         Sub Item(name As String, ByRef value As List(Of Point3d))

@@ -41,11 +41,6 @@ Namespace Global.Teigha.DatabaseServices
             Next
             Return ObjectId.Null
         End Function
-        Friend Overrides Function CopyState() As DBObject
-            Dim c = DirectCast(MyBase.CopyState(), SymbolTable)
-            c.Records = New List(Of ObjectId)(Records)
-            Return c
-        End Function
         Friend Overrides Sub File(f As DwgFiler)
             f.Item("Records", Records)
         End Sub
@@ -230,11 +225,6 @@ Namespace Global.Teigha.DatabaseServices
             Next
         End Sub
 
-        Friend Overrides Function CopyState() As DBObject
-            Dim c = DirectCast(MyBase.CopyState(), BlockTableRecord)
-            c.EntityIds = New List(Of ObjectId)(EntityIds)
-            Return c
-        End Function
         Friend Overrides Sub File(f As DwgFiler)
             MyBase.File(f)
             f.Item("Entities", EntityIds)
@@ -414,12 +404,6 @@ Namespace Global.Teigha.DatabaseServices
         End Function
         Private Function IndexOf(key As String) As Integer
             Return Keys.FindIndex(Function(k) String.Equals(k, key, StringComparison.OrdinalIgnoreCase))
-        End Function
-        Friend Overrides Function CopyState() As DBObject
-            Dim c = DirectCast(MyBase.CopyState(), DBDictionary)
-            c.Keys = New List(Of String)(Keys)
-            c.Values = New List(Of ObjectId)(Values)
-            Return c
         End Function
         Friend Overrides Sub File(f As DwgFiler)
             f.Item("Keys", Keys)

@@ -230,6 +230,18 @@ Namespace Global.Teigha.DatabaseServices
             UpgradeOpen()
             Erased = eraseIt
         End Sub
+        ''' <summary>The object's fields as the drawing file has them (erased ones kept), for a transaction to put back.</summary>
+        Friend Function SaveState() As List(Of String)
+            Dim f As New DwgFiler(Database, True)
+            f.Item("Erased", Erased)
+            File(f)
+            Return f.Fields
+        End Function
+        Friend Sub LoadState(state As List(Of String))
+            Dim f As New DwgFiler(Database, state)
+            f.Item("Erased", Erased)
+            File(f)
+        End Sub
         ''' <summary>A copy of the object's state, sharing nothing mutable with it (lists are copied).</summary>
         Friend Overridable Function CopyState() As DBObject
             Return DirectCast(MemberwiseClone(), DBObject)
@@ -434,9 +446,9 @@ Namespace Global.Teigha.DatabaseServices
             Return obj.Id
         End Function
 
-        ''' <summary>Puts back the state a transaction saw first (Nothing: the object was new and goes).</summary>
-        Friend Sub Restore(handle As Long, state As DBObject)
-            If state Is Nothing Then objects.Remove(handle) Else objects(handle) = state
+        ''' <summary>Puts back, in place, the state a transaction saw first (Nothing: the object was new and goes).</summary>
+        Friend Sub Restore(handle As Long, state As List(Of String))
+            If state Is Nothing Then objects.Remove(handle) Else objects(handle).LoadState(state)
         End Sub
 
         ''' <summary>Records a new or changed object in the top transaction; without one the event fires at once.</summary>
@@ -520,15 +532,15 @@ Namespace Global.Teigha.DatabaseServices
     End Class
 
     ''' <summary>
-    ''' Keeps the first state of each object it opened for write or made (Nothing for new ones).
+    ''' Keeps the first state (its fields) of each object it opened for write or made (Nothing for new ones).
     ''' Commit hands them to the enclosing transaction, or fires ObjectAppended/ObjectModified when it
-    ''' is the outermost; Abort, or Dispose without Commit, puts them back.
+    ''' is the outermost; Abort, or Dispose without Commit, puts them back in place and drops the new ones.
     ''' </summary>
     Public Class Transaction
         Inherits Teigha.Runtime.RXObject
         Private ReadOnly db As Database
         Private ReadOnly parent As Transaction
-        Private ReadOnly firstStates As New Dictionary(Of Long, DBObject)
+        Private ReadOnly firstStates As New Dictionary(Of Long, List(Of String))
         Private ReadOnly created As New List(Of Long)
         Private ReadOnly modified As New List(Of Long)
         Private ended As Boolean
@@ -556,7 +568,7 @@ Namespace Global.Teigha.DatabaseServices
                 If Not firstStates.ContainsKey(h) Then firstStates(h) = Nothing
                 created.Add(h)
             ElseIf Not firstStates.ContainsKey(h) Then
-                firstStates(h) = obj.CopyState()
+                firstStates(h) = obj.SaveState()
                 modified.Add(h)
             End If
             obj.WriteEnabled = True
