@@ -6,7 +6,6 @@ Imports TORTERIO.Symbolica.SymbolicaAcad.Symbolica_UiMain
 Imports TORTERIO.TORTERIOAcadConn
 
 Imports Teigha.DatabaseServices
-Imports Teigha.Runtime
 Imports System.Collections.ObjectModel
 
 
@@ -147,10 +146,9 @@ Public Class UC_SymbolicaELVONIADwgToPartner
                             With CHKLstBox_DwgsToPrepare
                                 .SuspendLayout()
                                 For Each File As String In DirList
-                                    ' Mid is 1-based, so LastIndexOf + 2 starts just after the
-                                    ' last backslash, e.g. "C:\a\b.dwg" gives "b.dwg". All entries
-                                    ' start checked.
-                                    .Items.Add(Mid(File, File.LastIndexOf("\") + 2), True)
+                                    ' Only the file name is listed, e.g. "C:\a\b.dwg" gives "b.dwg".
+                                    ' All entries start checked.
+                                    .Items.Add(IO.Path.GetFileName(File), True)
                                 Next
                             End With
                         Catch ex As Exception
@@ -625,9 +623,11 @@ Public Class UC_SymbolicaELVONIADwgToPartner
         ''' <remarks></remarks>
         Public ReadOnly Property DwgFileNameNew_wExt As String
             Get
+                ' Named as DwgItem writes the copy: with the drawing's own description part.
                 Dim ReturnValue As String = pNewProjNr & "_" & getELVONIADwgNr_fromFileName(pDwgFullFileName) & "_00"
-                If pELVONIAFileNameDescriptionPart.Length > 0 Then
-                    ReturnValue = ReturnValue & "_" & pELVONIAFileNameDescriptionPart
+                Dim Description As String = getELVONIADescriptionPart(pDwgFullFileName)
+                If Description.Length > 0 Then
+                    ReturnValue = ReturnValue & "_" & Description
                 End If
                 ReturnValue = ReturnValue & ".dwg"
                 Return ReturnValue
@@ -1153,8 +1153,8 @@ Public Class UC_SymbolicaELVONIADwgToPartner
                     Dim OrigXRefLoc As String = AcadBlDef.PathName
                     Dim OrigXRefFullName As String = ""
 
-                    If OrigXRefLoc.StartsWith("\\") OrElse OrigXRefLoc.Substring(2, 1) = ":" Then
-                        ' network
+                    If OrigXRefLoc.StartsWith("\\") OrElse OrigXRefLoc.IndexOf(":") = 1 Then
+                        ' network or drive path (the colon after the drive letter)
                         OrigXRefFullName = OrigXRefLoc.ToUpper
                     Else
                         ' relative path
@@ -1479,7 +1479,7 @@ Public Class UC_SymbolicaELVONIADwgToPartner
                             If BlockName Like BlName AndAlso updateRevisionBlockAttributes(AcadTrAct, AcadBlDef, AttNamesArr) Then AttModified = True
                         Else
                             ' no wildcards
-                            If BlockName Like BlName AndAlso updateRevisionBlockAttributes(AcadTrAct, AcadBlDef, AttNamesArr) Then AttModified = True
+                            If BlockName = BlName AndAlso updateRevisionBlockAttributes(AcadTrAct, AcadBlDef, AttNamesArr) Then AttModified = True
                         End If
                     End If
                 Next

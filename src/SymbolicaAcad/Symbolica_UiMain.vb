@@ -76,7 +76,7 @@ Public Class Symbolica_UiMain
         ' The tooltip arrays are passed along so tooltip texts are translated as well as the
         ' control captions.
         pResStrings.translateControls(pSymbolicaMainUI, {pSymbolicaMainUI.ToolTipMain, pSymbolicaMainUI.ToolTipSubInfo})
-        pResStrings.translateControls(pSymbolicaELVONIAExport, {pSymbolicaELVONIAExport.ToolTipMain, pSymbolicaMainUI.ToolTipSubInfo})
+        pResStrings.translateControls(pSymbolicaELVONIAExport, {pSymbolicaELVONIAExport.ToolTipMain, pSymbolicaELVONIAExport.ToolTipSubInfo})
         pResStrings.translateControls(pSymbolicaProperties)
         pResStrings.translateControls(pSymbolicaDevEnv)
         If isRegisteredOMVinternalTools Then
@@ -365,8 +365,8 @@ Public Class Symbolica_UiMain
 
         ''' <summary>
         ''' Copies every *.shx file from the apps fonts folder into each support-path entry that
-        ''' ends in \FONTS and lacks it. If no copy happened there, the fonts go to the first user
-        ''' support folder instead. An empty source folder returns False with no message.
+        ''' ends in \FONTS and lacks it. If no such folder holds them afterwards, the fonts go to the
+        ''' first user support folder instead. An empty source folder returns False with no message.
         ''' </summary>
         Public Shared Function InitializeValues_FontFiles() As Boolean
             Dim bRet As Boolean = False
@@ -396,27 +396,18 @@ Public Class Symbolica_UiMain
 
                         If sSuppFolder.EndsWith("\FONTS") Then
                             For Each sFontFilePath As String In collFontFiles
-                                Dim sFontFName As String = My.Computer.FileSystem.GetFileInfo(sFontFilePath).Name
-
-                                If Not My.Computer.FileSystem.FileExists(My.Computer.FileSystem.CombinePath(sSuppFolder, sFontFName)) Then
-                                    ' bCopied holds the result of the last copy made. When every
-                                    ' font is already present, no copy runs and it stays False.
-                                    bCopied = copyFile(sFontFilePath, sSuppFolder)
-                                End If
+                                ' copyFile copies only a missing font and is True whenever the
+                                ' font is there afterwards, so fonts copied at an earlier start count.
+                                bCopied = copyFile(sFontFilePath, sSuppFolder)
                             Next
                         End If
                     Next
 
-                    ' The fallback therefore also runs when the fonts folders already hold every
-                    ' font. If the user folder holds them too, the message below is added.
+                    ' The fallback runs only when no fonts folder holds the fonts.
                     If Not bCopied Then
                         If Not String.IsNullOrEmpty(sUserFontFolder) Then
                             For Each sFontFilePath As String In collFontFiles
-                                Dim sFontFName As String = My.Computer.FileSystem.GetFileInfo(sFontFilePath).Name
-
-                                If Not My.Computer.FileSystem.FileExists(My.Computer.FileSystem.CombinePath(sUserFontFolder, sFontFName)) Then
-                                    bCopied = copyFile(sFontFilePath, sUserFontFolder)
-                                End If
+                                bCopied = copyFile(sFontFilePath, sUserFontFolder)
                             Next
                         End If
                     End If
@@ -659,6 +650,10 @@ Public Class Symbolica_UiMain
                 pSymbolicaPalette.Dispose()
                 pSymbolicaPalette = Nothing
             End If
+            If Not pSymbolicaELVONIADwgToPartner Is Nothing Then
+                pSymbolicaELVONIADwgToPartner.myFinalize()
+                pSymbolicaELVONIADwgToPartner = Nothing
+            End If
             If Not pSymbolicaDevEnv Is Nothing Then
                 pSymbolicaDevEnv.myFinalize()
                 pSymbolicaDevEnv = Nothing
@@ -696,10 +691,12 @@ Public Class Symbolica_UiMain
                 Try
                     Dim bRet As Boolean = True
 
-                    ' The UI is built only on the first call or after an unload.
-                    If bRet AndAlso (pSymbolicaPalette Is Nothing) Then bRet = SymbolicaInitialize.InitializeValues_UserInterface()
+                    ' The UI is built and translated only on the first call or after an unload.
+                    If bRet AndAlso (pSymbolicaPalette Is Nothing) Then bRet = SymbolicaInitialize.InitializeValues_UserInterface() AndAlso translateUserControls()
 
                     If bRet AndAlso Not (pSymbolicaPalette Is Nothing) Then
+                        ' Events detached by SymbolicaUnLoad are attached again.
+                        If DocEvents.AcadDocColl Is Nothing Then SymbolicaInitialize.InitializeValues_AcadEvents()
                         ' Selects the first tab, the main menu.
                         pSymbolicaPalette.Activate(0)
                         pSymbolicaPalette.Visible = True
@@ -778,18 +775,22 @@ Public Class Symbolica_UiMain
         <CommandMethod("ExportDms", CommandFlags.Session)>
         Public Shared Sub ExportDms()
             ' Messages are cleared first, so only this export's messages remain. Document event
-            ' handling is switched off and is not switched back on here.
+            ' handling is switched off during the export and restored afterwards.
             TORTERIOMessaging.clearMessages()
+            Dim EventsActiveBefore As Boolean = DocEvents.EventsActive
             DocEvents.EventsActive = False
             ' ExportUI is Nothing until the UI has been built by startup or SymbolicaLoad.
             ExportUI.ExportDms(False)
+            DocEvents.EventsActive = EventsActiveBefore
         End Sub
 
         <CommandMethod("ExportDmsCSVOnly")>
         Public Shared Sub ExportDms_CSVOnly()
             TORTERIOMessaging.clearMessages()
+            Dim EventsActiveBefore As Boolean = DocEvents.EventsActive
             DocEvents.EventsActive = False
             ExportUI.ExportDms(True)
+            DocEvents.EventsActive = EventsActiveBefore
         End Sub
 
         ''' <summary>
@@ -799,6 +800,7 @@ Public Class Symbolica_UiMain
         <CommandMethod("ExportDmsBRICS", CommandFlags.Session)>
         Public Shared Sub ExportDmsBRICS()
             TORTERIOMessaging.clearMessages()
+            Dim EventsActiveBefore As Boolean = DocEvents.EventsActive
             DocEvents.EventsActive = False
             Dim acadEdit As Bricscad.EditorInput.Editor = TORTERIOAcConn.AcadDocEditor_Current
             Dim pstropts As New PromptStringOptions("File to load as XRef: ") With {.AllowSpaces = True}
@@ -838,6 +840,7 @@ Public Class Symbolica_UiMain
                                          Nothing,
                                          MsgTypes.mfilter_Files, False, Nothing)
             End If
+            DocEvents.EventsActive = EventsActiveBefore
         End Sub
 
         ''' <summary>
@@ -862,21 +865,17 @@ Public Class Symbolica_UiMain
                     My.Settings.OMVspec_TagDbConnectType = dlg.COMB_ConnectionType.Text
                     Select Case dlg.COMB_ConnectionType.Text
                         Case "R1_MDB"
-                            My.Settings.Symbolica_PdsImport_Type = "R1_MDB"
                             TORTERIOMessaging.MessageAdd("R1_MDB not supported currently",
                                                     "TORTERIO.Symbolica.SymbolicaAcad.Symbolica_UiMain.SymbolicaCommands.ExportDms_SetDbConnection",
                                                     Nothing, MsgTypes.mfilter_Files, False, Nothing)
                         Case "R1_SQLITE"
-                            My.Settings.Symbolica_PdsImport_Type = "R1_SQLITE"
                             TORTERIOMessaging.MessageAdd("R1_SQLITE not supported currently",
                                                     "TORTERIO.Symbolica.SymbolicaAcad.Symbolica_UiMain.SymbolicaCommands.ExportDms_SetDbConnection",
                                                     Nothing, MsgTypes.mfilter_Files, False, Nothing)
                         Case "R2_SQLITE"
-                            My.Settings.Symbolica_PdsImport_Type = "R2_SQLITE"
                             My.Settings.OMVspec_TagDbConnect_R2QueryStr_SQLite = dlg.TXT_QueryStr.Text
                             My.Settings.Save()
                         Case "R2_ORACLE"
-                            My.Settings.Symbolica_PdsImport_Type = "R2_ORACLE"
                             My.Settings.OMVspec_TagDbConnect_R2ConnStr_Oracle = dlg.TXT_ConnectionString.Text
                             My.Settings.OMVspec_TagDbConnect_R2QueryStr_Oracle = dlg.TXT_QueryStr.Text
                             My.Settings.Save()

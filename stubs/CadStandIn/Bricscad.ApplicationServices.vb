@@ -74,6 +74,7 @@ Namespace Global.Bricscad.ApplicationServices
                 Sub()
                     Dim line As String = Nothing
                     If Not Global.CadStandIn.CommandLine.TryReadLine(line) Then Return
+                    Global.CadStandIn.CommandLine.Write(formToShow.Text & "> " & If(line, "*Cancel*") & vbLf)
                     Dim eq = If(line Is Nothing, -1, line.IndexOf("="c))
                     If eq > 0 Then
                         For Each c In formToShow.Controls.Find(line.Substring(0, eq).Trim, True)
@@ -122,6 +123,14 @@ Namespace Global.Bricscad.ApplicationServices
         Public ReadOnly Property Editor As Bricscad.EditorInput.Editor
         ''' <summary>The full path of a drawing read from a file, "DrawingN.dwg" for a new one.</summary>
         Public Property Name As String
+            Get
+                Return pName
+            End Get
+            Friend Set(value As String)
+                pName = value
+            End Set
+        End Property
+        Private pName As String
 
         ''' <summary>The running command's name in upper case, "" when no command runs.</summary>
         Public ReadOnly Property CommandInProgress As String
@@ -189,10 +198,14 @@ Namespace Global.Bricscad.ApplicationServices
             End Get
         End Property
 
-        Public ReadOnly Property MdiActiveDocument As Document
+        ''' <summary>Setting it switches to that open drawing, as clicking its tab does.</summary>
+        Public Property MdiActiveDocument As Document
             Get
                 Return pActive
             End Get
+            Set(value As Document)
+                Activate(value)
+            End Set
         End Property
 
         Public Function Open(fileName As String, forReadOnly As Boolean) As Document
@@ -322,16 +335,17 @@ Namespace Global.CadStandIn
             Return LiveInput.TryTake(line)
         End Function
 
-        ''' <summary>Writes the prompt and returns the answer, echoed; Nothing at the end of input or on "*Cancel*".</summary>
-        Public Shared Function ReadLine(prompt As String) As String
+        ''' <summary>Writes the prompt and returns the answer, echoed; Nothing at the end of input or on "*Cancel*". Windows stay live while it waits.</summary>
+        Public Shared Function ReadLine(prompt As String, Optional whileWaiting As Action = Nothing) As String
             Write(prompt)
             Dim line As String = Nothing
             Do Until TryReadLine(line)
                 System.Windows.Forms.Application.DoEvents()
+                If whileWaiting IsNot Nothing Then whileWaiting()
                 System.Threading.Thread.Sleep(20)
             Loop
             If line Is Nothing OrElse line = "*Cancel*" Then
-                Write("*Cancel*" & vbLf)
+                Write(If(line Is Nothing AndAlso AtEnd, vbLf, "*Cancel*" & vbLf))
                 Return Nothing
             End If
             If Echo Then Write(line & vbLf) Else Transcript.Append(line & vbLf)
@@ -340,6 +354,21 @@ Namespace Global.CadStandIn
 
         ''' <summary>Registers the assembly's CommandMethods and calls its IExtensionApplication.Initialize; a failed Initialize is written out and gives False.</summary>
         Public Shared Function Load(asm As Reflection.Assembly) As Boolean
+            Dim types As Type() = Register(asm)
+            For Each t In types.Where(Function(x) GetType(IExtensionApplication).IsAssignableFrom(x) AndAlso x.IsClass AndAlso Not x.IsAbstract)
+                Try
+                    CType(Activator.CreateInstance(t), IExtensionApplication).Initialize()
+                Catch ex As System.Exception
+                    Dim inner = If(TypeOf ex Is Reflection.TargetInvocationException, ex.InnerException, ex)
+                    Write(vbLf & "Failed to load " & asm.GetName.Name & ": " & t.FullName & ".Initialize: " & inner.Message & vbLf)
+                    Return False
+                End Try
+            Next
+            Return True
+        End Function
+
+        ''' <summary>Registers the assembly's CommandMethods only (tests behind the licence: Initialize's refusal would stay for the process); gives its types.</summary>
+        Public Shared Function Register(asm As Reflection.Assembly) As Type()
             Dim types As Type()
             Try
                 types = asm.GetTypes
@@ -353,16 +382,7 @@ Namespace Global.CadStandIn
                     Next
                 Next
             Next
-            For Each t In types.Where(Function(x) GetType(IExtensionApplication).IsAssignableFrom(x) AndAlso x.IsClass AndAlso Not x.IsAbstract)
-                Try
-                    CType(Activator.CreateInstance(t), IExtensionApplication).Initialize()
-                Catch ex As System.Exception
-                    Dim inner = If(TypeOf ex Is Reflection.TargetInvocationException, ex.InnerException, ex)
-                    Write(vbLf & "Failed to load " & asm.GetName.Name & ": " & t.FullName & ".Initialize: " & inner.Message & vbLf)
-                    Return False
-                End Try
-            Next
-            Return True
+            Return types
         End Function
 
         ''' <summary>Queues text as typed input ("\r" or "\n" separate the lines), run after the current command.</summary>
@@ -409,8 +429,12 @@ Namespace Global.CadStandIn
             Try
                 If key.ToUpper = "NETLOAD" Then
                     NetLoad()
+                ElseIf key.ToUpper = "PUBLISH" Then
+                    Publish()
                 ElseIf key.ToUpper = "REGEN" AndAlso doc IsNot Nothing Then
                     doc.Editor.Regen()
+                ElseIf key.ToUpper = "UNDO" AndAlso doc IsNot Nothing Then
+                    Undo(doc)
                 ElseIf pCommands.TryGetValue(key, method) Then
                     Dim target As Object = Nothing
                     If Not method.IsStatic AndAlso Not pInstances.TryGetValue(method.DeclaringType, target) Then
@@ -431,6 +455,27 @@ Namespace Global.CadStandIn
                 doc.OnCommandEnded(key.ToUpper)
                 If pRunning.Count = 0 Then doc.Editor.OnEnteringQuiescentState()
             End If
+        End Sub
+
+        ''' <summary>UNDO: takes the number of steps; the drawing goes back to its last undo mark (StartUndoMark).</summary>
+        Private Shared Sub Undo(doc As Bricscad.ApplicationServices.Document)
+            ReadLine("Enter the number of operations to undo <1>: ")
+            Dim com = DirectCast(doc.AcadDocument, BricscadApp.AcadDocumentClass)
+            If com.UndoMark Is Nothing Then Return
+            Dim name = doc.Database.FileNameValue
+            Teigha.DatabaseServices.DwgFile.Read(doc.Database, com.UndoMark)
+            doc.Database.FileNameValue = name
+            IO.File.Delete(com.UndoMark)
+            com.UndoMark = Nothing
+        End Sub
+
+        ''' <summary>-PUBLISH: the sheets of the sheet list (DSD) named at the prompt go to its target file, on the host's PDF device.</summary>
+        Private Shared Sub Publish()
+            Dim path = ReadLine("Enter name of sheet list: ")
+            If String.IsNullOrWhiteSpace(path) Then Return
+            Dim dsd As New Bricscad.PlottingServices.DsdData
+            dsd.ReadDsd(path)
+            Bricscad.ApplicationServices.Application.Publisher.PublishExecute(dsd, New Bricscad.PlottingServices.PlotConfig("Print As PDF.pc3"))
         End Sub
 
         Private Shared Sub NetLoad()

@@ -36,13 +36,10 @@ Namespace Global.Bricscad.EditorInput
             Do
                 Dim line = CommandLine.ReadLine(options.FullMessage)
                 If line Is Nothing Then Return make(PromptStatus.Cancel, Nothing)
-                If line = "" Then
-                    If options.HasDefault Then Return parse(options.DefaultText)
-                    If options.AllowNone Then Return make(PromptStatus.None, "")
-                Else
-                    Dim kw = options.Keywords.Match(line)
-                    If kw IsNot Nothing Then Return make(PromptStatus.Keyword, kw)
-                End If
+                If line = "" AndAlso options.HasDefault Then line = options.DefaultText
+                If line = "" AndAlso options.AllowNone Then Return make(PromptStatus.None, "")
+                Dim kw = If(line = "", Nothing, options.Keywords.Match(line))
+                If kw IsNot Nothing Then Return make(PromptStatus.Keyword, kw)
                 Dim result = If(line = "", Nothing, parse(line))
                 If result IsNot Nothing Then Return result
                 CommandLine.Write(options.RejectText & vbLf)

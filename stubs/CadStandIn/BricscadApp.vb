@@ -179,7 +179,11 @@ Namespace Global.BricscadApp
         Public Sub SendCommand(command As String) Implements IAcadDocument.SendCommand
             Document.SendStringToExecute(command, True, False, True)
         End Sub
+        ''' <summary>The drawing as it was at StartUndoMark, in the stand-in's file form: the host's UNDO goes back to it.</summary>
+        Friend UndoMark As String
         Public Sub StartUndoMark() Implements IAcadDocument.StartUndoMark
+            UndoMark = System.IO.Path.GetTempFileName()
+            Teigha.DatabaseServices.DwgFile.Write(Document.Database, UndoMark)
         End Sub
         Public Sub EndUndoMark() Implements IAcadDocument.EndUndoMark
         End Sub
@@ -195,11 +199,11 @@ Namespace Global.BricscadApp
         Public Property QuietErrorMode As Boolean Implements IAcadPlot.QuietErrorMode
 
         Private Function Settings(plotConfig As Object) As BricscadDb.AcadPlotConfigurationClass
-            Return If(TryCast(plotConfig, BricscadDb.AcadPlotConfigurationClass), pDoc.GetLayout(LayoutManager.Current.CurrentLayout))
+            Return If(TryCast(plotConfig, BricscadDb.AcadPlotConfigurationClass), pDoc.GetLayout(pDoc.Document.Database.CurrentLayoutName))
         End Function
 
         Public Function PlotToFile(plotFile As String, Optional plotConfig As Object = Nothing) As Boolean Implements IAcadPlot.PlotToFile
-            Global.CadStandIn.PlotRecord.Write(plotFile, pDoc.Document.Database, LayoutManager.Current.CurrentLayout, Settings(plotConfig))
+            Global.CadStandIn.PlotRecord.Write(plotFile, pDoc.Document.Database, pDoc.Document.Database.CurrentLayoutName, Settings(plotConfig))
             Return True
         End Function
 

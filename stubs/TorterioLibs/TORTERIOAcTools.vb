@@ -86,7 +86,7 @@ Namespace Global.TORTERIO.TORTERIOAcadConn
 
         ' A tag as a Like pattern that matches only itself.
         Private Shared Function likeLiteral(Tag As String) As String
-            Return System.Text.RegularExpressions.Regex.Replace(Tag, "[\[\]?*#]", "[$0]")
+            Return System.Text.RegularExpressions.Regex.Replace(Tag, "[\[?*#]", "[$0]")
         End Function
 
         ''' <summary>
@@ -96,6 +96,8 @@ Namespace Global.TORTERIO.TORTERIOAcadConn
         ''' </summary>
         Public Shared Function BlockRefInsert(Tr As Transaction, Space As BlockTableRecord, BlockName As String, Position As Point3d, LayerId As ObjectId, Scale As Scale3d, Rotation As Double, WithAttributes As Boolean, MsgType As TORTERIOMessaging.MsgTypes) As ObjectId
             Dim bt As BlockTable = Tr.GetObject(Space.Database.BlockTableId, OpenMode.ForRead)
+            ' A drawing file's name is inserted as the block named like the file.
+            If Not bt.Has(BlockName) AndAlso IO.File.Exists(BlockName) Then Return BlockRefInsert(Tr, Nothing, Space, BlockName, Position, LayerId, Scale, Rotation, WithAttributes)
             If Not bt.Has(BlockName) Then
                 TORTERIOMessaging.MessageAdd("Block definition '" & BlockName & "' not found", "TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.BlockRefInsert", Nothing, MsgType)
                 Return ObjectId.Null
@@ -335,10 +337,6 @@ Namespace Global.TORTERIO.TORTERIOAcadConn
             Return If(TextObj.HorizontalMode = TextHorizontalMode.TextLeft AndAlso TextObj.VerticalMode = TextVerticalMode.TextBase, TextObj.Position, TextObj.AlignmentPoint)
         End Function
 
-        Public Shared Function getTiffCoords(Obj As DBObject, PlotOrigin As Point3d, PlotSizePixel As Double(), ScaleToPixel As Double) As Point3d
-            Throw New NotImplementedException()
-        End Function
-
         ''' <summary>The angle of P1 to P2 in radians, 0 to 2 pi.</summary>
         Public Shared Function getAngle(P1 As Point3d, P2 As Point3d) As Double
             Dim a As Double = Math.Atan2(P2.Y - P1.Y, P2.X - P1.X)
@@ -392,7 +390,7 @@ Namespace Global.TORTERIO.TORTERIOAcadConn
                             Dim btr As BlockTableRecord = tr.GetObject(id, OpenMode.ForRead)
                             If Not btr.IsFromExternalReference Then Continue For
                             Dim path As String = btr.PathName
-                            If Not IO.Path.IsPathRooted(path) AndAlso Not path Like "?:*" Then path = getDirName(FullFileName) & "\" & path
+                            If Not IO.Path.IsPathRooted(path) AndAlso Not path Like "?:*" Then path = IO.Path.Combine(getDirName(FullFileName), path)
                             XRefColl.Add(path)
                         Next
                     End Using
