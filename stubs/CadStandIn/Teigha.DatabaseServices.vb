@@ -219,7 +219,7 @@ Namespace Global.Teigha.DatabaseServices
             End Get
         End Property
         Public Sub UpgradeOpen()
-            If Not IsWriteEnabled Then Database.Touch(Me, False)
+            If Not Id.IsNull Then Database.Touch(Me, False)
         End Sub
         Public Sub DowngradeOpen()
         End Sub
@@ -229,6 +229,18 @@ Namespace Global.Teigha.DatabaseServices
         Public Sub [Erase](eraseIt As Boolean)
             UpgradeOpen()
             Erased = eraseIt
+        End Sub
+        ''' <summary>The object's fields as the drawing file has them (erased ones kept), for a transaction to put back.</summary>
+        Friend Function SaveState() As List(Of String)
+            Dim f As New DwgFiler(Database, True)
+            f.Item("Erased", Erased)
+            File(f)
+            Return f.Fields
+        End Function
+        Friend Sub LoadState(state As List(Of String))
+            Dim f As New DwgFiler(Database, state)
+            f.Item("Erased", Erased)
+            File(f)
         End Sub
         ''' <summary>A copy of the object's state, sharing nothing mutable with it (lists are copied).</summary>
         Friend Overridable Function CopyState() As DBObject
@@ -284,11 +296,11 @@ Namespace Global.Teigha.DatabaseServices
                 Return FileNameValue
             End Get
         End Property
-        Public Property BlockTableId As ObjectId
-        Public Property LayerTableId As ObjectId
-        Public Property TextStyleTableId As ObjectId
-        Public Property LinetypeTableId As ObjectId
-        Public Property LayoutDictionaryId As ObjectId
+        Public ReadOnly Property BlockTableId As ObjectId
+        Public ReadOnly Property LayerTableId As ObjectId
+        Public ReadOnly Property TextStyleTableId As ObjectId
+        Public ReadOnly Property LinetypeTableId As ObjectId
+        Public ReadOnly Property LayoutDictionaryId As ObjectId
         Public Property Clayer As ObjectId
         Public Property Celtype As ObjectId
         Public Property Textstyle As ObjectId
@@ -402,11 +414,11 @@ Namespace Global.Teigha.DatabaseServices
         ''' <summary>The header values of the drawing file.</summary>
         Friend Sub FileHeader(f As DwgFiler)
             f.Item("HandSeed", NextHandle)
-            f.Item("BlockTable", BlockTableId)
-            f.Item("LayerTable", LayerTableId)
-            f.Item("TextStyleTable", TextStyleTableId)
-            f.Item("LinetypeTable", LinetypeTableId)
-            f.Item("LayoutDictionary", LayoutDictionaryId)
+            f.Item("BlockTable", _BlockTableId)
+            f.Item("LayerTable", _LayerTableId)
+            f.Item("TextStyleTable", _TextStyleTableId)
+            f.Item("LinetypeTable", _LinetypeTableId)
+            f.Item("LayoutDictionary", _LayoutDictionaryId)
             f.Item("Clayer", Clayer)
             f.Item("Celtype", Celtype)
             f.Item("Textstyle", Textstyle)
@@ -434,9 +446,9 @@ Namespace Global.Teigha.DatabaseServices
             Return obj.Id
         End Function
 
-        ''' <summary>Puts back the state a transaction saw first (Nothing: the object was new and goes).</summary>
-        Friend Sub Restore(handle As Long, state As DBObject)
-            If state Is Nothing Then objects.Remove(handle) Else objects(handle) = state
+        ''' <summary>Puts back, in place, the state a transaction saw first (Nothing: the object was new and goes).</summary>
+        Friend Sub Restore(handle As Long, state As List(Of String))
+            If state Is Nothing Then objects.Remove(handle) Else objects(handle).LoadState(state)
         End Sub
 
         ''' <summary>Records a new or changed object in the top transaction; without one the event fires at once.</summary>
@@ -464,18 +476,18 @@ Namespace Global.Teigha.DatabaseServices
             If obj Is Nothing Then Throw New Teigha.Runtime.Exception("eInvalidObjectId")
             If mode = OpenMode.ForWrite Then
                 If obj.IsErased Then Throw New Teigha.Runtime.Exception("eWasErased")
-                If Not obj.WriteEnabled Then Touch(obj, False)
+                Touch(obj, False)
             End If
             Return obj
         End Function
 
         ''' <summary>The default drawing: tables, layer "0", style "Standard", linetypes, model and paper space with their layouts.</summary>
         Private Sub BuildDefault()
-            BlockTableId = AddObject(New BlockTable, ObjectId.Null)
-            LayerTableId = AddObject(New LayerTable, ObjectId.Null)
-            TextStyleTableId = AddObject(New TextStyleTable, ObjectId.Null)
-            LinetypeTableId = AddObject(New LinetypeTable, ObjectId.Null)
-            LayoutDictionaryId = AddObject(New DBDictionary, ObjectId.Null)
+            _BlockTableId = AddObject(New BlockTable, ObjectId.Null)
+            _LayerTableId = AddObject(New LayerTable, ObjectId.Null)
+            _TextStyleTableId = AddObject(New TextStyleTable, ObjectId.Null)
+            _LinetypeTableId = AddObject(New LinetypeTable, ObjectId.Null)
+            _LayoutDictionaryId = AddObject(New DBDictionary, ObjectId.Null)
             Dim linetypes = DirectCast(Table(LinetypeTableId), LinetypeTable)
             linetypes.Add(New LinetypeTableRecord With {.Name = "ByBlock"})
             Celtype = linetypes.Add(New LinetypeTableRecord With {.Name = "ByLayer"})
@@ -520,15 +532,15 @@ Namespace Global.Teigha.DatabaseServices
     End Class
 
     ''' <summary>
-    ''' Keeps the first state of each object it opened for write or made (Nothing for new ones).
+    ''' Keeps the first state (its fields) of each object it opened for write or made (Nothing for new ones).
     ''' Commit hands them to the enclosing transaction, or fires ObjectAppended/ObjectModified when it
-    ''' is the outermost; Abort, or Dispose without Commit, puts them back.
+    ''' is the outermost; Abort, or Dispose without Commit, puts them back in place and drops the new ones.
     ''' </summary>
     Public Class Transaction
         Inherits Teigha.Runtime.RXObject
         Private ReadOnly db As Database
         Private ReadOnly parent As Transaction
-        Private ReadOnly firstStates As New Dictionary(Of Long, DBObject)
+        Private ReadOnly firstStates As New Dictionary(Of Long, List(Of String))
         Private ReadOnly created As New List(Of Long)
         Private ReadOnly modified As New List(Of Long)
         Private ended As Boolean
@@ -555,9 +567,9 @@ Namespace Global.Teigha.DatabaseServices
             If isNew Then
                 If Not firstStates.ContainsKey(h) Then firstStates(h) = Nothing
                 created.Add(h)
-            Else
-                If Not firstStates.ContainsKey(h) Then firstStates(h) = obj.CopyState()
-                If Not modified.Contains(h) Then modified.Add(h)
+            ElseIf Not firstStates.ContainsKey(h) Then
+                firstStates(h) = obj.SaveState()
+                modified.Add(h)
             End If
             obj.WriteEnabled = True
         End Sub
