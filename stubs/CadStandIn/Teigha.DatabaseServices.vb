@@ -219,7 +219,7 @@ Namespace Global.Teigha.DatabaseServices
             End Get
         End Property
         Public Sub UpgradeOpen()
-            If Not IsWriteEnabled Then Database.Touch(Me, False)
+            If Not Id.IsNull Then Database.Touch(Me, False)
         End Sub
         Public Sub DowngradeOpen()
         End Sub
@@ -229,6 +229,18 @@ Namespace Global.Teigha.DatabaseServices
         Public Sub [Erase](eraseIt As Boolean)
             UpgradeOpen()
             Erased = eraseIt
+        End Sub
+        ''' <summary>The object's fields as the drawing file has them (erased ones kept), for a transaction to put back.</summary>
+        Friend Function SaveState() As List(Of String)
+            Dim f As New DwgFiler(Database, True)
+            f.Item("Erased", Erased)
+            File(f)
+            Return f.Fields
+        End Function
+        Friend Sub LoadState(state As List(Of String))
+            Dim f As New DwgFiler(Database, state)
+            f.Item("Erased", Erased)
+            File(f)
         End Sub
         ''' <summary>A copy of the object's state, sharing nothing mutable with it (lists are copied).</summary>
         Friend Overridable Function CopyState() As DBObject
@@ -434,9 +446,9 @@ Namespace Global.Teigha.DatabaseServices
             Return obj.Id
         End Function
 
-        ''' <summary>Puts back the state a transaction saw first (Nothing: the object was new and goes).</summary>
-        Friend Sub Restore(handle As Long, state As DBObject)
-            If state Is Nothing Then objects.Remove(handle) Else objects(handle) = state
+        ''' <summary>Puts back, in place, the state a transaction saw first (Nothing: the object was new and goes).</summary>
+        Friend Sub Restore(handle As Long, state As List(Of String))
+            If state Is Nothing Then objects.Remove(handle) Else objects(handle).LoadState(state)
         End Sub
 
         ''' <summary>Records a new or changed object in the top transaction; without one the event fires at once.</summary>
@@ -464,7 +476,7 @@ Namespace Global.Teigha.DatabaseServices
             If obj Is Nothing Then Throw New Teigha.Runtime.Exception("eInvalidObjectId")
             If mode = OpenMode.ForWrite Then
                 If obj.IsErased Then Throw New Teigha.Runtime.Exception("eWasErased")
-                If Not obj.WriteEnabled Then Touch(obj, False)
+                Touch(obj, False)
             End If
             Return obj
         End Function
@@ -520,15 +532,15 @@ Namespace Global.Teigha.DatabaseServices
     End Class
 
     ''' <summary>
-    ''' Keeps the first state of each object it opened for write or made (Nothing for new ones).
+    ''' Keeps the first state (its fields) of each object it opened for write or made (Nothing for new ones).
     ''' Commit hands them to the enclosing transaction, or fires ObjectAppended/ObjectModified when it
-    ''' is the outermost; Abort, or Dispose without Commit, puts them back.
+    ''' is the outermost; Abort, or Dispose without Commit, puts them back in place and drops the new ones.
     ''' </summary>
     Public Class Transaction
         Inherits Teigha.Runtime.RXObject
         Private ReadOnly db As Database
         Private ReadOnly parent As Transaction
-        Private ReadOnly firstStates As New Dictionary(Of Long, DBObject)
+        Private ReadOnly firstStates As New Dictionary(Of Long, List(Of String))
         Private ReadOnly created As New List(Of Long)
         Private ReadOnly modified As New List(Of Long)
         Private ended As Boolean
@@ -555,9 +567,9 @@ Namespace Global.Teigha.DatabaseServices
             If isNew Then
                 If Not firstStates.ContainsKey(h) Then firstStates(h) = Nothing
                 created.Add(h)
-            Else
-                If Not firstStates.ContainsKey(h) Then firstStates(h) = obj.CopyState()
-                If Not modified.Contains(h) Then modified.Add(h)
+            ElseIf Not firstStates.ContainsKey(h) Then
+                firstStates(h) = obj.SaveState()
+                modified.Add(h)
             End If
             obj.WriteEnabled = True
         End Sub
