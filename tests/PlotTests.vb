@@ -21,14 +21,12 @@ Public Class PlotTests
         StartBehindLicence()
     End Sub
 
-    Private Shared pPluginLoaded As Boolean = False
-
     ''' <summary>
-    ''' The host loads the plug-in (its commands are registered, the licence refuses Initialize);
-    ''' then the start-up steps behind the licence run on an open drawing and the palette is shown.
+    ''' The start-up steps behind the licence on an open drawing, then the palette is shown on its main tab. The
+    ''' host's commands are not registered (Host.LoadPlugin runs Initialize, whose refusal makes
+    ''' SymbolicaLoad refuse): the tests call the command methods.
     ''' </summary>
     Friend Shared Sub StartBehindLicence()
-        If Not pPluginLoaded Then pPluginLoaded = SymbolicaHost.Host.LoadPlugin(GetType(DocCommands).Assembly) OrElse True
         If Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument Is Nothing Then SymbolicaHost.Host.NewDrawing()
         Cfg.Default.TORTERIOAcadAppsPath = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../src/Apps")) & "/"
         TORTERIO.TORTERIOAcadConn.TORTERIOAcConn.AcConnect()
@@ -37,6 +35,7 @@ Public Class PlotTests
         Symbolica_UiMain.SymbolicaInitialize.InitializeValues_PrintConfigFiles2()
         If Symbolica_UiMain.MainUI Is Nothing OrElse Symbolica_UiMain.MainUI.IsDisposed Then Symbolica_UiMain.SymbolicaInitialize.InitializeValues_UserInterface()
         Symbolica_UiMain.MainUI.FindForm().Show()
+        CType(Symbolica_UiMain.MainUI.Parent.Parent, TabControl).SelectedIndex = 0
     End Sub
 
     ''' <summary>Saves a new drawing whose model space Fill fills.</summary>
@@ -100,7 +99,7 @@ Public Class PlotTests
         Dim drawingPlotter As String = modelLayout.ConfigName
         Dim ui As UC_SymbolicaMainUI = Symbolica_UiMain.MainUI
 
-        SymbolicaHost.Host.RunCommand("AN_TempTest")
+        Symbolica_UiMain.SymbolicaCommands.AN_TempTest()
 
         Assert.Contains("ELVONIA_TiffFileOut.pc3", ui.COMB_PlotFunctions_PlotterList.Items.Cast(Of String)())
         Assert.NotEmpty(ui.COMB_PlotFunctions_PaperSizeList.Items)
@@ -127,8 +126,7 @@ Public Class PlotTests
         ui.RAD_PlotFunctions_ToTiff.PerformClick()
         ui.COMB_PlotFunctions_TiffSizeList.SelectedIndex = ui.COMB_PlotFunctions_TiffSizeList.Items.Count - 1
 
-        ui.CMD_PlotFunctions_EXEC.PerformClick()
-        SymbolicaHost.Host.RunCommand("")
+        Symbolica_UiMain.SymbolicaCommands.SymbolicaPlotInternal()
 
         Dim record As String = PlotRecord(pDir, ".TIF")
         Assert.Contains("ELVONIA_TiffFileOut.pc3", record)
@@ -140,13 +138,13 @@ Public Class PlotTests
     Public Sub PlotButton_Folder_PlotsEachDrawingOnThePlotter_MissingFolderGivesMessage()
         SymbolicaHost.Host.NewDrawing()
         Dim ui As UC_SymbolicaMainUI = Symbolica_UiMain.MainUI
-        SymbolicaHost.Host.RunCommand("AN_TempTest")
+        Symbolica_UiMain.SymbolicaCommands.AN_TempTest()
         ui.RAD_PlotFunctions_PlotMultipleDwgs.PerformClick()
         ui.RAD_PlotFunctions_ToPlotter.PerformClick()
         ui.TXT_PlotFunctions_Directory.Text = Path.Combine(pDir, "missing")
         Dim lastId As Long = TORTERIOMessaging.MessagesLastID()
 
-        SymbolicaHost.Host.RunCommand("SymbolicaPlotInternal")
+        Symbolica_UiMain.SymbolicaCommands.SymbolicaPlotInternal()
         Assert.Contains(MessagesSince(lastId), Function(m) m.Contains("No files to plot"))
 
         Dim folder As String = Path.Combine(pDir, "plans")
@@ -156,8 +154,7 @@ Public Class PlotTests
         ui.COMB_PlotFunctions_PlotterList.SelectedItem = "Print As PDF.pc3"
         ui.COMB_PlotFunctions_PaperSizeList.SelectedItem = "ISO A3 (420.00 x 297.00 mm)"
         ui.TXT_PlotFunctions_Directory.Text = folder
-        ui.CMD_PlotFunctions_EXEC.PerformClick()
-        SymbolicaHost.Host.RunCommand("")
+        Symbolica_UiMain.SymbolicaCommands.SymbolicaPlotInternal()
         For Each name As String In {"a.pdf", "b.pdf"}
             Dim record As String = File.ReadAllText(Path.Combine(folder, name))
             Assert.Contains("device=Print As PDF.pc3", record)
