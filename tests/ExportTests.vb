@@ -6,43 +6,21 @@ Imports TORTERIO.Symbolica
 Imports TORTERIO.Symbolica.SymbolicaAcad
 Imports TORTERIO.TORTERIOTools
 Imports SymbolicaHost
-Imports Settings = TORTERIO.Symbolica.My.MySettings
 
 ''' <summary>The ELVONIA export tab and the DMS export commands (issue 8), on drawings made for them.</summary>
 Public Class ExportTests
-    Private Shared pStarted As Boolean
     Private Shared ReadOnly Dir As String = Path.Combine(Path.GetTempPath, "SymbolicaExportTests")
     Private Const TitleBlock As String = "SK-EDMS_ELVONIA-PK_STANDARD_OHNE-AENDERUNGEN"
 
-    ''' <summary>The export tab after the start-up steps that Initialize would reach behind the licence, with a drawing open.</summary>
+    ''' <summary>The export tab of the palette behind the licence (TestEnv.Start, SymbolicaLoad), shown, with the tag database of the apps folder.</summary>
     Private Shared Function Tab() As UC_SymbolicaELVONIAExport
-        Symbolica_UiMain.SymbolicaCommands.SymbolicaUnLoad()
-        Settings.Default.Reset()
-        Settings.Default.TORTERIOAcadAppsPath = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../src/Apps")) & "/"
-        Settings.Default.SymbolicaLanguageCode = "en-US"
-        Settings.Default.OMVspec_TagDbConnectType = "R2_SQLITE"
-        If Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument Is Nothing Then Host.NewDrawing()
-        TORTERIO.TORTERIOAcadConn.TORTERIOAcConn.AcConnect()
-        Symbolica_UiMain.SymbolicaInitialize.InitializeValues_ResStrings()
-        Symbolica_UiMain.SymbolicaInitialize.InitializeValues_PrintConfigFiles()
-        Symbolica_UiMain.SymbolicaInitialize.InitializeValues_PrintConfigFiles2()
-        Symbolica_UiMain.SymbolicaInitialize.InitializeValues_UserInterface()
+        Start()
+        TestEnv.Settings.OMVspec_TagDbConnectType = "R2_SQLITE"
+        Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad()
         Dim t = Symbolica_UiMain.ExportUI
-        t.FindForm().Show()
-        CType(t.Parent.Parent, TabControl).SelectedTab = CType(t.Parent, TabPage)
+        PaletteTabs().SelectedTab = CType(t.Parent, TabPage)
         Return t
     End Function
-
-    ''' <summary>Runs the command's method with the answers as prompt input, then what it queued.</summary>
-    Private Shared Sub Run(command As Action, ParamArray answers() As String)
-        CadStandIn.CommandLine.AddInput(answers)
-        Try
-            command()
-            CadStandIn.CommandLine.RunSent()
-        Finally
-            CadStandIn.CommandLine.ClearInput()
-        End Try
-    End Sub
 
     ''' <summary>
     ''' An A3 sheet at 1:1: border, title block (attributes as given), revision block, the ELVONIA symbol
@@ -175,7 +153,7 @@ Public Class ExportTests
         Dim file = MakeDrawing("PDF_A3.dwg")
         FillGrid(t)
         t.CMD_ExportStart_PDF.PerformClick()
-        CadStandIn.CommandLine.RunSent()
+        Host.RunCommand("")
         Assert.True(IO.File.Exists(Left(file, file.Length - 4) & ".pdf"))
         Dim csv = DmsCsv(file)
         Assert.Equal({"PDF_A3.PDF", "RUI Fließbild Anlage 1"}, csv.Take(2))
@@ -192,10 +170,10 @@ Public Class ExportTests
     Public Sub ExportDmsCommandsWritePdfAndCsvOrCsvOnly()
         Tab()
         Dim file = MakeDrawing("DMS_A3.dwg")
-        Run(AddressOf Symbolica_UiMain.SymbolicaCommands.ExportDms_CSVOnly)
+        Host.RunCommand("ExportDmsCSVOnly")
         Assert.Equal("01", DmsCsv(file)(6))
         Assert.False(IO.File.Exists(Left(file, file.Length - 4) & ".pdf"))
-        Run(AddressOf Symbolica_UiMain.SymbolicaCommands.ExportDms)
+        Host.RunCommand("ExportDms")
         Assert.True(IO.File.Exists(Left(file, file.Length - 4) & ".pdf"))
     End Sub
 
@@ -205,7 +183,7 @@ Public Class ExportTests
         Dim a = MakeDrawing("P1-RUI_AT01_4711_A.dwg", open:=False)
         Dim b = MakeDrawing("P1-RUI_AT01_4712_A.dwg", "F=3;M=1:2", open:=False)
         MakeDrawing("HOST.dwg")
-        Run(AddressOf Symbolica_UiMain.SymbolicaCommands.ExportDmsBRICS, a, Path.Combine(Dir, "missing.dwg"), b, "")
+        Host.RunCommand("ExportDmsBRICS", a, Path.Combine(Dir, "missing.dwg"), b, "")
         Dim combined = Path.Combine(Dir, "4711_A.dwg")
         Assert.True(IO.File.Exists(Path.ChangeExtension(combined, ".pdf")))
         Assert.True(IO.File.Exists(Path.ChangeExtension(combined, ".dsd")))
@@ -227,24 +205,24 @@ Public Class ExportTests
     <Fact>
     Public Sub SetDbConnectionStoresR2TypesAndRefusesR1Types()
         Tab()
-        Dim pdsType = Settings.Default.Symbolica_PdsImport_Type
-        Run(AddressOf Symbolica_UiMain.SymbolicaCommands.ExportDms_SetDbConnection, "COMB_ConnectionType=R2_ORACLE", "TXT_ConnectionString=Data Source=tags", "TXT_QueryStr=SELECT 1", "OK")
-        Assert.Equal("R2_ORACLE", Settings.Default.OMVspec_TagDbConnectType)
-        Assert.Equal("Data Source=tags", Settings.Default.OMVspec_TagDbConnect_R2ConnStr_Oracle)
-        Assert.Equal("SELECT 1", Settings.Default.OMVspec_TagDbConnect_R2QueryStr_Oracle)
+        Dim pdsType = TestEnv.Settings.Symbolica_PdsImport_Type
+        Host.RunCommand("ExportDms_SetDbConnection", "COMB_ConnectionType=R2_ORACLE", "TXT_ConnectionString=Data Source=tags", "TXT_QueryStr=SELECT 1", "OK")
+        Assert.Equal("R2_ORACLE", TestEnv.Settings.OMVspec_TagDbConnectType)
+        Assert.Equal("Data Source=tags", TestEnv.Settings.OMVspec_TagDbConnect_R2ConnStr_Oracle)
+        Assert.Equal("SELECT 1", TestEnv.Settings.OMVspec_TagDbConnect_R2QueryStr_Oracle)
         Dim lastId = TORTERIOMessaging.MessagesLastID()
-        Run(AddressOf Symbolica_UiMain.SymbolicaCommands.ExportDms_SetDbConnection, "COMB_ConnectionType=R1_MDB", "OK")
+        Host.RunCommand("ExportDms_SetDbConnection", "COMB_ConnectionType=R1_MDB", "OK")
         Dim log = Path.Combine(Dir, "setdb.log")
         TORTERIOMessaging.exportMessages(log, TORTERIOMessaging.MsgTypes.All, False, False, True, lastId)
         Assert.Contains("R1_MDB not supported currently", IO.File.ReadAllText(log))
-        Assert.Equal(pdsType, Settings.Default.Symbolica_PdsImport_Type)
+        Assert.Equal(pdsType, TestEnv.Settings.Symbolica_PdsImport_Type)
     End Sub
 
     <Fact>
     Public Sub DrawingWithoutTitleBlockWritesNoCsvAndLogsWhy()
         Tab()
         Dim file = MakeDrawing("NOTB_A3.dwg", titleAtts:=Nothing)
-        Run(AddressOf Symbolica_UiMain.SymbolicaCommands.ExportDms_CSVOnly)
+        Host.RunCommand("ExportDmsCSVOnly")
         Assert.False(IO.File.Exists(Left(file, file.Length - 4) & "Symbolica.csv"))
         Assert.Contains("Incorrect count of titleblocks", IO.File.ReadAllText(Left(file, file.Length - 4) & "_ExportAll.log"))
     End Sub
@@ -253,7 +231,7 @@ Public Class ExportTests
     Public Sub PdfIsRefusedWhenThePaperFormatDoesNotFitTheSheet()
         Tab()
         Dim file = MakeDrawing("FMT_A3.dwg", "F=2;M=1:1")
-        Run(AddressOf Symbolica_UiMain.SymbolicaCommands.ExportDms)
+        Host.RunCommand("ExportDms")
         Assert.False(IO.File.Exists(Left(file, file.Length - 4) & ".pdf"))
         Assert.Contains("Invalid PageFormat", IO.File.ReadAllText(Left(file, file.Length - 4) & "_ExportAll.log"))
     End Sub
@@ -262,7 +240,7 @@ Public Class ExportTests
     Public Sub SymbolWhoseSapGuidDiffersFromTheTagDatabaseIsLeftOutOfTheTags()
         Tab()
         Dim file = MakeDrawing("GUID_A3.dwg", sapGuid:="WRONG-GUID")
-        Run(AddressOf Symbolica_UiMain.SymbolicaCommands.ExportDms_CSVOnly)
+        Host.RunCommand("ExportDmsCSVOnly")
         Dim tags = DmsCsv(file)(9)
         Assert.DoesNotContain("PT4711", tags)
         Assert.Contains("TT4712", tags)
