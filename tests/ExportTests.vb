@@ -16,6 +16,7 @@ Public Class ExportTests
     Private Shared Function Tab() As UC_SymbolicaELVONIAExport
         Start()
         TestEnv.Settings.OMVspec_TagDbConnectType = "R2_SQLITE"
+        TORTERIOMessaging.clearMessages()
         Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad()
         Dim t = Symbolica_UiMain.ExportUI
         PaletteTabs().SelectedTab = CType(t.Parent, TabPage)
