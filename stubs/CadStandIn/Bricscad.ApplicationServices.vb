@@ -354,6 +354,21 @@ Namespace Global.CadStandIn
 
         ''' <summary>Registers the assembly's CommandMethods and calls its IExtensionApplication.Initialize; a failed Initialize is written out and gives False.</summary>
         Public Shared Function Load(asm As Reflection.Assembly) As Boolean
+            Dim types As Type() = Register(asm)
+            For Each t In types.Where(Function(x) GetType(IExtensionApplication).IsAssignableFrom(x) AndAlso x.IsClass AndAlso Not x.IsAbstract)
+                Try
+                    CType(Activator.CreateInstance(t), IExtensionApplication).Initialize()
+                Catch ex As System.Exception
+                    Dim inner = If(TypeOf ex Is Reflection.TargetInvocationException, ex.InnerException, ex)
+                    Write(vbLf & "Failed to load " & asm.GetName.Name & ": " & t.FullName & ".Initialize: " & inner.Message & vbLf)
+                    Return False
+                End Try
+            Next
+            Return True
+        End Function
+
+        ''' <summary>Registers the assembly's CommandMethods only (tests behind the licence: Initialize's refusal would stay for the process); gives its types.</summary>
+        Public Shared Function Register(asm As Reflection.Assembly) As Type()
             Dim types As Type()
             Try
                 types = asm.GetTypes
@@ -367,16 +382,7 @@ Namespace Global.CadStandIn
                     Next
                 Next
             Next
-            For Each t In types.Where(Function(x) GetType(IExtensionApplication).IsAssignableFrom(x) AndAlso x.IsClass AndAlso Not x.IsAbstract)
-                Try
-                    CType(Activator.CreateInstance(t), IExtensionApplication).Initialize()
-                Catch ex As System.Exception
-                    Dim inner = If(TypeOf ex Is Reflection.TargetInvocationException, ex.InnerException, ex)
-                    Write(vbLf & "Failed to load " & asm.GetName.Name & ": " & t.FullName & ".Initialize: " & inner.Message & vbLf)
-                    Return False
-                End Try
-            Next
-            Return True
+            Return types
         End Function
 
         ''' <summary>Queues text as typed input ("\r" or "\n" separate the lines), run after the current command.</summary>
@@ -427,6 +433,8 @@ Namespace Global.CadStandIn
                     Publish()
                 ElseIf key.ToUpper = "REGEN" AndAlso doc IsNot Nothing Then
                     doc.Editor.Regen()
+                ElseIf key.ToUpper = "UNDO" AndAlso doc IsNot Nothing Then
+                    Undo(doc)
                 ElseIf pCommands.TryGetValue(key, method) Then
                     Dim target As Object = Nothing
                     If Not method.IsStatic AndAlso Not pInstances.TryGetValue(method.DeclaringType, target) Then
@@ -447,6 +455,18 @@ Namespace Global.CadStandIn
                 doc.OnCommandEnded(key.ToUpper)
                 If pRunning.Count = 0 Then doc.Editor.OnEnteringQuiescentState()
             End If
+        End Sub
+
+        ''' <summary>UNDO: takes the number of steps; the drawing goes back to its last undo mark (StartUndoMark).</summary>
+        Private Shared Sub Undo(doc As Bricscad.ApplicationServices.Document)
+            ReadLine("Enter the number of operations to undo <1>: ")
+            Dim com = DirectCast(doc.AcadDocument, BricscadApp.AcadDocumentClass)
+            If com.UndoMark Is Nothing Then Return
+            Dim name = doc.Database.FileNameValue
+            Teigha.DatabaseServices.DwgFile.Read(doc.Database, com.UndoMark)
+            doc.Database.FileNameValue = name
+            IO.File.Delete(com.UndoMark)
+            com.UndoMark = Nothing
         End Sub
 
         ''' <summary>-PUBLISH: the sheets of the sheet list (DSD) named at the prompt go to its target file, on the host's PDF device.</summary>
