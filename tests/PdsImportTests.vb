@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Windows.Forms
-Imports Cfg = TORTERIO.Symbolica.My.MySettings
 Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports TORTERIO.Symbolica
@@ -12,23 +11,20 @@ Imports TORTERIO.TORTERIOTools
 ''' with the shipped config database and template, and the PDF publish.
 ''' </summary>
 Public Class PdsImportTests
+    Implements IDisposable
 
     Private ReadOnly pDir As String = Path.Combine(Path.GetTempPath(), "PdsImportTests_" & Guid.NewGuid().ToString("N"))
 
     Public Sub New()
         Directory.CreateDirectory(pDir)
         PlotTests.StartBehindLicence()
-        Cfg.Default.Symbolica_SymbolBaseDirectory = Path.Combine(pDir, "Symbols")
-        Directory.CreateDirectory(Cfg.Default.Symbolica_SymbolBaseDirectory)
-        PlotTests.SaveDrawing(Path.Combine(Cfg.Default.Symbolica_SymbolBaseDirectory, "ELVONIA_WF1F01.dwg"),
-                              Sub(tr, ms)
-                                  Dim tag As New AttributeDefinition With {.Tag = "LEITUNGSNUMMER"}
-                                  ms.AppendEntity(tag)
-                                  tr.AddNewlyCreatedDBObject(tag, True)
-                              End Sub)
     End Sub
 
-    ''' <summary>A PDS drawing: a pipe line, a text, a dimension and a valve block with its line number.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        TORTERIOMessaging.clearMessages()
+    End Sub
+
+    ''' <summary>A PDS drawing: a pipe line, a text, a dimension and a valve block with its pipe class.</summary>
     Private Function MakePdsDrawing(name As String) As String
         Dim fileName As String = Path.Combine(pDir, "source", name)
         Directory.CreateDirectory(Path.GetDirectoryName(fileName))
@@ -50,7 +46,7 @@ Public Class PdsImportTests
                                   Dim valveDef As New BlockTableRecord With {.Name = "GATEVALVE"}
                                   Dim valveDefId As ObjectId = bt.Add(valveDef)
                                   tr.AddNewlyCreatedDBObject(valveDef, True)
-                                  Dim attDef As New AttributeDefinition With {.Tag = "LEITUNGSNUMMER"}
+                                  Dim attDef As New AttributeDefinition With {.Tag = "ROHRKLASSE_ELVONIA06"}
                                   valveDef.AppendEntity(attDef)
                                   tr.AddNewlyCreatedDBObject(attDef, True)
                                   Dim valve As New BlockReference(New Point3d(150, 50, 0), valveDefId)
@@ -117,7 +113,7 @@ Public Class PdsImportTests
         Assert.Empty(ents.OfType(Of Dimension)())
         Assert.Equal("X_GRA_PDS", ents.OfType(Of Line)().Single().Layer)
         Assert.Contains("Setup=ELVONIA_Model_A3_BC|", File.ReadAllText(Path.Combine(Path.GetTempPath(), "PdfExport.DSD")))
-        Assert.Equal("PDS (Dimension erase)", Cfg.Default.Symbolica_PdsImport_Type)
+        Assert.Equal("PDS (Dimension erase)", TestEnv.Settings.Symbolica_PdsImport_Type)
     End Sub
 
     <Fact>

@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Windows.Forms
-Imports Cfg = TORTERIO.Symbolica.My.MySettings
 Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Imports TORTERIO.Symbolica
@@ -13,6 +12,7 @@ Imports TORTERIO.TORTERIOTools
 ''' WritePDFAFile. The CAD stand-in's plot writes a text file recording what was plotted.
 ''' </summary>
 Public Class PlotTests
+    Implements IDisposable
 
     Private ReadOnly pDir As String = Path.Combine(Path.GetTempPath(), "PlotTests_" & Guid.NewGuid().ToString("N"))
 
@@ -21,21 +21,22 @@ Public Class PlotTests
         StartBehindLicence()
     End Sub
 
+    ''' <summary>The errors a test provokes would make a later SymbolicaLoad unload the palette.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        TORTERIOMessaging.clearMessages()
+    End Sub
+
     ''' <summary>
-    ''' The start-up steps behind the licence on an open drawing, then the palette is shown on its main tab. The
-    ''' host's commands are not registered (Host.LoadPlugin runs Initialize, whose refusal makes
-    ''' SymbolicaLoad refuse): the tests call the command methods.
+    ''' The start-up steps behind the licence (TestEnv.Start), then SymbolicaLoad shows the palette
+    ''' on its main tab; where an earlier Host.LoadPlugin in this process made SymbolicaLoad refuse,
+    ''' the palette is built and shown as SymbolicaLoad would.
     ''' </summary>
     Friend Shared Sub StartBehindLicence()
-        If Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument Is Nothing Then SymbolicaHost.Host.NewDrawing()
-        Cfg.Default.TORTERIOAcadAppsPath = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../src/Apps")) & "/"
-        TORTERIO.TORTERIOAcadConn.TORTERIOAcConn.AcConnect()
-        Symbolica_UiMain.SymbolicaInitialize.InitializeValues_ResStrings()
-        Symbolica_UiMain.SymbolicaInitialize.InitializeValues_PrintConfigFiles()
-        Symbolica_UiMain.SymbolicaInitialize.InitializeValues_PrintConfigFiles2()
-        If Symbolica_UiMain.MainUI Is Nothing OrElse Symbolica_UiMain.MainUI.IsDisposed Then Symbolica_UiMain.SymbolicaInitialize.InitializeValues_UserInterface()
+        TestEnv.Start()
+        Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad()
+        If Symbolica_UiMain.MainUI Is Nothing Then Symbolica_UiMain.SymbolicaInitialize.InitializeValues_UserInterface()
         Symbolica_UiMain.MainUI.FindForm().Show()
-        CType(Symbolica_UiMain.MainUI.Parent.Parent, TabControl).SelectedIndex = 0
+        TestEnv.PaletteTabs().SelectedIndex = 0
     End Sub
 
     ''' <summary>Saves a new drawing whose model space Fill fills.</summary>
@@ -99,21 +100,21 @@ Public Class PlotTests
         Dim drawingPlotter As String = modelLayout.ConfigName
         Dim ui As UC_SymbolicaMainUI = Symbolica_UiMain.MainUI
 
-        Symbolica_UiMain.SymbolicaCommands.AN_TempTest()
+        SymbolicaHost.Host.RunCommand("AN_TempTest")
 
         Assert.Contains("ELVONIA_TiffFileOut.pc3", ui.COMB_PlotFunctions_PlotterList.Items.Cast(Of String)())
         Assert.NotEmpty(ui.COMB_PlotFunctions_PaperSizeList.Items)
         Assert.Equal(drawingPlotter, modelLayout.ConfigName)
 
         ui.RAD_PlotFunctions_PlotMultipleDwgs.PerformClick()
-        Assert.False(Cfg.Default.AppForm_RAD_PlotFunctions_PlotCurrentDwg)
+        Assert.False(TestEnv.Settings.AppForm_RAD_PlotFunctions_PlotCurrentDwg)
         Assert.True(ui.PAN_PlotFunctions_DirSelect.Visible)
         Assert.False(ui.RAD_PlotFunctions_ToTiff.Enabled)
         ui.TXT_PlotFunctions_Directory.Text = pDir
-        Assert.Equal(pDir, Cfg.Default.Symbolica_PlotFunctionsFolder)
+        Assert.Equal(pDir, TestEnv.Settings.Symbolica_PlotFunctionsFolder)
         ui.RAD_PlotFunctions_PlotCurrentDwg.PerformClick()
         ui.RAD_PlotFunctions_ToTiff.PerformClick()
-        Assert.False(Cfg.Default.AppForm_RAD_PlotFunctions_ToPlotter)
+        Assert.False(TestEnv.Settings.AppForm_RAD_PlotFunctions_ToPlotter)
         Assert.True(ui.PAN_PlotFunctions_TiffSelect.Visible)
         Assert.False(ui.PAN_PlotFunctions_PlotterSelect.Visible)
     End Sub
@@ -126,7 +127,8 @@ Public Class PlotTests
         ui.RAD_PlotFunctions_ToTiff.PerformClick()
         ui.COMB_PlotFunctions_TiffSizeList.SelectedIndex = ui.COMB_PlotFunctions_TiffSizeList.Items.Count - 1
 
-        Symbolica_UiMain.SymbolicaCommands.SymbolicaPlotInternal()
+        ui.CMD_PlotFunctions_EXEC.PerformClick()
+        SymbolicaHost.Host.RunCommand("")
 
         Dim record As String = PlotRecord(pDir, ".TIF")
         Assert.Contains("ELVONIA_TiffFileOut.pc3", record)
@@ -138,13 +140,13 @@ Public Class PlotTests
     Public Sub PlotButton_Folder_PlotsEachDrawingOnThePlotter_MissingFolderGivesMessage()
         SymbolicaHost.Host.NewDrawing()
         Dim ui As UC_SymbolicaMainUI = Symbolica_UiMain.MainUI
-        Symbolica_UiMain.SymbolicaCommands.AN_TempTest()
+        SymbolicaHost.Host.RunCommand("AN_TempTest")
         ui.RAD_PlotFunctions_PlotMultipleDwgs.PerformClick()
         ui.RAD_PlotFunctions_ToPlotter.PerformClick()
         ui.TXT_PlotFunctions_Directory.Text = Path.Combine(pDir, "missing")
         Dim lastId As Long = TORTERIOMessaging.MessagesLastID()
 
-        Symbolica_UiMain.SymbolicaCommands.SymbolicaPlotInternal()
+        SymbolicaHost.Host.RunCommand("SymbolicaPlotInternal")
         Assert.Contains(MessagesSince(lastId), Function(m) m.Contains("No files to plot"))
 
         Dim folder As String = Path.Combine(pDir, "plans")
@@ -154,7 +156,8 @@ Public Class PlotTests
         ui.COMB_PlotFunctions_PlotterList.SelectedItem = "Print As PDF.pc3"
         ui.COMB_PlotFunctions_PaperSizeList.SelectedItem = "ISO A3 (420.00 x 297.00 mm)"
         ui.TXT_PlotFunctions_Directory.Text = folder
-        Symbolica_UiMain.SymbolicaCommands.SymbolicaPlotInternal()
+        ui.CMD_PlotFunctions_EXEC.PerformClick()
+        SymbolicaHost.Host.RunCommand("")
         For Each name As String In {"a.pdf", "b.pdf"}
             Dim record As String = File.ReadAllText(Path.Combine(folder, name))
             Assert.Contains("device=Print As PDF.pc3", record)
