@@ -112,7 +112,7 @@ Namespace Global.BricscadDb
                 Return Settings.MediaName
             End Get
             Set(value As String)
-                If Not PlotSettingsValidator.MediaNames.Contains(value) Then Throw New ArgumentException("Invalid media " & value)
+                If Not PlotSettingsValidator.MediaNames(Settings.DeviceName).Contains(value) Then Throw New ArgumentException("Invalid media " & value)
                 Settings.MediaName = value
             End Set
         End Property
@@ -164,7 +164,7 @@ Namespace Global.BricscadDb
             Return PlotSettingsValidator.DeviceNames.ToArray
         End Function
         Public Function GetCanonicalMediaNames() As Object Implements IAcadPlotConfiguration.GetCanonicalMediaNames
-            Return PlotSettingsValidator.MediaNames.ToArray
+            Return PlotSettingsValidator.MediaNames(ConfigName).ToArray
         End Function
         Public Function GetLocaleMediaName(name As String) As String Implements IAcadPlotConfiguration.GetLocaleMediaName
             Return PlotSettingsValidator.LocaleName(name)

@@ -684,10 +684,10 @@ Namespace Global.Teigha.DatabaseServices
         ''' <summary>The folder of the plotter configurations (the host sets it; Preferences.Files.PrinterConfigPath).</summary>
         Friend Shared Property PrinterConfigPath As String = IO.Path.Combine(IO.Path.GetTempPath(), "SymbolicaPlotters")
 
-        ''' <summary>The ISO A0..A4 sheets, portrait and landscape, as canonical media names.</summary>
-        Friend Shared Function MediaNames() As List(Of String)
+        ''' <summary>The device's own media (its pc3's "media=" list, e.g. "A3q_(420.00_x_297.00_MM)"), then the ISO A0..A4 sheets, portrait and landscape, as canonical media names.</summary>
+        Friend Shared Function MediaNames(Optional device As String = Nothing) As List(Of String)
             Dim sizes = {"A0", "841.00", "1189.00", "A1", "594.00", "841.00", "A2", "420.00", "594.00", "A3", "297.00", "420.00", "A4", "210.00", "297.00"}
-            Dim names As New List(Of String)
+            Dim names As New List(Of String)(Global.CadStandIn.PlotRecord.DeviceSetting(device, "media").Split({";"c}, StringSplitOptions.RemoveEmptyEntries))
             For i = 0 To sizes.Length - 1 Step 3
                 names.Add("ISO_" & sizes(i) & "_(" & sizes(i + 1) & "_x_" & sizes(i + 2) & "_MM)")
                 names.Add("ISO_" & sizes(i) & "_(" & sizes(i + 2) & "_x_" & sizes(i + 1) & "_MM)")
@@ -707,7 +707,7 @@ Namespace Global.Teigha.DatabaseServices
             If Not DeviceNames().Contains(plotDeviceName, StringComparer.OrdinalIgnoreCase) Then Throw New Teigha.Runtime.Exception("eInvalidInput: unknown device " & plotDeviceName)
             plotSet.DeviceName = plotDeviceName
             If Not String.IsNullOrEmpty(mediaName) Then
-                Dim canonical = MediaNames().FirstOrDefault(Function(m) m = mediaName OrElse LocaleName(m) = mediaName)
+                Dim canonical = MediaNames(plotDeviceName).FirstOrDefault(Function(m) m = mediaName OrElse LocaleName(m) = mediaName)
                 If canonical Is Nothing Then Throw New Teigha.Runtime.Exception("eInvalidInput: unknown media " & mediaName)
                 plotSet.MediaName = canonical
             End If
@@ -732,7 +732,7 @@ Namespace Global.Teigha.DatabaseServices
         End Sub
         Public Function GetCanonicalMediaNameList(plotSet As PlotSettings) As System.Collections.Specialized.StringCollection
             Dim list As New System.Collections.Specialized.StringCollection
-            list.AddRange(MediaNames().ToArray())
+            list.AddRange(MediaNames(plotSet.DeviceName).ToArray())
             Return list
         End Function
         Public Function GetPlotDeviceList() As System.Collections.Specialized.StringCollection
@@ -741,13 +741,14 @@ Namespace Global.Teigha.DatabaseServices
             Return list
         End Function
         Public Function GetLocaleMediaName(plotSet As PlotSettings, index As Integer) As String
-            Return LocaleName(MediaNames()(index))
+            Return LocaleName(MediaNames(plotSet.DeviceName)(index))
         End Function
         Public Function GetLocaleMediaName(plotSet As PlotSettings, canonicalName As String) As String
             Return LocaleName(canonicalName)
         End Function
-        ''' <summary>The display name of a media: "ISO A4 (210.00 x 297.00 mm)".</summary>
+        ''' <summary>The display name of a media: "ISO A4 (210.00 x 297.00 mm)"; a device's own media by its name alone ("A3q").</summary>
         Friend Shared Function LocaleName(canonicalName As String) As String
+            If Not canonicalName.StartsWith("ISO_") AndAlso canonicalName.Contains("_(") Then Return canonicalName.Substring(0, canonicalName.IndexOf("_("))
             Return canonicalName.Replace("_", " ").Replace(" MM)", " mm)")
         End Function
     End Class
