@@ -1347,6 +1347,12 @@ Public Class DocCommands
                     If CurSpace.IsWriteEnabled = False Then CurSpace = getObjectByObjectID(TrAct, CurSpace.ObjectId, OpenMode.ForWrite)
                     CurSpace.AppendEntity(tmpNewBRef)
                     TrAct.AddNewlyCreatedDBObject(tmpNewBRef, True)
+                    ' The clone carries no attribute references: each one is copied onto it.
+                    For Each tmpAttId As ObjectId In tmpRemoveBRef.AttributeCollection
+                        Dim tmpNewAtt As AttributeReference = CType(TrAct.GetObject(tmpAttId, OpenMode.ForRead), AttributeReference).Clone
+                        tmpNewBRef.AttributeCollection.AppendAttribute(tmpNewAtt)
+                        TrAct.AddNewlyCreatedDBObject(tmpNewAtt, True)
+                    Next
 
                     'A3
                     If tmpFNR = "3" Then
@@ -1453,7 +1459,6 @@ Public Class DocCommands
             If GO = True Then
                 TrAct.Commit()
             End If
-
         Catch ex As System.Exception
         Finally
             If TrAct IsNot Nothing Then
@@ -1490,7 +1495,7 @@ Public Class DocCommands
     End Function
 
     ''' <summary>
-    ''' Returns the first viewport in the space whose COM object is a paper space viewport. Returns
+    ''' Returns the first viewport in the space, after the layout's own, whose COM object is a paper space viewport. Returns
     ''' a null ObjectId when there is none or when Space is not a paper space.
     ''' </summary>
     Private Shared Function SymbolicaHeatingCircuit_getLayoutViewport(ByRef AcadDocDB As Database, ByRef TrAct As Transaction, ByRef Space As BlockTableRecord) As ObjectId
@@ -1501,7 +1506,8 @@ Public Class DocCommands
             For Each tmpDBObjId As ObjectId In Space
                 If tmpDBObjId.ObjectClass.DxfName.ToUpper = "VIEWPORT" Then
                     Dim tmpViewport As Viewport = getObjectByObjectID(TrAct, tmpDBObjId, OpenMode.ForRead)
-                    If tmpViewport.AcadObject.GetType.Equals(GetType(BricscadDb.AcadPViewportClass)) Then
+                    ' Number 1 is the layout's own paper viewport; the text layers are frozen in the one showing the model.
+                    If tmpViewport.Number > 1 AndAlso tmpViewport.AcadObject.GetType.Equals(GetType(BricscadDb.AcadPViewportClass)) Then
                         Res = tmpDBObjId
                         Exit For
                     End If
