@@ -277,7 +277,7 @@ Namespace Global.CadStandIn
     ''' The host's command line: the registered commands, the typed input that commands and prompts
     ''' read (one line each), the text queued with SendStringToExecute, and the text written back.
     ''' </summary>
-    Public NotInheritable Class CommandLine
+    Partial Public NotInheritable Class CommandLine
         Private Shared ReadOnly pCommands As New Dictionary(Of String, Reflection.MethodInfo)(StringComparer.OrdinalIgnoreCase)
         Private Shared ReadOnly pInstances As New Dictionary(Of Type, Object)
         Private Shared ReadOnly pInput As New LinkedList(Of String)
@@ -427,6 +427,7 @@ Namespace Global.CadStandIn
                     Publish()
                 ElseIf key.ToUpper = "REGEN" AndAlso doc IsNot Nothing Then
                     doc.Editor.Regen()
+                ElseIf RunHostCommand(name, key) Then
                 ElseIf pCommands.TryGetValue(key, method) Then
                     Dim target As Object = Nothing
                     If Not method.IsStatic AndAlso Not pInstances.TryGetValue(method.DeclaringType, target) Then
