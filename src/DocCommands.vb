@@ -1784,9 +1784,9 @@ Public Class DocCommands
         If tmpConfigFileName.Length > 0 Then
             Try
                 ' FILEDIA 0 makes -PUBLISH read the DSD path from the command line. Afterwards
-                ' FILEDIA is set to 1, not to its earlier value. Backslashes are turned into
+                ' FILEDIA gets its earlier value back. Backslashes are turned into
                 ' slashes because a backslash is an escape character inside LISP strings.
-                AcSendCommand("(progn (setvar ""FILEDIA"" 0)(command ""-PUBLISH"" """ & tmpConfigFileName.Replace("\", "/") & """)(setvar ""FILEDIA"" 1))" & Chr(13))
+                AcSendCommand("(progn (setvar ""FILEDIA"" 0)(command ""-PUBLISH"" """ & tmpConfigFileName.Replace("\", "/") & """)(setvar ""FILEDIA"" " & CStr(Bricscad.ApplicationServices.Application.GetSystemVariable("FILEDIA")) & "))" & Chr(13))
             Catch ex As System.Exception
                 MessageAdd("Error publishing PDF-File, Function cancelled", "TORTERIO.Symbolica.SymbolicaAcad.Symbolica_UiMain.SymbolicaCommands.createPublishConfigFile")
             End Try

@@ -115,4 +115,79 @@ Public Class HeatingTests
         Assert.Empty(PlotTests.MessagesSince(lastId))
     End Sub
 
+    ''' <summary>The entities of the layout's space, of type T.</summary>
+    Private Shared Function InLayout(Of T As Entity)(tr As Transaction, db As Database, layoutName As String) As List(Of T)
+        Dim lay = CType(tr.GetObject(CType(tr.GetObject(db.LayoutDictionaryId, OpenMode.ForRead), DBDictionary).GetAt(layoutName), OpenMode.ForRead), Layout)
+        Return CType(tr.GetObject(lay.BlockTableRecordId, OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId).Select(Function(id) tr.GetObject(id, OpenMode.ForRead)).OfType(Of T).ToList
+    End Function
+
+    <Fact>
+    Public Sub InsertStartBlock_EnglishOnTheTextLayerWithTheLayoutsCircuit_ThenMoved()
+        Dim doc = SymbolicaHost.Host.NewDrawing()
+        ' A circuit's description block in Layout1, as layout creation leaves it.
+        LayoutManager.Current.CurrentLayout = "Layout1"
+        Using tr = doc.Database.TransactionManager.StartTransaction()
+            Dim space = CType(tr.GetObject(doc.Database.CurrentSpaceId, OpenMode.ForWrite), BlockTableRecord)
+            Dim descId = TORTERIOAcTools.BlockRefInsert(tr, doc, space, Cfg.Default.OMVspec_HeatingBlockGerman.Replace("<TORTERIOAcadAppsPath>", Cfg.Default.TORTERIOAcadAppsPath), New Point3d(500, 250, 0), ObjectId.Null, New Scale3d(1), 0, True)
+            TORTERIOAcTools.BlockRefSetAttValue(tr, CType(tr.GetObject(descId, OpenMode.ForRead), BlockReference).AttributeCollection, "HEIZKREISNUMMER", "0101")
+            tr.Commit()
+        End Using
+        UI.OPT_HCLanguage_EN.PerformClick()
+
+        UI.CMD_HCBlockInsert_HCStart.PerformClick()
+        SymbolicaHost.Host.RunCommand("", "100,50")
+
+        Assert.Equal("EN", Cfg.Default.OMVspec_HeatingBlockLanguage)
+        Using tr = doc.Database.TransactionManager.StartTransaction()
+            Dim start = InLayout(Of BlockReference)(tr, doc.Database, "Layout1").Single(Function(b) b.Name = "HC_SectionStart_E")
+            Assert.Equal(New Point3d(100, 50, 0), start.Position)
+            Assert.Equal("H_ALG_TXT_BES_", start.Layer)
+            Assert.Equal(10, start.ColorIndex)
+            Dim hc = CType(tr.GetObject(start.AttributeCollection(0), OpenMode.ForRead), AttributeReference)
+            Assert.Equal("0101", hc.TextString)
+            Assert.Equal(New Point3d(101, 51, 0), hc.Position)
+        End Using
+
+        ' Model space is no layout: nothing is inserted.
+        LayoutManager.Current.CurrentLayout = "Model"
+        Dim lastId = TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID()
+        UI.CMD_HCBlockInsert_HCEnd.PerformClick()
+        SymbolicaHost.Host.RunCommand("")
+        Assert.Contains(PlotTests.MessagesSince(lastId), Function(m) m.Contains("Current Space is no Layout"))
+    End Sub
+
+    <Fact>
+    Public Sub DrawPLine_OnTheHeatingLayerInTheHeatingColourAndLinetype()
+        Dim doc = SymbolicaHost.Host.NewDrawing()
+
+        UI.CMD_HCBlockInsert_HCPLine.PerformClick()
+        SymbolicaHost.Host.RunCommand("", "0,0", "100,0", "100,50", "")
+
+        Using tr = doc.Database.TransactionManager.StartTransaction()
+            Dim pl = InLayout(Of Polyline)(tr, doc.Database, "Model").Single
+            Assert.Equal(3, pl.NumberOfVertices)
+            Assert.Equal("H_ALG_GRA_BES_", pl.Layer)
+            Assert.Equal(10, pl.ColorIndex)
+            Assert.Equal("ACAD_ISO02W100", pl.Linetype)
+            Assert.Equal(0.25, doc.Database.Celtscale)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PublishToPdf_OneFileWithEveryCircuitLayout_FiledialogRestored()
+        Dim doc = SymbolicaHost.Host.OpenDrawing(PlotTests.SaveDrawing(Path.Combine(pDir, "Iso.dwg"), Sub(tr, ms) Return))
+        LayoutManager.Current.CreateLayout("HCNR_0101")
+        LayoutManager.Current.CreateLayout("HCNR_0102")
+        Bricscad.ApplicationServices.Application.SetSystemVariable("FILEDIA", 0)
+
+        UI.CMD_HCPrint.PerformClick()
+        SymbolicaHost.Host.RunCommand("")
+
+        Dim pdf = File.ReadAllText(Path.Combine(pDir, "Iso_0101_0102.PDF"))
+        Assert.Contains("HCNR_0101", pdf)
+        Assert.Contains("HCNR_0102", pdf)
+        Assert.DoesNotContain("Layout1", pdf)
+        Assert.Equal(0, CInt(Bricscad.ApplicationServices.Application.GetSystemVariable("FILEDIA")))
+    End Sub
+
 End Class
