@@ -8,6 +8,12 @@ Imports Cmd = CadStandIn.CommandLine
 
 ''' <summary>The main tab's drawing tools: each button through the relay (SymbolicaCommand) on a drawing made for it.</summary>
 Public Class MainTabTests
+    Implements IDisposable
+
+    ''' <summary>Leaves no message behind that would make a later test's SymbolicaLoad unload the palette.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        TORTERIOMessaging.clearMessages()
+    End Sub
 
 #Region "Helpers"
     Private Shared ReadOnly Property UI As UC_SymbolicaMainUI
@@ -16,16 +22,15 @@ Public Class MainTabTests
         End Get
     End Property
 
-    ''' <summary>The palette behind the licence (the host registers the commands; its Initialize stops at the licence) and a new drawing.</summary>
-    Private Shared pLoaded As Boolean
+    ''' <summary>
+    ''' The palette behind the licence and a new drawing: TestEnv's start-up steps, then the palette
+    ''' built and shown as SymbolicaLoad does (which refuses for the process once a test has let the
+    ''' licence refuse Initialize).
+    ''' </summary>
     Private Shared Function Start() As Document
-        If Not pLoaded Then pLoaded = True : SymbolicaHost.Host.LoadPlugin(GetType(Symbolica_UiMain).Assembly)
-        If UI Is Nothing OrElse UI.IsDisposed Then
-            Global.TORTERIO.Symbolica.My.Settings.TORTERIOAcadAppsPath = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../src/Apps")) & "/"
-            Symbolica_UiMain.SymbolicaInitialize.InitializeValues_ResStrings()
-            Symbolica_UiMain.SymbolicaInitialize.InitializeValues_UserInterface()
-            UI.FindForm().Show()
-        End If
+        TestEnv.Start()
+        Symbolica_UiMain.SymbolicaInitialize.InitializeValues_UserInterface()
+        UI.FindForm().Show()
         Return SymbolicaHost.Host.NewDrawing()
     End Function
 
@@ -297,7 +302,7 @@ Public Class MainTabTests
     Public Sub XRefBorders_FreezeAndThawTheLayersOfTheSetting()
         Dim doc = Start()
         AddLayers(doc.Database, "XR|X_SKO_FRAME", "XR|X_BRA_1", "XR|PIPES")
-        Global.TORTERIO.Symbolica.My.Settings.OMVspec_XRefBorderLayersToFreeze = "*|X_SKO_*;*|X_LEG_*;*|X_BRA_*"
+        TestEnv.Settings.OMVspec_XRefBorderLayersToFreeze = "*|X_SKO_*;*|X_LEG_*;*|X_BRA_*"
 
         Click(UI.CMD_XRefBordersVisibleOFF)
         Assert.True(Layer(doc.Database, "XR|X_SKO_FRAME").IsFrozen)
@@ -331,9 +336,9 @@ Public Class MainTabTests
         Click(UI.CMD_XRefLayerColorDialog)
 
         ' Greys are shown as the default colour, and written so after OK.
-        Assert.Equal(Global.TORTERIO.Symbolica.My.Settings.OMVspec_XRefLayerColorDefault.ToArgb, CType(listed, Drawing.Color).ToArgb)
+        Assert.Equal(TestEnv.Settings.OMVspec_XRefLayerColorDefault.ToArgb, CType(listed, Drawing.Color).ToArgb)
         Assert.Equal("0,0,255", Layer(doc.Database, "XR|PIPES").Color.ToString)
-        Dim grey = Global.TORTERIO.Symbolica.My.Settings.OMVspec_XRefLayerColorDefault
+        Dim grey = TestEnv.Settings.OMVspec_XRefLayerColorDefault
         Assert.Equal(grey.R & "," & grey.G & "," & grey.B, Layer(doc.Database, "XR|FRAME").Color.ToString)
         IO.File.Delete(xref)
     End Sub
@@ -355,15 +360,8 @@ Public Class MainTabTests
     Public Sub TextLesbar_TurnsUpsideDownTextsByTheExportConfig()
         Dim doc = Start()
         Dim h = Draw(doc, New DBText With {.Position = New Point3d(10, 10, 0), .TextString = "AB", .Height = 2.5, .Rotation = Math.PI})
-        ' Written here while the export tab's config folder ships none.
-        Dim cfg = IO.Path.Combine(Symbolica_UiMain.ExportUI.CfgFullDirName, "TextLesbar.cfg")
-        Dim written = Not IO.File.Exists(cfg)
-        If written Then IO.File.WriteAllText(cfg, "LAYER=*" & vbCrLf & "MINANGLE=90" & vbCrLf & "MAXANGLE=270" & vbCrLf)
-        Try
-            Click(UI.CMD_TextLesbarStart)
-        Finally
-            If written Then IO.File.Delete(cfg)
-        End Try
+
+        Click(UI.CMD_TextLesbarStart)
 
         Assert.Equal(0.0, Read(Of DBText)(doc, h(0)).Rotation Mod (2 * Math.PI), 6)
     End Sub
@@ -379,7 +377,7 @@ Public Class MainTabTests
 
         Assert.Equal(0.8, Atts(doc, br)("T1").WidthFactor)
         Assert.Equal(1.0, Atts(doc, br)("T2").WidthFactor)
-        Assert.Equal(0.8, Global.TORTERIO.Symbolica.My.Settings.Symbolica_AttSetWidth_LastInput)
+        Assert.Equal(0.8, TestEnv.Settings.Symbolica_AttSetWidth_LastInput)
     End Sub
 
     <Fact>
@@ -588,12 +586,12 @@ Public Class MainTabTests
         Assert.Contains("Unknown command ""(AttExt_EQUIP)""", Click(UI.CMD_ElvoniaInternal_AttExtEquipmentStart))
 
         ' The layer-structure dialog's button is enabled by its apps folder; its DLL is not installed.
-        Dim apps = Global.TORTERIO.Symbolica.My.Settings.TORTERIOAcadAppsPath
+        Dim apps = TestEnv.Settings.TORTERIOAcadAppsPath
         Dim tmpApps = IO.Path.Combine(IO.Path.GetTempPath(), "maintab_apps") & "/"
         IO.Directory.CreateDirectory(tmpApps & "TORTERIO_LayerStrukturDialog")
-        Global.TORTERIO.Symbolica.My.Settings.TORTERIOAcadAppsPath = tmpApps
+        TestEnv.Settings.TORTERIOAcadAppsPath = tmpApps
         UI.setOwnCombos(Nothing)
-        Global.TORTERIO.Symbolica.My.Settings.TORTERIOAcadAppsPath = apps
+        TestEnv.Settings.TORTERIOAcadAppsPath = apps
         Click(UI.CMD_LayerStrukturDialog)
         Assert.Contains("module not installed", MessagesSince(mark))
         IO.Directory.Delete(tmpApps, True)
