@@ -12,14 +12,14 @@ Public Class ExportTests
     Private Shared ReadOnly Dir As String = Path.Combine(Path.GetTempPath, "SymbolicaExportTests")
     Private Const TitleBlock As String = "SK-EDMS_ELVONIA-PK_STANDARD_OHNE-AENDERUNGEN"
 
-    ''' <summary>The export tab of the palette behind the licence (TestEnv.Start, SymbolicaLoad), shown, with the tag database of the apps folder.</summary>
-    Private Shared Function Tab() As UC_SymbolicaELVONIAExport
+    ''' <summary>The export tab of the palette behind the licence (TestEnv.Start, SymbolicaLoad), shown unless show is False, with the tag database of the apps folder.</summary>
+    Private Shared Function Tab(Optional show As Boolean = True) As UC_SymbolicaELVONIAExport
         Start()
         TestEnv.Settings.OMVspec_TagDbConnectType = "R2_SQLITE"
         TORTERIOMessaging.clearMessages()
         Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad()
         Dim t = Symbolica_UiMain.ExportUI
-        PaletteTabs().SelectedTab = CType(t.Parent, TabPage)
+        If show Then PaletteTabs().SelectedTab = CType(t.Parent, TabPage)
         Return t
     End Function
 
@@ -168,8 +168,8 @@ Public Class ExportTests
     End Sub
 
     <Fact>
-    Public Sub ExportDmsCommandsWritePdfAndCsvOrCsvOnly()
-        Tab()
+    Public Sub ExportDmsCommandsWritePdfAndCsvOrCsvOnlyWithTheTabNotShown()
+        Tab(show:=False)
         Dim file = MakeDrawing("DMS_A3.dwg")
         Host.RunCommand("ExportDmsCSVOnly")
         Assert.Equal("01", DmsCsv(file)(6))
