@@ -143,7 +143,6 @@ Namespace Global.Teigha.DatabaseServices
     Public Class DBText
         Inherits Teigha.DatabaseServices.Entity
         Friend TextValue As String = ""
-        Friend StyleId As ObjectId
 
         Friend Overrides ReadOnly Property DxfName As String
             Get
@@ -165,22 +164,13 @@ Namespace Global.Teigha.DatabaseServices
         Public Property Rotation As Double
         Public Property HorizontalMode As TextHorizontalMode
         Public Property VerticalMode As TextVerticalMode
-        ''' <summary>The text style; the database's current style while none is set.</summary>
-        Public Property TextStyleId As ObjectId
-            Get
-                Return If(StyleId.IsNull AndAlso Database IsNot Nothing, Database.Textstyle, StyleId)
-            End Get
-            Set(value As ObjectId)
-                StyleId = value
-            End Set
-        End Property
 
         ''' <summary>Copies the text values (not the tag or the identity) from another text.</summary>
         Friend Sub CopyTextFrom(src As DBText)
             Layer = src.Layer : Color = src.Color : Linetype = src.Linetype : Visible = src.Visible
             TextValue = src.TextValue : Position = src.Position : AlignmentPoint = src.AlignmentPoint
             Height = src.Height : WidthFactor = src.WidthFactor : Rotation = src.Rotation
-            HorizontalMode = src.HorizontalMode : VerticalMode = src.VerticalMode : StyleId = src.StyleId
+            HorizontalMode = src.HorizontalMode : VerticalMode = src.VerticalMode
         End Sub
 
         Friend Overrides Sub Transform(m As Matrix3d)
@@ -218,7 +208,6 @@ Namespace Global.Teigha.DatabaseServices
             f.Item("Rotation", Rotation)
             f.Item("HorizontalMode", HorizontalMode)
             f.Item("VerticalMode", VerticalMode)
-            f.Item("Style", StyleId)
         End Sub
     End Class
 
@@ -230,13 +219,11 @@ Namespace Global.Teigha.DatabaseServices
             End Get
         End Property
         Public Property Tag As String = ""
-        Public Property Prompt As String = ""
         Public Property Invisible As Boolean
         Public Property Constant As Boolean
         Friend Overrides Sub File(f As DwgFiler)
             MyBase.File(f)
             f.Item("Tag", _Tag)
-            f.Item("Prompt", _Prompt)
             f.Item("Invisible", _Invisible)
             f.Item("Constant", _Constant)
         End Sub
@@ -534,10 +521,6 @@ Namespace Global.Teigha.DatabaseServices
             Throw New Teigha.Runtime.Exception("eInvalidInput")
         End Function
 
-        Public Function GetClosestPointTo(givenPoint As Point3d, extend As Boolean) As Point3d
-            Return Segments().Select(Function(s) Nearest(s, givenPoint, extend)).OrderBy(Function(p) p.DistanceTo(givenPoint)).First()
-        End Function
-
         Private Shared Function Nearest(s As Point3d(), p As Point3d, extend As Boolean) As Point3d
             Dim d = s(0).GetVectorTo(s(1))
             Dim l2 = d.X * d.X + d.Y * d.Y + d.Z * d.Z
@@ -610,20 +593,14 @@ Namespace Global.Teigha.DatabaseServices
                 Return VertexList.Count
             End Get
         End Property
-        Public Property Closed As Boolean
         Public Sub AddVertexAt(index As Integer, pt As Point2d, bulge As Double, startWidth As Double, endWidth As Double)
             VertexList.Insert(index, New Point3d(pt.X, pt.Y, If(VertexList.Count > 0, VertexList(0).Z, 0)))
         End Sub
         Public Function GetPoint2dAt(index As Integer) As Point2d
             Return New Point2d(VertexList(index).X, VertexList(index).Y)
         End Function
-        Public Function GetPoint3dAt(index As Integer) As Point3d
-            Return VertexList(index)
-        End Function
         Friend Overrides Function Vertices() As List(Of Point3d)
-            Dim v = New List(Of Point3d)(VertexList)
-            If Closed AndAlso v.Count > 1 Then v.Add(v(0))
-            Return v
+            Return New List(Of Point3d)(VertexList)
         End Function
         Friend Overrides Sub Transform(m As Matrix3d)
             VertexList = VertexList.Select(Function(p) p.TransformBy(m)).ToList()
@@ -636,7 +613,6 @@ Namespace Global.Teigha.DatabaseServices
         Friend Overrides Sub File(f As DwgFiler)
             MyBase.File(f)
             f.Item("Vertices", VertexList)
-            f.Item("Closed", Closed)
         End Sub
     End Class
 
@@ -677,9 +653,6 @@ Namespace Global.Teigha.DatabaseServices
                 If Not FrozenLayers.Contains(layerIds.Current) Then FrozenLayers.Add(layerIds.Current)
             End While
         End Sub
-        Public Function IsLayerFrozenInViewport(layerId As ObjectId) As Boolean
-            Return FrozenLayers.Contains(layerId)
-        End Function
         Friend Overrides Function CopyState() As DBObject
             Dim c = DirectCast(MyBase.CopyState(), Viewport)
             c.FrozenLayers = New List(Of ObjectId)(FrozenLayers)
@@ -711,16 +684,11 @@ Namespace Global.Teigha.DatabaseServices
     ''' <summary>A dimension (what the code does with them is erase them).</summary>
     Public MustInherit Class Dimension
         Inherits Teigha.DatabaseServices.Entity
-        Public Property DimensionText As String = ""
         Friend Overrides ReadOnly Property DxfName As String
             Get
                 Return "DIMENSION"
             End Get
         End Property
-        Friend Overrides Sub File(f As DwgFiler)
-            MyBase.File(f)
-            f.Item("Text", _DimensionText)
-        End Sub
     End Class
 
     ''' <summary>A dimension along the line between two points, its line through DimLinePoint.</summary>
@@ -732,7 +700,6 @@ Namespace Global.Teigha.DatabaseServices
             Me.XLine1Point = xLine1Point
             Me.XLine2Point = xLine2Point
             Me.DimLinePoint = dimLinePoint
-            Me.DimensionText = dimensionText
         End Sub
         Public Property XLine1Point As Point3d
         Public Property XLine2Point As Point3d
@@ -772,10 +739,6 @@ Namespace Global.Teigha.DatabaseServices
         Public Sub AddPoint(pt As Point3d)
             _MinPoint = New Point3d(Math.Min(MinPoint.X, pt.X), Math.Min(MinPoint.Y, pt.Y), Math.Min(MinPoint.Z, pt.Z))
             _MaxPoint = New Point3d(Math.Max(MaxPoint.X, pt.X), Math.Max(MaxPoint.Y, pt.Y), Math.Max(MaxPoint.Z, pt.Z))
-        End Sub
-        Public Sub AddExtents(src As Extents3d)
-            AddPoint(src.MinPoint)
-            AddPoint(src.MaxPoint)
         End Sub
     End Structure
 

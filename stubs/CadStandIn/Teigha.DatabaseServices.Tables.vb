@@ -163,11 +163,6 @@ Namespace Global.Teigha.DatabaseServices
                 Return LayoutIdValue
             End Get
         End Property
-        Public ReadOnly Property HasAttributeDefinitions As Boolean
-            Get
-                Return Entities().OfType(Of AttributeDefinition)().Any()
-            End Get
-        End Property
         Public Function AppendEntity(entity As Entity) As ObjectId
             If Database Is Nothing Then Throw New Teigha.Runtime.Exception("eNoDatabase")
             UpgradeOpen()
@@ -298,11 +293,9 @@ Namespace Global.Teigha.DatabaseServices
         End Property
         Public Property FileName As String = ""
         Public Property Font As Teigha.GraphicsInterface.FontDescriptor = New Teigha.GraphicsInterface.FontDescriptor("", False, False, 0, 0)
-        Public Property TextSize As Double
         Friend Overrides Sub File(f As DwgFiler)
             MyBase.File(f)
             f.Item("FileName", _FileName)
-            f.Item("TextSize", _TextSize)
             Dim face = _Font.TypeFace, bold = _Font.Bold, italic = _Font.Italic, charset = _Font.CharacterSet, pitch = _Font.PitchAndFamily
             f.Item("TypeFace", face)
             f.Item("Bold", bold)

@@ -47,7 +47,7 @@ Namespace Global.Teigha.DatabaseServices
         End Property
         Public ReadOnly Property ObjectClass As RXClass
             Get
-                Return If(Target Is Nothing, Nothing, New RXClass(Target.DxfName, Target.GetType().Name))
+                Return If(Target Is Nothing, Nothing, New RXClass(Target.DxfName))
             End Get
         End Property
         Public ReadOnly Property Database As Database
@@ -220,8 +220,6 @@ Namespace Global.Teigha.DatabaseServices
         End Property
         Public Sub UpgradeOpen()
             If Not Id.IsNull Then Database.Touch(Me, False)
-        End Sub
-        Public Sub DowngradeOpen()
         End Sub
         Public Sub [Erase]()
             [Erase](True)
@@ -526,9 +524,6 @@ Namespace Global.Teigha.DatabaseServices
                 Return Active.Count
             End Get
         End Property
-        Public Function GetObject(id As ObjectId, mode As OpenMode) As DBObject
-            Return TopTransaction.GetObject(id, mode)
-        End Function
     End Class
 
     ''' <summary>
@@ -551,9 +546,6 @@ Namespace Global.Teigha.DatabaseServices
         End Sub
 
         Public Function GetObject(id As ObjectId, mode As OpenMode) As DBObject
-            Return db.Open(id, mode)
-        End Function
-        Public Function GetObject(id As ObjectId, mode As OpenMode, openErased As Boolean) As DBObject
             Return db.Open(id, mode)
         End Function
 

@@ -16,12 +16,6 @@ Namespace Global.Teigha.Geometry
             End Get
         End Property
 
-        Public Shared ReadOnly Property Identity As Matrix3d
-            Get
-                Return New Matrix3d(New Double() {1, 0, 0, 0, 0, 1, 0, 0, 0, 0, 1, 0, 0, 0, 0, 1})
-            End Get
-        End Property
-
         Public Shared Function Displacement(v As Vector3d) As Matrix3d
             Return New Matrix3d(New Double() {1, 0, 0, v.X, 0, 1, 0, v.Y, 0, 0, 1, v.Z, 0, 0, 0, 1})
         End Function
@@ -63,14 +57,6 @@ Namespace Global.Teigha.Geometry
             Next
             Return New Matrix3d(r)
         End Operator
-
-        Public Function PostMultiplyBy(rightSide As Matrix3d) As Matrix3d
-            Return Me * rightSide
-        End Function
-
-        Public Function PreMultiplyBy(leftSide As Matrix3d) As Matrix3d
-            Return leftSide * Me
-        End Function
 
         ''' <summary>Applies the matrix to (x, y, z, w); w = 1 for points, 0 for vectors.</summary>
         Friend Function Apply(x As Double, y As Double, z As Double, w As Double) As Double()
@@ -198,11 +184,6 @@ Namespace Global.Teigha.Geometry
         Public ReadOnly Property X As Double
         Public ReadOnly Property Y As Double
         Public ReadOnly Property Z As Double
-        Public Shared ReadOnly Property XAxis As Vector3d
-            Get
-                Return New Vector3d(1, 0, 0)
-            End Get
-        End Property
         Public Shared ReadOnly Property ZAxis As Vector3d
             Get
                 Return New Vector3d(0, 0, 1)
@@ -213,7 +194,7 @@ Namespace Global.Teigha.Geometry
                 Return Math.Sqrt(X * X + Y * Y + Z * Z)
             End Get
         End Property
-        Public Function GetNormal() As Vector3d
+        Friend Function GetNormal() As Vector3d
             Dim l = Length
             Return If(l = 0, Me, Me * (1 / l))
         End Function

@@ -9,10 +9,10 @@ Namespace Global.Teigha.GraphicsInterface
             Me.PitchAndFamily = pitchAndFamily
         End Sub
         Public ReadOnly Property TypeFace As String
-        Public ReadOnly Property Bold As Boolean
+        Friend ReadOnly Property Bold As Boolean
         Public ReadOnly Property Italic As Boolean
-        Public ReadOnly Property CharacterSet As Integer
-        Public ReadOnly Property PitchAndFamily As Integer
+        Friend ReadOnly Property CharacterSet As Integer
+        Friend ReadOnly Property PitchAndFamily As Integer
     End Structure
 
 End Namespace

@@ -7,18 +7,12 @@ Namespace Global.Teigha.Runtime
         NoBlockEditor = 33554432
     End Enum
 
-    <AttributeUsage(AttributeTargets.Method, AllowMultiple:=True)>
     Public Class CommandMethodAttribute
         Inherits System.Attribute
         Public Sub New(globalName As String)
-            Me.GlobalName = globalName
         End Sub
         Public Sub New(globalName As String, flags As CommandFlags)
-            Me.GlobalName = globalName
-            Me.Flags = flags
         End Sub
-        Public ReadOnly Property GlobalName As String
-        Public ReadOnly Property Flags As CommandFlags
     End Class
 
     Public MustInherit Class DisposableWrapper
@@ -53,12 +47,10 @@ Namespace Global.Teigha.Runtime
     ''' <summary>Run-time class of a drawing object; DxfName is its DXF type ("TEXT", "INSERT", ...).</summary>
     Public Class RXClass
         Inherits Teigha.Runtime.RXObject
-        Friend Sub New(dxfName As String, name As String)
+        Friend Sub New(dxfName As String)
             Me.DxfName = dxfName
-            Me.Name = name
         End Sub
         Public ReadOnly Property DxfName As String
-        Public ReadOnly Property Name As String
     End Class
 
     Public Class RXObject
