@@ -577,7 +577,7 @@ Namespace Global.Teigha.DatabaseServices
         End Sub
     End Class
 
-    ''' <summary>A lightweight polyline of straight segments (bulges are kept but drawn straight).</summary>
+    ''' <summary>A lightweight polyline of straight segments (bulges and widths are not kept).</summary>
     Public Class Polyline
         Inherits Teigha.DatabaseServices.Curve
         Friend VertexList As New List(Of Point3d)
