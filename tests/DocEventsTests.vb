@@ -14,8 +14,8 @@ Imports Host = SymbolicaHost.Host
 Public Class DocEventsTests
 
     Public Sub New()
-        ExchangeTests.StartBehindLicence()
-        Symbolica_UiMain.SymbolicaInitialize.InitializeValues_AcadEvents()
+        TestEnv.Start()
+        Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad()
     End Sub
 
     Private Shared Function AddText(doc As Document, text As String, x As Double, y As Double) As ObjectId
@@ -126,15 +126,11 @@ Public Class DocEventsTests
         Host.RunCommand("INSERT")
         Assert.Equal({under}, doc.Editor.SelectImplied().Value.GetObjectIds())
 
-        TORTERIO.Symbolica.My.Settings.Symbolica_GripGeomAfterInsert = False
-        Try
-            doc.Editor.SetImpliedSelection(New ObjectId() {})
-            InsertSymbol(doc, pump, 0, 0)
-            Host.RunCommand("INSERT")
-            Assert.Empty(If(doc.Editor.SelectImplied().Value?.GetObjectIds(), {}))
-        Finally
-            TORTERIO.Symbolica.My.Settings.Symbolica_GripGeomAfterInsert = True
-        End Try
+        TestEnv.Settings.Symbolica_GripGeomAfterInsert = False
+        doc.Editor.SetImpliedSelection(New ObjectId() {})
+        InsertSymbol(doc, pump, 0, 0)
+        Host.RunCommand("INSERT")
+        Assert.Empty(If(doc.Editor.SelectImplied().Value?.GetObjectIds(), {}))
     End Sub
 
     <Fact>

@@ -19,16 +19,7 @@ Public Class ExchangeTests
 
     Public Sub New()
         IO.Directory.CreateDirectory(IO.Path.Combine(Src, "xref"))
-        StartBehindLicence()
-    End Sub
-
-    ''' <summary>Until the shared TestEnv lands: the apps folder and the start-up steps behind the licence.</summary>
-    Friend Shared Sub StartBehindLicence()
-        TORTERIO.Symbolica.My.Settings.Reset()
-        TORTERIO.Symbolica.My.Settings.TORTERIOAcadAppsPath = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../src/Apps")) & "/"
-        TORTERIO.Symbolica.My.Settings.SymbolicaLanguageCode = "en-US"
-        If Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument Is Nothing Then SymbolicaHost.Host.NewDrawing()
-        Symbolica_UiMain.SymbolicaInitialize.InitializeValues_ResStrings()
+        TestEnv.Start()
         Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad()
     End Sub
 
@@ -38,14 +29,9 @@ Public Class ExchangeTests
 
     ''' <summary>The exchange tab, shown as the palette's current tab the way the user selects it.</summary>
     Private Shared Function ShowExchangeTab() As UC_SymbolicaELVONIADwgToPartner
-        Dim tab = Symbolica_UiMain.ExchangeUI
-        Dim page As Control = tab
-        Do Until page Is Nothing OrElse TypeOf page.Parent Is TabControl
-            page = page.Parent
-        Loop
-        If page IsNot Nothing Then CType(page.Parent, TabControl).SelectedTab = CType(page, TabPage)
+        TestEnv.PaletteTabs().SelectedTab = CType(Symbolica_UiMain.ExchangeUI.Parent, TabPage)
         Application.DoEvents()
-        Return tab
+        Return Symbolica_UiMain.ExchangeUI
     End Function
 
     ''' <summary>
@@ -164,8 +150,8 @@ Public Class ExchangeTests
         tab.CMD_CheckAll.PerformClick()
         Assert.Equal(2, tab.CHKLstBox_DwgsToPrepare.CheckedItems.Count)
         tab.TXT_Prepare_DestDir.Text = Dest
-        Assert.Equal(Src, TORTERIO.Symbolica.My.Settings.Symbolica_AppFormELVONIADwgPrepareSource)
-        Assert.Equal(Dest, TORTERIO.Symbolica.My.Settings.Symbolica_AppFormELVONIADwgPrepareDest)
+        Assert.Equal(Src, TestEnv.Settings.Symbolica_AppFormELVONIADwgPrepareSource)
+        Assert.Equal(Dest, TestEnv.Settings.Symbolica_AppFormELVONIADwgPrepareDest)
     End Sub
 
     <Fact>
@@ -233,15 +219,15 @@ Public Class ExchangeTests
         Dim since = TORTERIO.TORTERIOTools.TORTERIOMessaging.MessagesLastID()
         Dim start As Action = Sub() tab.CMD_PrepareStart.PerformClick()
 
-        Assert.Empty(Answering(DialogResult.No, Nothing, start))
+        Assert.Empty(TestEnv.ClosingDialogs(start))
         Assert.Contains("no projectnumber defined", MessagesSince(since))
 
         tab.TXT_PrepareProjNr.Text = "Q9"
-        Assert.Equal({"Destination-directory contains DWG-files, delete?"}, Answering(DialogResult.No, Nothing, start))
+        Assert.Equal({"Destination-directory contains DWG-files, delete?"}, TestEnv.ClosingDialogs(start))
         Assert.Equal({IO.Path.Combine(Dest, "old.dwg")}, IO.Directory.GetFiles(Dest, "*", IO.SearchOption.AllDirectories))
 
         tab.TXT_Prepare_DestDir.Text = IO.Path.Combine(Root, "missing")
-        Assert.Equal({"Destination-directory does not exist, create it?"}, Answering(DialogResult.No, Nothing, start))
+        Assert.Equal({"Destination-directory does not exist, create it?"}, TestEnv.ClosingDialogs(start))
         Assert.False(IO.Directory.Exists(IO.Path.Combine(Root, "missing")))
     End Sub
 
@@ -251,7 +237,7 @@ Public Class ExchangeTests
         WriteDrawing(IO.Path.Combine(Src, "xref", "P1_200_01.dwg"), {TitleBlock & "|ZNR=200"})
         WriteDrawing(IO.Path.Combine(Src, "other", "P1_201_01.dwg"), {TitleBlock & "|ZNR=201"})
         WriteDrawing(IO.Path.Combine(Src, "P1_100_01.dwg"), {TitleBlock & "|MRP-NR=P1;AE=01"}, "xref\P1_200_01.dwg", "other\P1_201_01.dwg")
-        TORTERIO.Symbolica.My.Settings.Symbolica_DwgPrepare_ContinueOnXRefError = False
+        TestEnv.Settings.Symbolica_DwgPrepare_ContinueOnXRefError = False
         Dim tab = ShowExchangeTab()
         tab.TXT_Prepare_Directory.Text = Src
         tab.TXT_Prepare_DestDir.Text = Dest
@@ -276,7 +262,7 @@ Public Class ExchangeTests
     Public Sub AnXrefWithoutPathOrABracketInARevisionBlockNameDoNotSpoilTheCopy()
         WriteDrawing(IO.Path.Combine(Src, "xref", "P1_200_01.dwg"), {TitleBlock & "|ZNR=200"})
         WriteDrawing(IO.Path.Combine(Src, "P1_100_01.dwg"), {TitleBlock & "|MRP-NR=P1;AE=01", "REV[A]|DAT=2026-01-01"}, "LOST=", "xref\P1_200_01.dwg")
-        TORTERIO.Symbolica.My.Settings.OMVspec_RevisionBlockNames = "REV[A]"
+        TestEnv.Settings.OMVspec_RevisionBlockNames = "REV[A]"
         Dim tab = ShowExchangeTab()
         tab.TXT_Prepare_Directory.Text = Src
         tab.TXT_Prepare_DestDir.Text = Dest
@@ -291,11 +277,10 @@ Public Class ExchangeTests
     <Fact>
     Public Sub CompareAndOpenOriginalAnswerNotAvailable()
         Dim tab = ShowExchangeTab()
-        Dim said = Answering(DialogResult.OK, Nothing,
-                             Sub()
-                                 tab.CMD_DrawingCompareStart.PerformClick()
-                                 tab.CMD_OpenOrigDrawing.PerformClick()
-                             End Sub)
+        Dim said = TestEnv.ClosingDialogs(Sub()
+                                              tab.CMD_DrawingCompareStart.PerformClick()
+                                              tab.CMD_OpenOrigDrawing.PerformClick()
+                                          End Sub)
         Assert.Equal({"Function 'ELVONIADwgToPartner/DrawingCompareStart' not available in BricsCAD, cancelled.",
                       "Function 'ELVONIADwgToPartner/OpenOrigDrawing' not available in BricsCAD, cancelled."}, said)
     End Sub
