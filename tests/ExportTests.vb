@@ -6,50 +6,29 @@ Imports TORTERIO.Symbolica
 Imports TORTERIO.Symbolica.SymbolicaAcad
 Imports TORTERIO.TORTERIOTools
 Imports SymbolicaHost
-Imports Settings = TORTERIO.Symbolica.My.MySettings
 
 ''' <summary>The ELVONIA export tab and the DMS export commands (issue 8), on drawings made for them.</summary>
-Partial Public Class ExportTests
-    Private Shared pStarted As Boolean
+Public Class ExportTests
     Private Shared ReadOnly Dir As String = Path.Combine(Path.GetTempPath, "SymbolicaExportTests")
     Private Const TitleBlock As String = "SK-EDMS_ELVONIA-PK_STANDARD_OHNE-AENDERUNGEN"
 
-    ''' <summary>The export tab after the start-up steps that Initialize would reach behind the licence, with a drawing open.</summary>
+    ''' <summary>The export tab of the palette behind the licence (TestEnv.Start, SymbolicaLoad), shown, with the tag database of the apps folder.</summary>
     Private Shared Function Tab() As UC_SymbolicaELVONIAExport
-        Symbolica_UiMain.SymbolicaCommands.SymbolicaUnLoad()
-        Settings.Default.Reset()
-        Settings.Default.TORTERIOAcadAppsPath = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../src/Apps")) & "/"
-        Settings.Default.SymbolicaLanguageCode = "en-US"
-        Settings.Default.OMVspec_TagDbConnectType = "R2_SQLITE"
-        If Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument Is Nothing Then Host.NewDrawing()
-        TORTERIO.TORTERIOAcadConn.TORTERIOAcConn.AcConnect()
-        Symbolica_UiMain.SymbolicaInitialize.InitializeValues_ResStrings()
-        Symbolica_UiMain.SymbolicaInitialize.InitializeValues_PrintConfigFiles()
-        Symbolica_UiMain.SymbolicaInitialize.InitializeValues_PrintConfigFiles2()
-        Symbolica_UiMain.SymbolicaInitialize.InitializeValues_UserInterface()
+        Start()
+        TestEnv.Settings.OMVspec_TagDbConnectType = "R2_SQLITE"
+        TORTERIOMessaging.clearMessages()
+        Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad()
         Dim t = Symbolica_UiMain.ExportUI
-        t.FindForm().Show()
-        CType(t.Parent.Parent, TabControl).SelectedTab = CType(t.Parent, TabPage)
+        PaletteTabs().SelectedTab = CType(t.Parent, TabPage)
         Return t
     End Function
-
-    ''' <summary>Runs the command's method with the answers as prompt input, then what it queued.</summary>
-    Private Shared Sub Run(command As Action, ParamArray answers() As String)
-        CadStandIn.CommandLine.AddInput(answers)
-        Try
-            command()
-            CadStandIn.CommandLine.RunSent()
-        Finally
-            CadStandIn.CommandLine.ClearInput()
-        End Try
-    End Sub
 
     ''' <summary>
     ''' An A3 sheet at 1:1: border, title block (attributes as given), revision block, the ELVONIA symbol
     ''' PT 4711 with the SAP GUID given, a text TT4712 on the COO text layer and a block with a text
     ''' and no attributes. Saved under name in the test folder; opened when open is True.
     ''' </summary>
-    Private Shared Function MakeDrawing(name As String, Optional titleAtts As String = "F=3", Optional sapGuid As String = "", Optional open As Boolean = True) As String
+    Private Shared Function MakeDrawing(name As String, Optional titleAtts As String = "F=3;M=1:1", Optional sapGuid As String = "", Optional open As Boolean = True) As String
         Directory.CreateDirectory(Dir)
         Dim file = Path.Combine(Dir, name)
         For Each old In Directory.GetFiles(Dir, Path.GetFileNameWithoutExtension(name) & "*")
@@ -68,7 +47,7 @@ Partial Public Class ExportTests
                     Append(tr, ms, New Line(corners(i), corners((i + 1) Mod 4)))
                 Next
                 If titleAtts IsNot Nothing Then
-                    Insert(tr, bt, ms, TitleBlock, New Point3d(240, 0, 0), "BEZEICHNUNG=RUI Fließbild Anlage 1;ZNR=H4711-001;MRP-NR=0ABD002.07;AE=01;ANLCODE=AT01;AG=M1;M=1:1;AUSFUEHRUNGSQUALITAET=Standard;TAGNR=;" & titleAtts)
+                    Insert(tr, bt, ms, TitleBlock, New Point3d(240, 0, 0), "BEZEICHNUNG=RUI Fließbild Anlage 1;ZNR=H4711-001;MRP-NR=0ABD002.07;AE=01;ANLCODE=AT01;AG=M1;AUSFUEHRUNGSQUALITAET=Standard;TAGNR=;" & titleAtts)
                 End If
                 Insert(tr, bt, ms, "SK-EDMS_AENDERUNG_BLOCK", New Point3d(240, 60, 0), "G_AE=02")
                 Insert(tr, bt, ms, "ELV_MESS", New Point3d(100, 150, 0), "MESSGROESSE_ELVONIA01=PT;NUMMER_ELVONIA02=4711;TAG_NUMMER_NORM=;SAPGUID_ELVONIA=" & sapGuid)
@@ -175,12 +154,16 @@ Partial Public Class ExportTests
         Dim file = MakeDrawing("PDF_A3.dwg")
         FillGrid(t)
         t.CMD_ExportStart_PDF.PerformClick()
-        CadStandIn.CommandLine.RunSent()
+        Host.RunCommand("")
         Assert.True(IO.File.Exists(Left(file, file.Length - 4) & ".pdf"))
         Dim csv = DmsCsv(file)
         Assert.Equal({"PDF_A3.PDF", "RUI Fließbild Anlage 1"}, csv.Take(2))
         Assert.Contains("5F0C2A1E-0001", csv(9))
-        Using tr = Host.OpenDrawing(file).Database.TransactionManager.StartTransaction()
+        Dim db = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
+        Using tr = db.TransactionManager.StartTransaction()
+            Dim bt As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
+            Assert.Equal(1, CType(tr.GetObject(bt("ELV_LABEL"), OpenMode.ForRead), BlockTableRecord).GetBlockReferenceIds(True, False).Count)
+            Assert.Equal("", CType(tr.GetObject(db.Textstyle, OpenMode.ForRead), TextStyleTableRecord).Font.TypeFace)
         End Using
     End Sub
 
@@ -188,10 +171,10 @@ Partial Public Class ExportTests
     Public Sub ExportDmsCommandsWritePdfAndCsvOrCsvOnly()
         Tab()
         Dim file = MakeDrawing("DMS_A3.dwg")
-        Run(AddressOf Symbolica_UiMain.SymbolicaCommands.ExportDms_CSVOnly)
+        Host.RunCommand("ExportDmsCSVOnly")
         Assert.Equal("01", DmsCsv(file)(6))
         Assert.False(IO.File.Exists(Left(file, file.Length - 4) & ".pdf"))
-        Run(AddressOf Symbolica_UiMain.SymbolicaCommands.ExportDms)
+        Host.RunCommand("ExportDms")
         Assert.True(IO.File.Exists(Left(file, file.Length - 4) & ".pdf"))
     End Sub
 
@@ -201,7 +184,7 @@ Partial Public Class ExportTests
         Dim a = MakeDrawing("P1-RUI_AT01_4711_A.dwg", open:=False)
         Dim b = MakeDrawing("P1-RUI_AT01_4712_A.dwg", "F=3;M=1:2", open:=False)
         MakeDrawing("HOST.dwg")
-        Run(AddressOf Symbolica_UiMain.SymbolicaCommands.ExportDmsBRICS, a, Path.Combine(Dir, "missing.dwg"), b, "")
+        Host.RunCommand("ExportDmsBRICS", a, Path.Combine(Dir, "missing.dwg"), b, "")
         Dim combined = Path.Combine(Dir, "4711_A.dwg")
         Assert.True(IO.File.Exists(Path.ChangeExtension(combined, ".pdf")))
         Assert.True(IO.File.Exists(Path.ChangeExtension(combined, ".dsd")))
@@ -211,7 +194,11 @@ Partial Public Class ExportTests
             Using tr = db.TransactionManager.StartTransaction()
                 Dim layouts As DBDictionary = tr.GetObject(db.LayoutDictionaryId, OpenMode.ForRead)
                 Assert.True(layouts.Contains("P1-RUI_AT01_4711_A"))
-                Assert.True(layouts.Contains("P1-RUI_AT01_4712_A"))
+                Dim lay As Layout = tr.GetObject(layouts.GetAt("P1-RUI_AT01_4712_A"), OpenMode.ForRead)
+                Assert.Equal("ISO_A3_(420.00_x_297.00_MM)", lay.CanonicalMediaName)
+                Dim xref As BlockReference = (From id As ObjectId In CType(tr.GetObject(lay.BlockTableRecordId, OpenMode.ForRead), BlockTableRecord)
+                                              Select tr.GetObject(id, OpenMode.ForRead)).OfType(Of BlockReference).Single
+                Assert.Equal(0.5, xref.ScaleFactors.X)
             End Using
         End Using
     End Sub
@@ -219,24 +206,24 @@ Partial Public Class ExportTests
     <Fact>
     Public Sub SetDbConnectionStoresR2TypesAndRefusesR1Types()
         Tab()
-        Dim pdsType = Settings.Default.Symbolica_PdsImport_Type
-        Run(AddressOf Symbolica_UiMain.SymbolicaCommands.ExportDms_SetDbConnection, "COMB_ConnectionType=R2_ORACLE", "TXT_ConnectionString=Data Source=tags", "TXT_QueryStr=SELECT 1", "OK")
-        Assert.Equal("R2_ORACLE", Settings.Default.OMVspec_TagDbConnectType)
-        Assert.Equal("Data Source=tags", Settings.Default.OMVspec_TagDbConnect_R2ConnStr_Oracle)
-        Assert.Equal("SELECT 1", Settings.Default.OMVspec_TagDbConnect_R2QueryStr_Oracle)
+        Dim pdsType = TestEnv.Settings.Symbolica_PdsImport_Type
+        Host.RunCommand("ExportDms_SetDbConnection", "COMB_ConnectionType=R2_ORACLE", "TXT_ConnectionString=Data Source=tags", "TXT_QueryStr=SELECT 1", "OK")
+        Assert.Equal("R2_ORACLE", TestEnv.Settings.OMVspec_TagDbConnectType)
+        Assert.Equal("Data Source=tags", TestEnv.Settings.OMVspec_TagDbConnect_R2ConnStr_Oracle)
+        Assert.Equal("SELECT 1", TestEnv.Settings.OMVspec_TagDbConnect_R2QueryStr_Oracle)
         Dim lastId = TORTERIOMessaging.MessagesLastID()
-        Run(AddressOf Symbolica_UiMain.SymbolicaCommands.ExportDms_SetDbConnection, "COMB_ConnectionType=R1_MDB", "OK")
+        Host.RunCommand("ExportDms_SetDbConnection", "COMB_ConnectionType=R1_MDB", "OK")
         Dim log = Path.Combine(Dir, "setdb.log")
         TORTERIOMessaging.exportMessages(log, TORTERIOMessaging.MsgTypes.All, False, False, True, lastId)
         Assert.Contains("R1_MDB not supported currently", IO.File.ReadAllText(log))
-        Assert.Equal(pdsType, Settings.Default.Symbolica_PdsImport_Type)
+        Assert.Equal(pdsType, TestEnv.Settings.Symbolica_PdsImport_Type)
     End Sub
 
     <Fact>
     Public Sub DrawingWithoutTitleBlockWritesNoCsvAndLogsWhy()
         Tab()
         Dim file = MakeDrawing("NOTB_A3.dwg", titleAtts:=Nothing)
-        Run(AddressOf Symbolica_UiMain.SymbolicaCommands.ExportDms_CSVOnly)
+        Host.RunCommand("ExportDmsCSVOnly")
         Assert.False(IO.File.Exists(Left(file, file.Length - 4) & "Symbolica.csv"))
         Assert.Contains("Incorrect count of titleblocks", IO.File.ReadAllText(Left(file, file.Length - 4) & "_ExportAll.log"))
     End Sub
@@ -244,8 +231,8 @@ Partial Public Class ExportTests
     <Fact>
     Public Sub PdfIsRefusedWhenThePaperFormatDoesNotFitTheSheet()
         Tab()
-        Dim file = MakeDrawing("FMT_A3.dwg", "F=2")
-        Run(AddressOf Symbolica_UiMain.SymbolicaCommands.ExportDms)
+        Dim file = MakeDrawing("FMT_A3.dwg", "F=2;M=1:1")
+        Host.RunCommand("ExportDms")
         Assert.False(IO.File.Exists(Left(file, file.Length - 4) & ".pdf"))
         Assert.Contains("Invalid PageFormat", IO.File.ReadAllText(Left(file, file.Length - 4) & "_ExportAll.log"))
     End Sub
@@ -254,7 +241,7 @@ Partial Public Class ExportTests
     Public Sub SymbolWhoseSapGuidDiffersFromTheTagDatabaseIsLeftOutOfTheTags()
         Tab()
         Dim file = MakeDrawing("GUID_A3.dwg", sapGuid:="WRONG-GUID")
-        Run(AddressOf Symbolica_UiMain.SymbolicaCommands.ExportDms_CSVOnly)
+        Host.RunCommand("ExportDmsCSVOnly")
         Dim tags = DmsCsv(file)(9)
         Assert.DoesNotContain("PT4711", tags)
         Assert.Contains("TT4712", tags)
