@@ -135,9 +135,9 @@ Public Class DocEventsTests
 
     <Fact>
     Public Sub EventsWorkAgainAfterUnloadAndLoadAndAfterTheDmsExport()
-        Symbolica_UiMain.SymbolicaCommands.SymbolicaUnLoad()
-        Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad()
-        Symbolica_UiMain.SymbolicaCommands.ExportDms_CSVOnly()
+        Host.RunCommand("SymbolicaUnLoad")
+        Host.RunCommand("SymbolicaLoad")
+        Host.RunCommand("ExportDmsCSVOnly")
         Assert.True(DocEvents.EventsActive)
         Dim doc = Host.NewDrawing()
         Dim symbol = InsertSymbol(doc, AddText(doc, "Pump P-101", 50, 0), 0, 0)
