@@ -751,7 +751,6 @@ Namespace Global.Teigha.DatabaseServices
 
     Public Enum LineWeight
         ByLayer = -1
-        ByBlock = -2
         ByLineWeightDefault = -3
     End Enum
 

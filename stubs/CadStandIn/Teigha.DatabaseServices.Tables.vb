@@ -407,7 +407,6 @@ Namespace Global.Teigha.DatabaseServices
     End Class
 
     Public Enum PlotPaperUnit
-        Inches = 0
         Millimeters = 1
         Pixels = 2
     End Enum
@@ -415,16 +414,10 @@ Namespace Global.Teigha.DatabaseServices
     Public Enum PlotRotation
         Degrees000 = 0
         Degrees090 = 1
-        Degrees180 = 2
-        Degrees270 = 3
     End Enum
 
     Public Enum PlotType
-        Display = 0
         Extents = 1
-        Limits = 2
-        View = 3
-        Window = 4
         Layout = 5
     End Enum
 

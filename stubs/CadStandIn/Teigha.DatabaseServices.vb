@@ -631,7 +631,6 @@ Namespace Global.Teigha.DatabaseServices
 
     Public Enum UnitsValue
         Undefined = 0
-        Inches = 1
         Millimeters = 4
     End Enum
 

@@ -156,9 +156,6 @@ Namespace Global.Teigha.Geometry
             items.Add(p)
             Return items.Count - 1
         End Function
-        Public Sub Clear()
-            items.Clear()
-        End Sub
     End Class
 
     Public Structure Scale3d
