@@ -653,6 +653,9 @@ Namespace Global.Teigha.DatabaseServices
                 If Not FrozenLayers.Contains(layerIds.Current) Then FrozenLayers.Add(layerIds.Current)
             End While
         End Sub
+        Public Function IsLayerFrozenInViewport(layerId As ObjectId) As Boolean
+            Return FrozenLayers.Contains(layerId)
+        End Function
         Friend Overrides Function CopyState() As DBObject
             Dim c = DirectCast(MyBase.CopyState(), Viewport)
             c.FrozenLayers = New List(Of ObjectId)(FrozenLayers)
