@@ -78,7 +78,9 @@ Public Class PaletteTests
         Assert.Equal("de-AT", Settings.SymbolicaLanguageCode)
         Assert.Equal({"Hauptmenü", "ELVONIA-Export", "Einstellungen", "Entwicklungsumgebung", "DWG-Austausch"}, TabTitles())
         Assert.Equal("Entwicklungsumgebung", Find(Of Label)(PaletteTabs().TabPages(3), "L_Caption01").Text)
-        Assert.Equal("Version der Exportkonfiguration", Symbolica_UiMain.ExportUI.ToolTipMain.GetToolTip(Find(Of ComboBox)(Symbolica_UiMain.ExportUI, "COMB_ExportConfigVersion")))
+        Dim versions = Find(Of ComboBox)(Symbolica_UiMain.ExportUI, "COMB_ExportConfigVersion")
+        Assert.Equal("Version der Exportkonfiguration", Symbolica_UiMain.ExportUI.ToolTipMain.GetToolTip(versions))
+        Assert.StartsWith("Listet die Ordner", Symbolica_UiMain.ExportUI.ToolTipSubInfo.GetToolTip(versions))
     End Sub
 
     <Fact>
