@@ -2,6 +2,7 @@
 ' commands MOVE and PLINE, and the small part of its LISP that the plug-in sends: (progn ...),
 ' (setvar "NAME" value), (handent "hex") and (command "NAME" args ...), whose arguments are typed
 ' at the command's prompts; prompts they leave open are answered from the input, as by a user.
+' An expression with a function the host doesn't know is told as an unknown command.
 Imports Teigha.DatabaseServices
 Imports Teigha.Geometry
 Namespace Global.CadStandIn
@@ -12,7 +13,8 @@ Namespace Global.CadStandIn
                 Try
                     Evaluate(ReadExpression(name, 0))
                 Catch ex As InvalidOperationException
-                    Write("; error: " & ex.Message & vbLf)
+                    ' A function the host doesn't know: told like an unknown command.
+                    Return False
                 End Try
                 Return True
             End If
