@@ -220,7 +220,8 @@ Public Class SymbolicaPlot
                         If PlotToPlotter Then
                             AcadDoc.AcadDocument.Plot.PlotToDevice()
                         Else
-                            FullFileName = IO.Path.ChangeExtension(AcadDoc.Database.Filename, If(PlotConfigName.ToUpper = My.Settings.ELVONIATiffPlotPC3Name.ToUpper, ".TIF", ".PDF"))
+                            ' A heating-circuit layout's file is named after it ("a_HCNR_12.TIF"), so each row keeps its own.
+                            FullFileName = IO.Path.ChangeExtension(AcadDoc.Database.Filename, Nothing) & If(String.IsNullOrWhiteSpace(HeatingCircuitLayoutsName), "", "_" & HeatingCircuitLayoutsName.Trim) & If(PlotConfigName.ToUpper = My.Settings.ELVONIATiffPlotPC3Name.ToUpper, ".TIF", ".PDF")
                             AcadDoc.AcadDocument.Plot.PlotToFile(FullFileName)
                         End If
 
