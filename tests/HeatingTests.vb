@@ -12,6 +12,7 @@ Imports TORTERIO.TORTERIOAcadConn
 ''' drawing whose title block names the pipe, with the shipped circuit list and symbol drawings.
 ''' </summary>
 Public Class HeatingTests
+    Implements IDisposable
 
     Private ReadOnly pDir As String = Path.Combine(Path.GetTempPath(), "HeatingTests_" & Guid.NewGuid().ToString("N"))
 
@@ -19,6 +20,11 @@ Public Class HeatingTests
         Directory.CreateDirectory(pDir)
         PlotTests.StartBehindLicence()
         Cfg.Default.OMVspec_HeatingBlockLanguage = "DE"
+    End Sub
+
+    ''' <summary>The errors a test provokes would make a later SymbolicaLoad unload the palette.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        TORTERIO.TORTERIOTools.TORTERIOMessaging.clearMessages()
     End Sub
 
     Private Shared ReadOnly Property UI As UC_SymbolicaMainUI
@@ -113,6 +119,8 @@ Public Class HeatingTests
             Next
         End Using
         Assert.Empty(PlotTests.MessagesSince(lastId))
+        ' Each layout was plotted to a file of its own.
+        Assert.True(File.Exists(Path.Combine(pDir, "Iso_HCNR_0101.TIF")) AndAlso File.Exists(Path.Combine(pDir, "Iso_HCNR_0103.TIF")))
     End Sub
 
     ''' <summary>The entities of the layout's space, of type T.</summary>
