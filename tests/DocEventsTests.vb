@@ -98,6 +98,18 @@ Public Class DocEventsTests
     End Sub
 
     <Fact>
+    Public Sub AnAttributeChangedOutsideACommandIsRecalculatedWhenTheSelectionChanges()
+        Dim doc = Host.NewDrawing()
+        Dim symbol = InsertSymbol(doc, AddText(doc, "Pump P-101", 50, 0), 0, 0)
+        Host.RunCommand("INSERT")
+        Att(doc, symbol, "REF", AddText(doc, "Valve V-7", 80, 0).Handle.ToString)
+        doc.Editor.SetImpliedSelection({symbol})
+        Assert.Equal("Valve V-7", Att(doc, symbol, "BEZEICHNUNG"))
+        ' The user's next command hands the gripped objects on (EnteringQuiescentState).
+        Host.RunCommand("REGEN")
+    End Sub
+
+    <Fact>
     Public Sub EventsFollowTheActiveDrawingAndStayWhenAnotherDrawingCloses()
         Dim first = Host.NewDrawing()
         Dim firstText = AddText(first, "Pump P-1", 50, 0)
