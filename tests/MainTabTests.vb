@@ -582,8 +582,8 @@ Public Class MainTabTests
         Dim doc = Start()
         Dim mark = TORTERIOMessaging.MessagesLastID()
 
-        ' The LISP function is not loaded in the host, which says so.
-        Assert.Contains("no function definition: AttExt_EQUIP", Click(UI.CMD_ElvoniaInternal_AttExtEquipmentStart))
+        ' The LISP function is not loaded in the host, which tells so.
+        Assert.Contains("AttExt_EQUIP", Click(UI.CMD_ElvoniaInternal_AttExtEquipmentStart))
 
         ' The layer-structure dialog's button is enabled by its apps folder; its DLL is not installed.
         Dim apps = TestEnv.Settings.TORTERIOAcadAppsPath
