@@ -54,7 +54,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
         Dim BT01 As Teigha.DatabaseServices.BlockTable
         BT01 = TrAct.GetObject(AcadDocDb.BlockTableId, Teigha.DatabaseServices.OpenMode.ForRead)
         Dim objId01 As Teigha.DatabaseServices.ObjectId
-        objId01 = BT01.Item(My.Settings.OMVspec_RevisionBlockNames)
+        If BT01.Has(My.Settings.OMVspec_RevisionBlockNames) Then objId01 = BT01.Item(My.Settings.OMVspec_RevisionBlockNames)
         If objId01.IsValid AndAlso Not objId01.IsErased Then
             Dim BTR01 As Teigha.DatabaseServices.BlockTableRecord
             BTR01 = TORTERIOAcTools.getObjectByObjectID(TrAct, objId01, Teigha.DatabaseServices.OpenMode.ForRead)
