@@ -22,11 +22,11 @@ Public Class ExportTests
     End Function
 
     ''' <summary>
-    ''' An A3 sheet at 1:1: border, title block (attributes as given), revision block, the ELVONIA symbol
+    ''' An A3 sheet at 1:1: border, title block (attributes as given), revision block (unless revision is False), the ELVONIA symbol
     ''' PT 4711 with the SAP GUID given, a text TT4712 on the COO text layer and a block with a text
     ''' and no attributes. Saved under name in the test folder; opened when open is True.
     ''' </summary>
-    Private Shared Function MakeDrawing(name As String, Optional titleAtts As String = "F=3;M=1:1", Optional sapGuid As String = "", Optional open As Boolean = True) As String
+    Private Shared Function MakeDrawing(name As String, Optional titleAtts As String = "AE=01;F=3;M=1:1", Optional sapGuid As String = "", Optional open As Boolean = True, Optional revision As Boolean = True) As String
         Directory.CreateDirectory(Dir)
         Dim file = Path.Combine(Dir, name)
         For Each old In Directory.GetFiles(Dir, Path.GetFileNameWithoutExtension(name) & "*")
@@ -45,9 +45,9 @@ Public Class ExportTests
                     Append(tr, ms, New Line(corners(i), corners((i + 1) Mod 4)))
                 Next
                 If titleAtts IsNot Nothing Then
-                    Insert(tr, bt, ms, TitleBlock, New Point3d(240, 0, 0), "BEZEICHNUNG=RUI Fließbild Anlage 1;ZNR=H4711-001;MRP-NR=0ABD002.07;AE=01;ANLCODE=AT01;AG=M1;AUSFUEHRUNGSQUALITAET=Standard;TAGNR=;" & titleAtts)
+                    Insert(tr, bt, ms, TitleBlock, New Point3d(240, 0, 0), "BEZEICHNUNG=RUI Fließbild Anlage 1;ZNR=H4711-001;MRP-NR=0ABD002.07;ANLCODE=AT01;AG=M1;AUSFUEHRUNGSQUALITAET=Standard;TAGNR=;" & titleAtts)
                 End If
-                Insert(tr, bt, ms, "SK-EDMS_AENDERUNG_BLOCK", New Point3d(240, 60, 0), "G_AE=02")
+                If revision Then Insert(tr, bt, ms, "SK-EDMS_AENDERUNG_BLOCK", New Point3d(240, 60, 0), "G_AE=02")
                 Insert(tr, bt, ms, "ELV_MESS", New Point3d(100, 150, 0), "MESSGROESSE_ELVONIA01=PT;NUMMER_ELVONIA02=4711;TAG_NUMMER_NORM=;SAPGUID_ELVONIA=" & sapGuid)
                 Insert(tr, bt, ms, "ELV_LABEL", New Point3d(50, 50, 0), "")
                 Dim txt As New DBText With {.TextString = "TT4712", .Position = New Point3d(200, 200, 0), .Height = 2.5, .Layer = "X_EDM_TXT_____"}
@@ -180,7 +180,7 @@ Public Class ExportTests
     Public Sub ExportDmsBricsCombinesTheDrawingsInLayoutsAndPublishesThePdf()
         Tab()
         Dim a = MakeDrawing("P1-RUI_AT01_4711_A.dwg", open:=False)
-        Dim b = MakeDrawing("P1-RUI_AT01_4712_A.dwg", "F=3;M=1:2", open:=False)
+        Dim b = MakeDrawing("P1-RUI_AT01_4712_A.dwg", "AE=01;F=3;M=1:2", open:=False)
         MakeDrawing("HOST.dwg")
         Host.RunCommand("ExportDmsBRICS", a, Path.Combine(Dir, "missing.dwg"), b, "")
         Dim combined = Path.Combine(Dir, "4711_A.dwg")
@@ -229,7 +229,7 @@ Public Class ExportTests
     <Fact>
     Public Sub PdfIsRefusedWhenThePaperFormatDoesNotFitTheSheet()
         Tab()
-        Dim file = MakeDrawing("FMT_A3.dwg", "F=2;M=1:1")
+        Dim file = MakeDrawing("FMT_A3.dwg", "AE=01;F=2;M=1:1")
         Host.RunCommand("ExportDms")
         Assert.False(IO.File.Exists(Left(file, file.Length - 4) & ".pdf"))
         Assert.Contains("Invalid PageFormat", IO.File.ReadAllText(Left(file, file.Length - 4) & "_ExportAll.log"))
@@ -243,5 +243,15 @@ Public Class ExportTests
         Dim tags = DmsCsv(file)(9)
         Assert.DoesNotContain("PT4711", tags)
         Assert.Contains("TT4712", tags)
+    End Sub
+    <Fact>
+    Public Sub RevisionNumberIsTheRevisionBlocksOrZeroWhenTheTitleBlockHasNone()
+        Tab()
+        Dim file = MakeDrawing("REV_A3.dwg", "AE=;F=3;M=1:1")
+        Host.RunCommand("ExportDmsCSVOnly")
+        Assert.Equal("02", DmsCsv(file)(6))
+        file = MakeDrawing("NOREV_A3.dwg", "AE=;F=3;M=1:1", revision:=False)
+        Host.RunCommand("ExportDmsCSVOnly")
+        Assert.Equal("00", DmsCsv(file)(6))
     End Sub
 End Class
