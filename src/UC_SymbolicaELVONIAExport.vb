@@ -101,7 +101,6 @@ Partial Public Class UC_SymbolicaELVONIAExport
         'COMB_ExportConfigVersion
         '
         resources.ApplyResources(Me.COMB_ExportConfigVersion, "COMB_ExportConfigVersion")
-        Me.COMB_ExportConfigVersion.Dock = System.Windows.Forms.DockStyle.Fill
         Me.COMB_ExportConfigVersion.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.COMB_ExportConfigVersion.FormattingEnabled = True
         Me.COMB_ExportConfigVersion.Name = "COMB_ExportConfigVersion"
@@ -111,8 +110,6 @@ Partial Public Class UC_SymbolicaELVONIAExport
         'CMD_DwgPropsNext
         '
         resources.ApplyResources(Me.CMD_DwgPropsNext, "CMD_DwgPropsNext")
-        Me.CMD_DwgPropsNext.Dock = System.Windows.Forms.DockStyle.Bottom
-        Me.CMD_DwgPropsNext.Height = 26
         Me.CMD_DwgPropsNext.FlatAppearance.MouseOverBackColor = System.Drawing.Color.SkyBlue
         Me.CMD_DwgPropsNext.Name = "CMD_DwgPropsNext"
         Me.ToolTipMain.SetToolTip(Me.CMD_DwgPropsNext, resources.GetString("CMD_DwgPropsNext.ToolTip"))
@@ -122,8 +119,6 @@ Partial Public Class UC_SymbolicaELVONIAExport
         'CMD_ExportStart
         '
         resources.ApplyResources(Me.CMD_ExportStart, "CMD_ExportStart")
-        Me.CMD_ExportStart.Dock = System.Windows.Forms.DockStyle.Left
-        Me.CMD_ExportStart.Width = 120
         Me.CMD_ExportStart.FlatAppearance.MouseOverBackColor = System.Drawing.Color.SkyBlue
         Me.CMD_ExportStart.Name = "CMD_ExportStart"
         Me.ToolTipMain.SetToolTip(Me.CMD_ExportStart, resources.GetString("CMD_ExportStart.ToolTip"))
@@ -133,8 +128,6 @@ Partial Public Class UC_SymbolicaELVONIAExport
         'Panel2
         '
         resources.ApplyResources(Me.Panel2, "Panel2")
-        Me.Panel2.Dock = System.Windows.Forms.DockStyle.Top
-        Me.Panel2.Height = 4
         Me.Panel2.Name = "Panel2"
         '
         'Panel1
@@ -144,15 +137,11 @@ Partial Public Class UC_SymbolicaELVONIAExport
         Me.Panel1.Controls.Add(Me.Label5)
         Me.Panel1.Controls.Add(Me.Label1)
         resources.ApplyResources(Me.Panel1, "Panel1")
-        Me.Panel1.Dock = System.Windows.Forms.DockStyle.Top
-        Me.Panel1.Height = 48
         Me.Panel1.Name = "Panel1"
         '
         'PAN_ExportConfigVersion
         '
         resources.ApplyResources(Me.PAN_ExportConfigVersion, "PAN_ExportConfigVersion")
-        Me.PAN_ExportConfigVersion.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.PAN_ExportConfigVersion.Bounds = New System.Drawing.Rectangle(100, 20, 94, 23)
         Me.PAN_ExportConfigVersion.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
         Me.PAN_ExportConfigVersion.Controls.Add(Me.COMB_ExportConfigVersion)
         Me.PAN_ExportConfigVersion.Name = "PAN_ExportConfigVersion"
@@ -161,22 +150,17 @@ Partial Public Class UC_SymbolicaELVONIAExport
         '
         Me.Label5.BackColor = System.Drawing.SystemColors.ControlDark
         resources.ApplyResources(Me.Label5, "Label5")
-        Me.Label5.Dock = System.Windows.Forms.DockStyle.Top
-        Me.Label5.Height = 18
         Me.Label5.ForeColor = System.Drawing.SystemColors.InactiveBorder
         Me.Label5.Name = "Label5"
         '
         'Label1
         '
         resources.ApplyResources(Me.Label1, "Label1")
-        Me.Label1.Bounds = New System.Drawing.Rectangle(2, 24, 96, 17)
         Me.Label1.Name = "Label1"
         '
         'Panel3
         '
         resources.ApplyResources(Me.Panel3, "Panel3")
-        Me.Panel3.Dock = System.Windows.Forms.DockStyle.Top
-        Me.Panel3.Height = 4
         Me.Panel3.Name = "Panel3"
         '
         'Panel4
@@ -186,23 +170,18 @@ Partial Public Class UC_SymbolicaELVONIAExport
         Me.Panel4.Controls.Add(Me.CMD_DwgPropsNext)
         Me.Panel4.Controls.Add(Me.PG_DwgProps)
         resources.ApplyResources(Me.Panel4, "Panel4")
-        Me.Panel4.Dock = System.Windows.Forms.DockStyle.Fill
         Me.Panel4.Name = "Panel4"
         '
         'Label2
         '
         Me.Label2.BackColor = System.Drawing.SystemColors.ControlDark
         resources.ApplyResources(Me.Label2, "Label2")
-        Me.Label2.Dock = System.Windows.Forms.DockStyle.Top
-        Me.Label2.Height = 18
         Me.Label2.ForeColor = System.Drawing.SystemColors.InactiveBorder
         Me.Label2.Name = "Label2"
         '
         'PG_DwgProps
         '
         resources.ApplyResources(Me.PG_DwgProps, "PG_DwgProps")
-        Me.PG_DwgProps.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.PG_DwgProps.BringToFront()
         Me.PG_DwgProps.Name = "PG_DwgProps"
         Me.PG_DwgProps.PropertySort = System.Windows.Forms.PropertySort.Alphabetical
         Me.PG_DwgProps.ToolbarVisible = False
@@ -210,14 +189,11 @@ Partial Public Class UC_SymbolicaELVONIAExport
         'Panel5
         '
         resources.ApplyResources(Me.Panel5, "Panel5")
-        Me.Panel5.Dock = System.Windows.Forms.DockStyle.Bottom
-        Me.Panel5.Height = 4
         Me.Panel5.Name = "Panel5"
         '
         'Panel6
         '
         resources.ApplyResources(Me.Panel6, "Panel6")
-        Me.Panel6.Dock = System.Windows.Forms.DockStyle.Bottom
         Me.Panel6.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
         Me.Panel6.Controls.Add(Me.CMD_ExportStart_PDF)
         Me.Panel6.Controls.Add(Me.CMD_ExportStart)
@@ -233,7 +209,6 @@ Partial Public Class UC_SymbolicaELVONIAExport
         'CMD_ExportStart_PDF
         '
         resources.ApplyResources(Me.CMD_ExportStart_PDF, "CMD_ExportStart_PDF")
-        Me.CMD_ExportStart_PDF.Dock = System.Windows.Forms.DockStyle.Fill
         Me.CMD_ExportStart_PDF.FlatAppearance.MouseOverBackColor = System.Drawing.Color.SkyBlue
         Me.CMD_ExportStart_PDF.Name = "CMD_ExportStart_PDF"
         Me.ToolTipMain.SetToolTip(Me.CMD_ExportStart_PDF, resources.GetString("CMD_ExportStart_PDF.ToolTip"))
@@ -243,7 +218,6 @@ Partial Public Class UC_SymbolicaELVONIAExport
         'UC_SymbolicaELVONIAExport
         '
         resources.ApplyResources(Me, "$this")
-        Me.Size = New System.Drawing.Size(260, 500)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.Controls.Add(Me.Panel4)
         Me.Controls.Add(Me.Panel5)
