@@ -15,6 +15,8 @@ Public Class DocEventsTests
 
     Public Sub New()
         TestEnv.Start()
+        ' An earlier test's error messages would make SymbolicaLoad unload the palette again.
+        TORTERIO.TORTERIOTools.TORTERIOMessaging.clearMessages()
         Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad()
     End Sub
 

@@ -20,6 +20,8 @@ Public Class ExchangeTests
     Public Sub New()
         IO.Directory.CreateDirectory(IO.Path.Combine(Src, "xref"))
         TestEnv.Start()
+        ' An earlier test's error messages would make SymbolicaLoad unload the palette again.
+        TORTERIO.TORTERIOTools.TORTERIOMessaging.clearMessages()
         Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad()
     End Sub
 
