@@ -77,6 +77,10 @@ Partial Public Class DocEvents
     Private Shared Sub DocChanged()
         pEventsActiveInternal = False
         ObjIDColl_finalize()
+        ' A grip hand-off still pending in the previous drawing is dropped with its ids.
+        If pAcadDocED IsNot Nothing Then RemoveHandler pAcadDocED.EnteringQuiescentState, AddressOf setObjsUnderlayingGripped_EventHandler
+        psetObjsUnderlayingGripped_EventHandler_IsSet = False
+        pObjsToGrip = {}
         If pAcadDocColl IsNot Nothing AndAlso pAcadDocColl.MdiActiveDocument IsNot Nothing Then
             pAcadDoc = pAcadDocColl.MdiActiveDocument
             pAcadDocDB = pAcadDoc.Database
