@@ -107,8 +107,13 @@ Public Class DocEventsTests
         Att(doc, symbol, "REF", AddText(doc, "Valve V-7", 80, 0).Handle.ToString)
         doc.Editor.SetImpliedSelection({symbol})
         Assert.Equal("Valve V-7", Att(doc, symbol, "BEZEICHNUNG"))
-        ' The user's next command hands the gripped objects on (EnteringQuiescentState).
-        Host.RunCommand("REGEN")
+
+        ' Its grip hand-off waits for that drawing's next command; another drawing grips its own.
+        Dim other = Host.NewDrawing()
+        Dim under = AddText(other, "P-102", 1, 1)
+        InsertSymbol(other, AddText(other, "Pump P-102", 50, 0), 0, 0)
+        Host.RunCommand("INSERT")
+        Assert.Equal({under}, other.Editor.SelectImplied().Value.GetObjectIds())
     End Sub
 
     <Fact>
