@@ -14,10 +14,7 @@ Imports Host = SymbolicaHost.Host
 Public Class DocEventsTests
 
     Public Sub New()
-        TestEnv.Start()
-        ' An earlier test's error messages would make SymbolicaLoad unload the palette again.
-        TORTERIO.TORTERIOTools.TORTERIOMessaging.clearMessages()
-        Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad()
+        TestEnv.Load()
     End Sub
 
     Private Shared Function AddText(doc As Document, text As String, x As Double, y As Double) As ObjectId

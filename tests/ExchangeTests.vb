@@ -19,10 +19,7 @@ Public Class ExchangeTests
 
     Public Sub New()
         IO.Directory.CreateDirectory(IO.Path.Combine(Src, "xref"))
-        TestEnv.Start()
-        ' An earlier test's error messages would make SymbolicaLoad unload the palette again.
-        TORTERIO.TORTERIOTools.TORTERIOMessaging.clearMessages()
-        Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad()
+        TestEnv.Load()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -12,9 +12,9 @@ Public Class ExportTests
     Private Shared ReadOnly Dir As String = Path.Combine(Path.GetTempPath, "SymbolicaExportTests")
     Private Const TitleBlock As String = "SK-EDMS_ELVONIA-PK_STANDARD_OHNE-AENDERUNGEN"
 
-    ''' <summary>The export tab of the palette behind the licence (PlotTests.StartBehindLicence), shown unless show is False, with the tag database of the apps folder.</summary>
+    ''' <summary>The export tab of the palette behind the licence (TestEnv.Load), shown unless show is False, with the tag database of the apps folder.</summary>
     Private Shared Function Tab(Optional show As Boolean = True) As UC_SymbolicaELVONIAExport
-        PlotTests.StartBehindLicence()
+        TestEnv.Load()
         TestEnv.Settings.OMVspec_TagDbConnectType = "R2_SQLITE"
         Dim t = Symbolica_UiMain.ExportUI
         If show Then PaletteTabs().SelectedTab = CType(t.Parent, TabPage)

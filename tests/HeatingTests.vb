@@ -18,7 +18,7 @@ Public Class HeatingTests
 
     Public Sub New()
         Directory.CreateDirectory(pDir)
-        PlotTests.StartBehindLicence()
+        TestEnv.Load()
         Cfg.Default.OMVspec_HeatingBlockLanguage = "DE"
     End Sub
 

@@ -22,15 +22,9 @@ Public Class MainTabTests
         End Get
     End Property
 
-    ''' <summary>
-    ''' The palette behind the licence and a new drawing: TestEnv's start-up steps, then the palette
-    ''' built and shown as SymbolicaLoad does (which refuses for the process once a test has let the
-    ''' licence refuse Initialize).
-    ''' </summary>
+    ''' <summary>The palette behind the licence (TestEnv.Load) and a new drawing.</summary>
     Private Shared Function Start() As Document
-        TestEnv.Start()
-        Symbolica_UiMain.SymbolicaInitialize.InitializeValues_UserInterface()
-        UI.FindForm().Show()
+        TestEnv.Load()
         Return SymbolicaHost.Host.NewDrawing()
     End Function
 

@@ -17,7 +17,7 @@ Public Class PdsImportTests
 
     Public Sub New()
         Directory.CreateDirectory(pDir)
-        PlotTests.StartBehindLicence()
+        TestEnv.Load()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

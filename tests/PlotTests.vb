@@ -18,25 +18,12 @@ Public Class PlotTests
 
     Public Sub New()
         Directory.CreateDirectory(pDir)
-        StartBehindLicence()
+        TestEnv.Load()
     End Sub
 
     ''' <summary>The errors a test provokes would make a later SymbolicaLoad unload the palette.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         TORTERIOMessaging.clearMessages()
-    End Sub
-
-    ''' <summary>
-    ''' The start-up steps behind the licence (TestEnv.Start), then SymbolicaLoad shows the palette
-    ''' on its main tab; where an earlier Host.LoadPlugin in this process made SymbolicaLoad refuse,
-    ''' the palette is built and shown as SymbolicaLoad would.
-    ''' </summary>
-    Friend Shared Sub StartBehindLicence()
-        TestEnv.Start()
-        Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad()
-        If Symbolica_UiMain.MainUI Is Nothing Then Symbolica_UiMain.SymbolicaInitialize.InitializeValues_UserInterface()
-        Symbolica_UiMain.MainUI.FindForm().Show()
-        TestEnv.PaletteTabs().SelectedIndex = 0
     End Sub
 
     ''' <summary>Saves a new drawing whose model space Fill fills.</summary>

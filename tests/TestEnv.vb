@@ -38,6 +38,17 @@ Public Module TestEnv
         Symbolica_UiMain.SymbolicaInitialize.InitializeValues_FontFiles()
     End Sub
 
+    ''' <summary>
+    ''' Start, then SymbolicaLoad with a fresh message store (an earlier test's error messages would
+    ''' make it unload the palette again); the palette shows its main tab.
+    ''' </summary>
+    Public Sub Load(Optional languageCode As String = "en-US")
+        Start(languageCode)
+        TORTERIO.TORTERIOTools.TORTERIOMessaging.clearMessages()
+        Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad()
+        PaletteTabs().SelectedIndex = 0
+    End Sub
+
     ''' <summary>The window that shows the palette set's tabs, once SymbolicaLoad has built it.</summary>
     Public Function PaletteTabs() As TabControl
         Return CType(Symbolica_UiMain.MainUI.Parent.Parent, TabControl)
