@@ -35,7 +35,7 @@ Public Class HeatingTests
 
     ''' <summary>Saves and opens a drawing with a line and the title block (BEZEICHNUNG and F as given).</summary>
     Private Function OpenTitledDrawing(bezeichnung As String) As Bricscad.ApplicationServices.Document
-        Dim file = PlotTests.SaveDrawing(Path.Combine(pDir, "Iso.dwg"),
+        Dim file = TestEnv.SaveDrawing(Path.Combine(pDir, "Iso.dwg"),
             Sub(tr, ms)
                 Dim lt = CType(tr.GetObject(ms.Database.LayerTableId, OpenMode.ForWrite), LayerTable)
                 Dim txtLayer As New LayerTableRecord With {.Name = "X_SKO_TXT_____"}
@@ -183,7 +183,7 @@ Public Class HeatingTests
 
     <Fact>
     Public Sub PublishToPdf_OneFileWithEveryCircuitLayout_FiledialogRestored()
-        Dim doc = SymbolicaHost.Host.OpenDrawing(PlotTests.SaveDrawing(Path.Combine(pDir, "Iso.dwg"), Sub(tr, ms) Return))
+        Dim doc = SymbolicaHost.Host.OpenDrawing(TestEnv.SaveDrawing(Path.Combine(pDir, "Iso.dwg"), Sub(tr, ms) Return))
         LayoutManager.Current.CreateLayout("HCNR_0101")
         LayoutManager.Current.CreateLayout("HCNR_0102")
         Bricscad.ApplicationServices.Application.SetSystemVariable("FILEDIA", 0)

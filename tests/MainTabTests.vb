@@ -599,17 +599,12 @@ Public Class MainTabTests
         Dim doc = Start()
         Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), "maintab_symbols")
         IO.Directory.CreateDirectory(dir)
-        Using db As New Database(True, False)
-            Using tr = db.TransactionManager.StartTransaction()
-                Dim bt = CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)
-                Dim ms = CType(tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite), BlockTableRecord)
-                Dim ln = Line(0, 0, 7, 7)
-                ms.AppendEntity(ln)
-                tr.AddNewlyCreatedDBObject(ln, True)
-                tr.Commit()
-            End Using
-            db.SaveAs(IO.Path.Combine(dir, "SYM.dwg"), DwgVersion.Current)
-        End Using
+        TestEnv.SaveDrawing(IO.Path.Combine(dir, "SYM.dwg"),
+                            Sub(tr, ms)
+                                Dim ln = Line(0, 0, 7, 7)
+                                ms.AppendEntity(ln)
+                                tr.AddNewlyCreatedDBObject(ln, True)
+                            End Sub)
         InsertOn(doc, "0", "SYM", New Point3d(0, 0, 0), {Line(0, 0, 1, 0)})
         Environment.SetEnvironmentVariable("SYMBOLICA_SYMBOLDIR", dir)
 

@@ -28,7 +28,7 @@ Public Class PdsImportTests
     Private Function MakePdsDrawing(name As String) As String
         Dim fileName As String = Path.Combine(pDir, "source", name)
         Directory.CreateDirectory(Path.GetDirectoryName(fileName))
-        PlotTests.SaveDrawing(fileName,
+        TestEnv.SaveDrawing(fileName,
                               Sub(tr, ms)
                                   Dim db As Database = ms.Database
                                   Dim pipe As New Line(New Point3d(0, 0, 0), New Point3d(300, 100, 0)) With {.LayerId = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.createLayer(tr, db, "PIPE")}

@@ -26,20 +26,8 @@ Public Class PlotTests
         TORTERIOMessaging.clearMessages()
     End Sub
 
-    ''' <summary>Saves a new drawing whose model space Fill fills.</summary>
-    Friend Shared Function SaveDrawing(fileName As String, fill As Action(Of Transaction, BlockTableRecord)) As String
-        Using db As New Database(True, False)
-            Using tr As Transaction = db.TransactionManager.StartTransaction()
-                fill(tr, TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.getModelSpace(tr, db, OpenMode.ForWrite))
-                tr.Commit()
-            End Using
-            db.SaveAs(fileName, DwgVersion.Current)
-        End Using
-        Return fileName
-    End Function
-
     Private Function SaveLineDrawing(name As String) As String
-        Return SaveDrawing(Path.Combine(pDir, name),
+        Return TestEnv.SaveDrawing(Path.Combine(pDir, name),
                            Sub(tr, ms)
                                Dim l As New Line(New Point3d(0, 0, 0), New Point3d(400, 200, 0))
                                ms.AppendEntity(l)
@@ -180,7 +168,7 @@ Public Class PlotTests
         Assert.False(SymbolicaPlot.execPlotSingle(Path.Combine(pDir, "broken.dwg"), "ELVONIA_TiffFileOut.pc3", "", False, False))
         Assert.Contains(MessagesSince(lastId), Function(m) m.Contains("Error while plotting"))
 
-        Dim empty As String = SaveDrawing(Path.Combine(pDir, "empty.dwg"), Sub(tr, ms) Return)
+        Dim empty As String = TestEnv.SaveDrawing(Path.Combine(pDir, "empty.dwg"), Sub(tr, ms) Return)
         SymbolicaHost.Host.OpenDrawing(empty)
         lastId = TORTERIOMessaging.MessagesLastID()
         Assert.False(SymbolicaPlot.execPlotSingle(empty, "ELVONIA_TiffFileOut.pc3", "", False, False))

@@ -1,4 +1,5 @@
 Imports System.Windows.Forms
+Imports Teigha.DatabaseServices
 Imports TORTERIO.Symbolica.SymbolicaAcad
 Imports TORTERIO.TORTERIOAcadConn
 
@@ -48,6 +49,18 @@ Public Module TestEnv
         Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad()
         PaletteTabs().SelectedIndex = 0
     End Sub
+
+    ''' <summary>Saves a new drawing whose model space Fill fills.</summary>
+    Public Function SaveDrawing(fileName As String, fill As Action(Of Transaction, BlockTableRecord)) As String
+        Using db As New Database(True, False)
+            Using tr As Transaction = db.TransactionManager.StartTransaction()
+                fill(tr, TORTERIOAcTools.getModelSpace(tr, db, OpenMode.ForWrite))
+                tr.Commit()
+            End Using
+            db.SaveAs(fileName, DwgVersion.Current)
+        End Using
+        Return fileName
+    End Function
 
     ''' <summary>The window that shows the palette set's tabs, once SymbolicaLoad has built it.</summary>
     Public Function PaletteTabs() As TabControl
