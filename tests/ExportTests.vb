@@ -211,7 +211,7 @@ Public Class ExportTests
         Assert.Equal("SELECT 1", TestEnv.Settings.OMVspec_TagDbConnect_R2QueryStr_Oracle)
         Dim lastId = TORTERIOMessaging.MessagesLastID()
         Host.RunCommand("ExportDms_SetDbConnection", "COMB_ConnectionType=R1_MDB", "OK")
-        Dim log = Path.Combine(Dir, "setdb.log")
+        Dim log = Path.Combine(Directory.CreateDirectory(Dir).FullName, "setdb.log")
         TORTERIOMessaging.exportMessages(log, TORTERIOMessaging.MsgTypes.All, False, False, True, lastId)
         Assert.Contains("R1_MDB not supported currently", IO.File.ReadAllText(log))
         Assert.Equal(pdsType, TestEnv.Settings.Symbolica_PdsImport_Type)
