@@ -143,6 +143,7 @@ Public Class SymbolicaPlot
                         ActualWidth = plSet.PlotPaperSize.X
                         ActualHeight = plSet.PlotPaperSize.Y
                     End If
+                    NewLayout.CopyFrom(plSet)
 
                     ' This check comes after the ratios above. Sizing the viewport with a zero
                     ' side makes no sense, so the plot stops here with a message.

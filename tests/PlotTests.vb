@@ -26,10 +26,10 @@ Public Class PlotTests
         TORTERIOMessaging.clearMessages()
     End Sub
 
-    Private Function SaveLineDrawing(name As String) As String
+    Private Function SaveLineDrawing(name As String, Optional portrait As Boolean = False) As String
         Return TestEnv.SaveDrawing(Path.Combine(pDir, name),
                            Sub(tr, ms)
-                               Dim l As New Line(New Point3d(0, 0, 0), New Point3d(400, 200, 0))
+                               Dim l As New Line(New Point3d(0, 0, 0), If(portrait, New Point3d(200, 400, 0), New Point3d(400, 200, 0)))
                                ms.AppendEntity(l)
                                tr.AddNewlyCreatedDBObject(l, True)
                            End Sub)
@@ -112,7 +112,7 @@ Public Class PlotTests
     End Sub
 
     <Fact>
-    Public Sub PlotButton_Folder_PlotsEachDrawingOnThePlotter_MissingFolderGivesMessage()
+    Public Sub PlotButton_Folder_PlotsEachDrawingOnThePlotterTurnedToThePaper_MissingFolderGivesMessage()
         SymbolicaHost.Host.NewDrawing()
         Dim ui As UC_SymbolicaMainUI = Symbolica_UiMain.MainUI
         SymbolicaHost.Host.RunCommand("AN_TempTest")
@@ -127,7 +127,7 @@ Public Class PlotTests
         Dim folder As String = Path.Combine(pDir, "plans")
         Directory.CreateDirectory(folder)
         SaveLineDrawing("plans/a.dwg")
-        SaveLineDrawing("plans/b.dwg")
+        SaveLineDrawing("plans/b.dwg", portrait:=True)
         ui.COMB_PlotFunctions_PlotterList.SelectedItem = "Print As PDF.pc3"
         ui.COMB_PlotFunctions_PaperSizeList.SelectedItem = "ISO A3 (420.00 x 297.00 mm)"
         ui.TXT_PlotFunctions_Directory.Text = folder
@@ -137,6 +137,7 @@ Public Class PlotTests
             Dim record As String = File.ReadAllText(Path.Combine(folder, name))
             Assert.Contains("device=Print As PDF.pc3", record)
             Assert.Contains("media=ISO_A3_(420.00_x_297.00_MM)", record)
+            Assert.Contains(If(name = "a.pdf", "rotation=Degrees000", "rotation=Degrees090"), record)
         Next
     End Sub
 
