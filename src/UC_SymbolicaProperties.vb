@@ -167,7 +167,7 @@ Public Class UC_SymbolicaProperties
     ''' German class, but labels and messages may differ.
     ''' </summary>
     Private Class PropertiesEN
-        <DisplayName("Language")>
+        <DisplayName("Language selection")>
         <DefaultValue("English")>
         <Description("Select language of Symbolica-userinterface/-messages, (independent from AutoCAD-language)")>
         <Category("Language")> <TypeConverter(GetType(UC_SymbolicaProperties.LanguageSelectConverter))>

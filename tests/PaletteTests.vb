@@ -13,12 +13,18 @@ Public Class PaletteTests
         Return CType(parent.Controls.Find(name, True).Single, T)
     End Function
 
-    ''' <summary>The properties tab's grid row for a setting, set as the grid sets it.</summary>
-    Private Shared Sub SetGridValue(propertyName As String, value As Object)
+    ''' <summary>
+    ''' The properties tab's grid row shown with the label, set as a user picks or types its value: through
+    ''' the row's converter, as the .NET Framework's grid does (Mono's grid hands a picked text on unconverted).
+    ''' </summary>
+    Private Shared Sub SetGridValue(label As String, value As String)
         PaletteTabs().SelectedIndex = 2
-        Dim grid = Find(Of PropertyGrid)(PaletteTabs().TabPages(2), "PG_Properties")
-        Dim prop = TypeDescriptor.GetProperties(grid.SelectedObject)(propertyName)
-        prop.SetValue(grid.SelectedObject, If(TypeOf value Is String, prop.Converter.ConvertFrom(value), value))
+        Dim root As GridItem = Find(Of PropertyGrid)(PaletteTabs().TabPages(2), "PG_Properties").SelectedGridItem
+        Do While root.Parent IsNot Nothing
+            root = root.Parent
+        Loop
+        Dim row = root.GridItems.Cast(Of GridItem).SelectMany(Function(c) c.GridItems.Cast(Of GridItem)).Single(Function(i) i.Label = label)
+        row.GetType.GetMethod("SetValue").Invoke(row, {row.PropertyDescriptor.Converter.ConvertFrom(value), Nothing})
     End Sub
 
     <Fact>
@@ -73,7 +79,7 @@ Public Class PaletteTests
         SymbolicaHost.Host.RunCommand("SymbolicaLoad")
         Assert.Equal("Main menu", TabTitles()(0))
 
-        SetGridValue("SymbolicaLanguageCode", "German/Deutsch")
+        SetGridValue("Language selection", "German/Deutsch")
 
         Assert.Equal("de-AT", Settings.SymbolicaLanguageCode)
         Assert.Equal({"Hauptmenü", "ELVONIA-Export", "Einstellungen", "Entwicklungsumgebung", "DWG-Austausch"}, TabTitles())
@@ -81,6 +87,10 @@ Public Class PaletteTests
         Dim versions = Find(Of ComboBox)(Symbolica_UiMain.ExportUI, "COMB_ExportConfigVersion")
         Assert.Equal("Version der Exportkonfiguration", Symbolica_UiMain.ExportUI.ToolTipMain.GetToolTip(versions))
         Assert.StartsWith("Listet die Ordner", Symbolica_UiMain.ExportUI.ToolTipSubInfo.GetToolTip(versions))
+
+        SetGridValue("Sprachauswahl", "English")
+        Assert.Equal("en-US", Settings.SymbolicaLanguageCode)
+        Assert.Equal("Main menu", TabTitles()(0))
     End Sub
 
     <Fact>
@@ -89,11 +99,11 @@ Public Class PaletteTests
         SymbolicaHost.Host.RunCommand("SymbolicaLoad")
         Dim folder = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "SymbolicaSymbols")).FullName
 
-        Dim shown = ClosingDialogs(Sub() SetGridValue("SymbolBaseDirectory", folder & "/missing"))
+        Dim shown = ClosingDialogs(Sub() SetGridValue("SymbolBasicDirectory", folder & "/missing"))
         Assert.Equal({"Directory does not exist"}, shown)
         Assert.Equal("<TORTERIOAcadAppsPath>\Symbols\ELVONIA", Settings.Symbolica_SymbolBaseDirectory)
 
-        SetGridValue("SymbolBaseDirectory", folder)
+        SetGridValue("SymbolBasicDirectory", folder)
         SymbolicaHost.Host.RunCommand("SymbolicaUnLoad")
         Settings.Reload()
 
