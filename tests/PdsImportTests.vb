@@ -24,7 +24,7 @@ Public Class PdsImportTests
         TORTERIOMessaging.clearMessages()
     End Sub
 
-    ''' <summary>A PDS drawing: a pipe line, a text, a dimension and a valve block with its pipe class.</summary>
+    ''' <summary>A PDS drawing: a pipe line, a text, a dimension, a valve block turned by 90° with its pipe class and a flange block holding a bolt block.</summary>
     Private Function MakePdsDrawing(name As String) As String
         Dim fileName As String = Path.Combine(pDir, "source", name)
         Directory.CreateDirectory(Path.GetDirectoryName(fileName))
@@ -49,7 +49,7 @@ Public Class PdsImportTests
                                   Dim attDef As New AttributeDefinition With {.Tag = "ROHRKLASSE_ELVONIA06"}
                                   valveDef.AppendEntity(attDef)
                                   tr.AddNewlyCreatedDBObject(attDef, True)
-                                  Dim valve As New BlockReference(New Point3d(150, 50, 0), valveDefId)
+                                  Dim valve As New BlockReference(New Point3d(150, 50, 0), valveDefId) With {.Rotation = Math.PI / 2}
                                   ms.AppendEntity(valve)
                                   tr.AddNewlyCreatedDBObject(valve, True)
                                   Dim att As New AttributeReference
@@ -57,6 +57,19 @@ Public Class PdsImportTests
                                   att.TextString = "L-100"
                                   valve.AttributeCollection.AppendAttribute(att)
                                   tr.AddNewlyCreatedDBObject(att, True)
+
+                                  Dim boltDef As New BlockTableRecord With {.Name = "BOLT"}
+                                  Dim boltDefId As ObjectId = bt.Add(boltDef)
+                                  tr.AddNewlyCreatedDBObject(boltDef, True)
+                                  Dim flangeDef As New BlockTableRecord With {.Name = "FLANGE"}
+                                  Dim flangeDefId As ObjectId = bt.Add(flangeDef)
+                                  tr.AddNewlyCreatedDBObject(flangeDef, True)
+                                  Dim bolt As New BlockReference(New Point3d(5, 0, 0), boltDefId)
+                                  flangeDef.AppendEntity(bolt)
+                                  tr.AddNewlyCreatedDBObject(bolt, True)
+                                  Dim flange As New BlockReference(New Point3d(200, 50, 0), flangeDefId)
+                                  ms.AppendEntity(flange)
+                                  tr.AddNewlyCreatedDBObject(flange, True)
                               End Sub)
         Return fileName
     End Function
@@ -85,7 +98,7 @@ Public Class PdsImportTests
     End Function
 
     <Fact>
-    Public Sub CurrentDrawing_IsConvertedToDestinationAndPublished()
+    Public Sub CurrentDrawing_IsConvertedToDestinationWithTurnedSymbolsAndNestedBlocksAndPublished()
         SymbolicaHost.Host.OpenDrawing(MakePdsDrawing("ISO1.dwg"))
         Dim dest As String = Path.Combine(pDir, "dest")
         Directory.CreateDirectory(dest)
@@ -95,8 +108,11 @@ Public Class PdsImportTests
         Dim ents As List(Of Entity) = ReadModelSpace(Path.Combine(dest, "ISO1.dwg"))
         Assert.Equal("X_GRA_PDS", ents.OfType(Of Line)().Single().Layer)
         Assert.Equal("X_TXT_PDS", ents.OfType(Of DBText)().Single().Layer)
-        Dim symbol As BlockReference = ents.OfType(Of BlockReference)().Single()
-        Assert.Equal("ELVONIA_WF1F01", symbol.Name)
+        Dim symbol As BlockReference = ents.OfType(Of BlockReference)().Single(Function(b) b.Name = "ELVONIA_WF1F01")
+        Assert.Equal(Math.PI / 2, symbol.Rotation, 9)
+        Dim flange As BlockReference = ents.OfType(Of BlockReference)().Single(Function(b) b.Name = "FLANGE")
+        Dim nested As BlockReference = CType(flange.BlockTableRecord.GetObject(OpenMode.ForRead), BlockTableRecord).Cast(Of ObjectId)().Select(Function(id) id.GetObject(OpenMode.ForRead)).OfType(Of BlockReference)().Single()
+        Assert.Equal("BOLT", nested.Name)
         Assert.Single(ents.OfType(Of Dimension)())
         Assert.True(File.Exists(Path.Combine(dest, "ISO1.pdf")))
     End Sub

@@ -145,6 +145,8 @@ Namespace PDSExchange
                 Dim Ent As Entity = TrSrc.GetObject(EntId, OpenMode.ForRead)
                 Dim NewEnt As Entity = Ent.Clone()
                 NewEnt.LayerId = TORTERIOAcTools.createLayer(TrDest, DestDb, Ent.Layer)
+                ' A nested block reference points at its block's definition in DestDb, copied the same way.
+                If TypeOf Ent Is BlockReference Then CType(NewEnt, BlockReference).BlockTableRecord = copyBlockDefinition(TrDest, DestDb, CType(Ent, BlockReference).Name, TrSrc, TrSrc.GetObject(CType(Ent, BlockReference).BlockTableRecord, OpenMode.ForRead))
                 NewDef.AppendEntity(NewEnt)
                 TrDest.AddNewlyCreatedDBObject(NewEnt, True)
             Next
@@ -158,6 +160,8 @@ Namespace PDSExchange
         Private Shared Sub insertBlockReference(ByRef TrDest As Transaction, ByRef DestSpace As BlockTableRecord, ByVal DefId As ObjectId, ByVal SrcRef As BlockReference, ByRef TrSrc As Transaction, ByVal LayerId As ObjectId)
             Dim NewRef As New BlockReference(SrcRef.Position, DefId)
             NewRef.ScaleFactors = SrcRef.ScaleFactors
+            NewRef.Rotation = SrcRef.Rotation
+            NewRef.Normal = SrcRef.Normal
             NewRef.LayerId = LayerId
             DestSpace.AppendEntity(NewRef)
             TrDest.AddNewlyCreatedDBObject(NewRef, True)

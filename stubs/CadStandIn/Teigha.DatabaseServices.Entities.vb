@@ -302,6 +302,8 @@ Namespace Global.Teigha.DatabaseServices
         Public Property Position As Point3d
         Public Property ScaleFactors As Scale3d = New Scale3d(1)
         Public Property Rotation As Double
+        ''' <summary>Kept and filed; the stand-in's geometry stays in the XY plane.</summary>
+        Public Property Normal As Vector3d = Vector3d.ZAxis
         ''' <summary>The name of the block definition.</summary>
         Public ReadOnly Property Name As String
             Get
@@ -309,10 +311,13 @@ Namespace Global.Teigha.DatabaseServices
                 Return If(btr Is Nothing, "", btr.Name)
             End Get
         End Property
-        Public ReadOnly Property BlockTableRecord As ObjectId
+        Public Property BlockTableRecord As ObjectId
             Get
                 Return BlockId
             End Get
+            Set(value As ObjectId)
+                BlockId = value
+            End Set
         End Property
         Public ReadOnly Property AttributeCollection As AttributeCollection
             Get
@@ -400,6 +405,7 @@ Namespace Global.Teigha.DatabaseServices
             f.Item("Position", Position)
             f.Item("Scale", ScaleFactors)
             f.Item("Rotation", Rotation)
+            f.Item("Normal", Normal)
             f.Item("Attributes", AttributeIds)
         End Sub
     End Class
