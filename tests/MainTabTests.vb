@@ -340,9 +340,10 @@ Public Class MainTabTests
 
 #Region "Job 6: referenced block attributes, readable texts"
     <Fact>
-    Public Sub UpdateReferencedBlockAtts_TakesTheValuesOfTheReferencedObjects()
+    Public Sub UpdateReferencedBlockAtts_TakesTheValuesOfTheReferencedObjectsAndSkipsAnUnknownRef()
         Dim doc = Start()
         Dim txt = Draw(doc, Text(0, 50, "PUMP 1"))(0)
+        Insert(doc, "LOST", New Point3d(30, 10, 0), "REF@0,0=FFFF", "BEZEICHNUNG@0,-3")
         Dim br = Insert(doc, "LABEL", New Point3d(10, 10, 0), "REF@0,0=" & txt, "BEZEICHNUNG@0,-3")
 
         Click(UI.CMD_UpdateReferencedBlockAtts)

@@ -59,7 +59,12 @@ Namespace Global.TORTERIO
             Dim refValue As String = TORTERIOAcTools.BlockRefGetAttValue(Tr, Br.AttributeCollection, RefTag).Trim
             Dim handleValue As Long
             If Not Long.TryParse(refValue, Globalization.NumberStyles.HexNumber, Nothing, handleValue) Then Return
-            Dim srcId As ObjectId = Db.GetObjectId(False, New Handle(handleValue), 0)
+            Dim srcId As ObjectId
+            Try
+                srcId = Db.GetObjectId(False, New Handle(handleValue), 0)
+            Catch ex As Teigha.Runtime.Exception
+                Return ' a REF that names no object is skipped like one that is no handle
+            End Try
             Dim src As DBObject = TORTERIOAcTools.getObjectByObjectID(Tr, srcId)
             If TypeOf src Is BlockReference Then
                 For Each attId As ObjectId In Br.AttributeCollection
