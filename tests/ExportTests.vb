@@ -177,12 +177,15 @@ Public Class ExportTests
     End Sub
 
     <Fact>
-    Public Sub ExportDmsBricsCombinesTheDrawingsInLayoutsAndPublishesThePdf()
+    Public Sub ExportDmsBricsCombinesTheDrawingsInLayoutsOfTheTemplateAndPublishesThePdf()
         Tab()
         Dim a = MakeDrawing("P1-RUI_AT01_4711_A.dwg", open:=False)
         Dim b = MakeDrawing("P1-RUI_AT01_4712_A.dwg", "AE=01;F=3;M=1:2", open:=False)
         MakeDrawing("HOST.dwg")
+        Dim own = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument
         Host.RunCommand("ExportDmsBRICS", a, Path.Combine(Dir, "missing.dwg"), b, "")
+        Assert.True(Bricscad.ApplicationServices.Application.DocumentManager.Cast(Of Object).Contains(own))
+        Assert.Equal(UnitsValue.Undefined, own.Database.Insunits)
         Dim combined = Path.Combine(Dir, "4711_A.dwg")
         Assert.True(IO.File.Exists(Path.ChangeExtension(combined, ".pdf")))
         Assert.True(IO.File.Exists(Path.ChangeExtension(combined, ".dsd")))
@@ -190,6 +193,7 @@ Public Class ExportTests
         Using db As New Database(False, True)
             db.ReadDwgFile(combined, FileOpenMode.OpenForReadAndAllShare, True, "")
             Using tr = db.TransactionManager.StartTransaction()
+                Assert.Empty(TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.getModelSpace(tr, db, OpenMode.ForRead).Cast(Of ObjectId))
                 Dim layouts As DBDictionary = tr.GetObject(db.LayoutDictionaryId, OpenMode.ForRead)
                 Assert.True(layouts.Contains("P1-RUI_AT01_4711_A"))
                 Dim lay As Layout = tr.GetObject(layouts.GetAt("P1-RUI_AT01_4712_A"), OpenMode.ForRead)
