@@ -24,7 +24,11 @@ Public Class PaletteTests
             root = root.Parent
         Loop
         Dim row = root.GridItems.Cast(Of GridItem).SelectMany(Function(c) c.GridItems.Cast(Of GridItem)).Single(Function(i) i.Label = label)
-        row.GetType.GetMethod("SetValue").Invoke(row, {row.PropertyDescriptor.Converter.ConvertFrom(value), Nothing})
+        ' Mono's grid stores a typed text or a picked standard value as it is, without ConvertFrom.
+        Dim converter = row.PropertyDescriptor.Converter
+        Dim picked As Object = value
+        If converter.GetStandardValuesSupported() Then picked = converter.GetStandardValues().Cast(Of Object).Single(Function(v) converter.ConvertToString(v) = value)
+        row.GetType.GetMethod("SetValue").Invoke(row, {picked, Nothing})
     End Sub
 
     <Fact>
