@@ -80,6 +80,7 @@ Public Class DocCommands
                     pLastCommand = FunctionName
                     'Starting the command
                     Call AcSendCommand("SymbolicaCommand" & vbCr)
+                    Res = True
                 Else
                     MessageAdd(Symbolica_UiMain.getResStr("unknown command") & " '" & FunctionName & "'", "TORTERIO.Symbolica.DocCommands.CommandStartFromInternal")
                 End If
@@ -1072,6 +1073,7 @@ Public Class DocCommands
                 DrawingLock.Dispose()
                 DrawingLock = Nothing
             End If
+            If tmpForm IsNot Nothing Then tmpForm.Dispose()
             If MessagesErrOccured(lastErr) = True Then
                 Call MessagesShow(lastErr)
             End If
@@ -1460,6 +1462,7 @@ Public Class DocCommands
                 TrAct.Commit()
             End If
         Catch ex As System.Exception
+            MessageAdd("Unknown Error preparing heating-circuit layout, Function cancelled", "TORTERIO.Symbolica.SymbolicaAcad.Symbolica_UiMain.SymbolicaCommands.SymbolicaHeatingCircuit_prepareLayout", ex)
         Finally
             If TrAct IsNot Nothing Then
                 TrAct.Dispose()
@@ -2012,65 +2015,70 @@ Public Class DocCommands
         Dim CollectionOfPdfDwgs As New List(Of String)
         Dim CollectionOfPdfFormats As New List(Of String)
 
-        ' Imports either the current drawing only, or every .dwg directly inside
-        ' PDSImport_DirSource; subdirectories are not searched.
-        If PDSImport_CurrentDwgOnly Then
-            'Import only current Dwg
-            Dim LayoutName As String = ""
-            Dim PdfName As String = PDSExchange.PDSImport.Import(PDSImport_DbConfigFile, PDSImport_DwgTemplateFile, AcadDocument_Current.Database, PDSImport_DirDest, PDSImport_Type, PDSImport_eraseDimension, LayoutName)
-            Call AcadVersionSpecific.getAcadDocCOM(AcadDocument_Current, False).Application.ZoomExtents()
-            CollectionOfPdfFormats.Add(LayoutName)
-            If Not String.IsNullOrEmpty(PdfName) Then
-                CollectionOfPdfDwgs.Add(PdfName)
-            End If
-        Else
-            'Import All Dwgs from Domain
-            'Get All Dwgs from defined directory
-            Try
-                Dim pdsDwgList As System.Collections.ObjectModel.ReadOnlyCollection(Of String) = My.Computer.FileSystem.GetFiles(PDSImport_DirSource, FileIO.SearchOption.SearchTopLevelOnly, New String() {"*.dwg"})
-                If pdsDwgList IsNot Nothing AndAlso pdsDwgList.Count > 0 Then
-                    For Each pdsDwg As String In pdsDwgList
-
-
-                        Dim tmpDwgDbRo As Database = Nothing
-                        Try
-                            ' Each file is read into a side database without opening a document. A
-                            ' failing file is reported and the loop moves on to the next one.
-                            tmpDwgDbRo = New Database(False, True)
-                            tmpDwgDbRo.ReadDwgFile(pdsDwg, System.IO.FileShare.Read, True, "")
-                            Dim LayoutName As String = ""
-                            Dim PdfName As String = PDSExchange.PDSImport.Import(PDSImport_DbConfigFile, PDSImport_DwgTemplateFile, tmpDwgDbRo, PDSImport_DirDest, PDSImport_Type, PDSImport_eraseDimension, LayoutName)
-                            If Not String.IsNullOrEmpty(PdfName) Then
-                                CollectionOfPdfDwgs.Add(PdfName)
-                                ' In this branch, a format name is added only together with a PDF
-                                ' name, so both lists stay in step.
-                                CollectionOfPdfFormats.Add(LayoutName)
-                            End If
-                        Catch ex As Exception
-                            MessageAdd("Error opening '" & pdsDwg & "' for conversion", "TORTERIO.Symbolica.DocCommands.PDSImport")
-                        Finally
-                            'Release Database
-                            If tmpDwgDbRo IsNot Nothing Then
-                                ' CloseInput(True) reads the rest of the file and releases it
-                                ' before the database is disposed.
-                                tmpDwgDbRo.CloseInput(True)
-                                tmpDwgDbRo.Dispose()
-                                tmpDwgDbRo = Nothing
-                            End If
-                        End Try
-
-
-                    Next
-                Else
-                    MessageAdd("No files found in '" & PDSImport_DirSource & "'", "TORTERIO.Symbolica.DocCommands.PDSImport")
+        ' An error on the way is reported and the event flag is still restored below.
+        Try
+            ' Imports either the current drawing only, or every .dwg directly inside
+            ' PDSImport_DirSource; subdirectories are not searched.
+            If PDSImport_CurrentDwgOnly Then
+                'Import only current Dwg
+                Dim LayoutName As String = ""
+                Dim PdfName As String = PDSExchange.PDSImport.Import(PDSImport_DbConfigFile, PDSImport_DwgTemplateFile, AcadDocument_Current.Database, PDSImport_DirDest, PDSImport_Type, PDSImport_eraseDimension, LayoutName)
+                Call AcadVersionSpecific.getAcadDocCOM(AcadDocument_Current, False).Application.ZoomExtents()
+                CollectionOfPdfFormats.Add(LayoutName)
+                If Not String.IsNullOrEmpty(PdfName) Then
+                    CollectionOfPdfDwgs.Add(PdfName)
                 End If
-            Catch ex As Exception
-                MessageAdd("Error getting files for import", "TORTERIO.Symbolica.DocCommands.PDSImport", ex)
-            End Try
-        End If
+            Else
+                'Import All Dwgs from Domain
+                'Get All Dwgs from defined directory
+                Try
+                    Dim pdsDwgList As System.Collections.ObjectModel.ReadOnlyCollection(Of String) = My.Computer.FileSystem.GetFiles(PDSImport_DirSource, FileIO.SearchOption.SearchTopLevelOnly, New String() {"*.dwg"})
+                    If pdsDwgList IsNot Nothing AndAlso pdsDwgList.Count > 0 Then
+                        For Each pdsDwg As String In pdsDwgList
 
-        'If Export to PDF 
-        Call publishToPDF(CollectionOfPdfDwgs, CollectionOfPdfFormats, PDSImport_DirDest)
+
+                            Dim tmpDwgDbRo As Database = Nothing
+                            Try
+                                ' Each file is read into a side database without opening a document. A
+                                ' failing file is reported and the loop moves on to the next one.
+                                tmpDwgDbRo = New Database(False, True)
+                                tmpDwgDbRo.ReadDwgFile(pdsDwg, System.IO.FileShare.Read, True, "")
+                                Dim LayoutName As String = ""
+                                Dim PdfName As String = PDSExchange.PDSImport.Import(PDSImport_DbConfigFile, PDSImport_DwgTemplateFile, tmpDwgDbRo, PDSImport_DirDest, PDSImport_Type, PDSImport_eraseDimension, LayoutName)
+                                If Not String.IsNullOrEmpty(PdfName) Then
+                                    CollectionOfPdfDwgs.Add(PdfName)
+                                    ' In this branch, a format name is added only together with a PDF
+                                    ' name, so both lists stay in step.
+                                    CollectionOfPdfFormats.Add(LayoutName)
+                                End If
+                            Catch ex As Exception
+                                MessageAdd("Error opening '" & pdsDwg & "' for conversion", "TORTERIO.Symbolica.DocCommands.PDSImport")
+                            Finally
+                                'Release Database
+                                If tmpDwgDbRo IsNot Nothing Then
+                                    ' CloseInput(True) reads the rest of the file and releases it
+                                    ' before the database is disposed.
+                                    tmpDwgDbRo.CloseInput(True)
+                                    tmpDwgDbRo.Dispose()
+                                    tmpDwgDbRo = Nothing
+                                End If
+                            End Try
+
+
+                        Next
+                    Else
+                        MessageAdd("No files found in '" & PDSImport_DirSource & "'", "TORTERIO.Symbolica.DocCommands.PDSImport")
+                    End If
+                Catch ex As Exception
+                    MessageAdd("Error getting files for import", "TORTERIO.Symbolica.DocCommands.PDSImport", ex)
+                End Try
+            End If
+
+            'If Export to PDF 
+            Call publishToPDF(CollectionOfPdfDwgs, CollectionOfPdfFormats, PDSImport_DirDest)
+        Catch ex As Exception
+            MessageAdd("Error during PDS-Import, Function cancelled", "TORTERIO.Symbolica.DocCommands.PDSImport", ex)
+        End Try
 
         'Command finished -set Focus and deactivate commandline
         Call AcSetFocus()
@@ -2148,7 +2156,7 @@ Public Class DocCommands
                 My.Computer.FileSystem.WriteAllText(sTempFileName, tmpColl, False)
 
                 ' BACKGROUNDPLOT and FILEDIA are stored, set to 0 for the publish run and restored
-                ' after RunCommand.
+                ' after RunCommand, also when it throws.
                 Dim iOldBackgroundPlot As Integer = CInt(Bricscad.ApplicationServices.Application.GetSystemVariable("BACKGROUNDPLOT").ToString())
                 Dim iOldFileDia As Integer = CInt(Bricscad.ApplicationServices.Application.GetSystemVariable("FILEDIA").ToString())
                 Bricscad.ApplicationServices.Application.SetSystemVariable("BACKGROUNDPLOT", 0)
@@ -2161,11 +2169,12 @@ Public Class DocCommands
 
                 ' Backslashes become slashes throughout the command string, including the DSD
                 ' path.
-                TORTERIOAcConn.AcadAppCOM.RunCommand(cmd.Replace("\", "/"))
-
-
-                Bricscad.ApplicationServices.Application.SetSystemVariable("BACKGROUNDPLOT", iOldBackgroundPlot)
-                Bricscad.ApplicationServices.Application.SetSystemVariable("FILEDIA", iOldFileDia)
+                Try
+                    TORTERIOAcConn.AcadAppCOM.RunCommand(cmd.Replace("\", "/"))
+                Finally
+                    Bricscad.ApplicationServices.Application.SetSystemVariable("BACKGROUNDPLOT", iOldBackgroundPlot)
+                    Bricscad.ApplicationServices.Application.SetSystemVariable("FILEDIA", iOldFileDia)
+                End Try
 
             Else
                 MessageAdd2("Error overwriting PDF-File" & DestFilename)

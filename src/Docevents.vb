@@ -350,10 +350,11 @@ Partial Public Class DocEvents
                         End If
                     End If
                 Next
-                ' If an exception occurs, the catch hides it, the remaining IDs are not processed,
+                ' If an exception occurs, the catch reports it, the remaining IDs are not processed,
                 ' and Dispose ends the transaction without committing.
                 blBlockTransaction.Commit()
             Catch ex As Exception
+                TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("Error cloning texts of the changed blocks", ex)
             Finally
                 If blBlockTransaction IsNot Nothing Then
                     blBlockTransaction.Dispose()

@@ -277,7 +277,7 @@ Partial Public Class ELVONIAAttributeTranslate
                         Dim TransAttList() As String = TranslationAtt2Array(BlRefTrans, actBlRef.AttributeCollection)
                         If Not TransAttList Is Nothing AndAlso TransAttList.GetUpperBound(0) >= 0 Then
                             For Each actTransAtt As String In TransAttList
-                                If actTransAtt.Length > 0 AndAlso getTranslatedAttStringsCOO.IndexOf(COOFileFieldSeparator & actTransAtt & COOFileFieldSeparator) < 0 Then
+                                If actTransAtt.Length > 0 AndAlso getTranslatedAttStringsCOO.Replace(vbCrLf, ExportLayoutSeparator).IndexOf(ExportLayoutSeparator & actTransAtt & COOFileFieldSeparator) < 0 Then
                                     ' Each block record is "value;;X;Y" followed by CR LF: the
                                     ' value, an empty field, then the rounded pixel coordinates.
                                     getTranslatedAttStringsCOO &= actTransAtt & COOFileFieldSeparator
@@ -478,7 +478,7 @@ Partial Public Class ELVONIAAttributeTranslate
                             For Each actTransAtt As String In TransAttList
                                 ' An empty translated value, or one already in the result, also
                                 ' drops the block.
-                                If actTransAtt.Length > 0 AndAlso getTranslatedAttStringsCOO_V01.IndexOf(COOFileFieldSeparator & actTransAtt & COOFileFieldSeparator) < 0 Then
+                                If actTransAtt.Length > 0 AndAlso getTranslatedAttStringsCOO_V01.IndexOf("RUFNAME:" & actTransAtt & COOFileFieldSeparator) < 0 Then
                                     ' Each record is a series of "NAME:value;" pairs for RUFNAME,
                                     ' PROZESSGROESSENNUMMER, LEITUNGSNUMMER, TAG_NUMMER,
                                     ' TAG_NUMMER_NORM and SAPGUID_ELVONIA, ending with CR LF.

@@ -32,6 +32,7 @@ Public Class F_ELVONIAXrefOverview
         myLocation = Point.Add(myLocation, New Size(TORTERIOAcadConn.AcadVersionSpecific.getAppWindowSize(AcadWindow).Width / 2, TORTERIOAcadConn.AcadVersionSpecific.getAppWindowSize(AcadWindow).Height / 2))
         myLocation = Point.Subtract(myLocation, New Size(Me.Width / 2, Me.Height / 2))
         Me.Location = myLocation
+        ret = myLocation
         Return ret
     End Function
     Public Function setXRefs(ByRef XRefColl As Collection) As Boolean

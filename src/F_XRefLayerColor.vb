@@ -22,7 +22,7 @@ Public Class F_XRefLayerColor
     Private pButtonPressedOK As Boolean = False
 
     ''' <summary>
-    ''' The return value is always an empty Point; the real effect is setting Me.Location. CInt
+    ''' Sets Me.Location and returns it. CInt
     ''' rounds halves to even. Example: window at (100,50) sized 1600x900, form 438x473: centre
     ''' (900,500) minus (219,236) gives (681,264).
     ''' </summary>
@@ -32,6 +32,7 @@ Public Class F_XRefLayerColor
         myLocation = Point.Add(myLocation, New Size(CInt(AcadVersionSpecific.getAppWindowSize(AcadWindow).Width / 2), CInt(AcadVersionSpecific.getAppWindowSize(AcadWindow).Height / 2)))
         myLocation = Point.Subtract(myLocation, New Size(CInt(Me.Width / 2), CInt(Me.Height / 2)))
         Me.Location = myLocation
+        setLocation = myLocation
     End Function
 
     ''' <summary>
@@ -225,8 +226,8 @@ Public Class F_XRefLayerColor
             Dim myNewColor As System.Drawing.Color
             ' Only RGB is kept; the alpha of the grid color is always 255.
             myNewColor = System.Drawing.Color.FromArgb(NewColor.ColorValue.R, NewColor.ColorValue.G, NewColor.ColorValue.B)
-            'Set every black to black instead of ACAD_COLORDEF_0
-            If myNewColor.R = myNewColor.G AndAlso myNewColor.G = myNewColor.B Then
+            'Set every black to the default colour instead of ACAD_COLORDEF_0; greys and white keep their own
+            If myNewColor.R = 0 AndAlso myNewColor.G = 0 AndAlso myNewColor.B = 0 Then
                 myNewColor = My.Settings.OMVspec_XRefLayerColorDefault
             End If
             ' The property name doubles as the lookup key in setNewColor.
@@ -251,8 +252,8 @@ Public Class F_XRefLayerColor
         Public Overloads Sub AddProperty(ByVal LayerName As String, ByVal NewColor As Teigha.Colors.Color)
             Dim myNewColor As System.Drawing.Color
             myNewColor = System.Drawing.Color.FromArgb(NewColor.ColorValue.R, NewColor.ColorValue.G, NewColor.ColorValue.B)
-            'Set every black to black instead of ACAD_COLORDEF_0
-            If myNewColor.R = myNewColor.G AndAlso myNewColor.G = myNewColor.B Then
+            'Set every black to the default colour instead of ACAD_COLORDEF_0
+            If myNewColor.R = 0 AndAlso myNewColor.G = 0 AndAlso myNewColor.B = 0 Then
                 myNewColor = My.Settings.OMVspec_XRefLayerColorDefault
             End If
             MyBase.AddProperty(LayerName, LayerName, GetType(System.Drawing.Color), LayerName, myNewColor, "", Nothing, Nothing, False)

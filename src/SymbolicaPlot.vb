@@ -354,7 +354,7 @@ Public Class SymbolicaPlot
                         Exit For
                     End If
                 Next
-                psv.SetPlotConfigurationName(plSet, ELVONIAConfigName, NewMedia)
+                psv.SetPlotConfigurationName(plSet, ELVONIAConfigName, NewCanonicalname)
                 psv.SetPlotPaperUnits(plSet, PlotPaperUnit.Millimeters)
                 psv.SetZoomToPaperOnUpdate(plSet, True)
                 ' The black-and-white style table is only set for named heating-circuit
@@ -610,6 +610,7 @@ Public Class SymbolicaPlot
                 For index = LBound(MediaNameList) To UBound(MediaNameList)
                     PlotConfig.CanonicalMediaName = MediaNameList(index)
                     PlotConfig.GetPaperSize(PlotConfigPaperX, PlotConfigPaperY)
+                    If PlotConfig.PaperUnits = AcPlotPaperUnits.acPixels Then PlotConfigPaperX = PlotConfigPaperX / ELVONIA_PlotDPI * 25.4 : PlotConfigPaperY = PlotConfigPaperY / ELVONIA_PlotDPI * 25.4
                     PlotConfigPaperSum = PlotConfigPaperX + PlotConfigPaperY
 
                     Select Case Mid(myMedia, 2, 1)
@@ -798,6 +799,8 @@ Public Class SymbolicaPlot
                         TORTERIOMessaging.MessageAdd(SymbolicaAcad.Symbolica_UiMain.getResStr("Error setting style to '" & TORTERIOString.TORTERIO_StringPart(ctbFileName, -1, "\") & "'," & vbCrLf & "this error occurs, if the drawing is not color-plotstyle-defined)"), "TORTERIO.Symbolica.SymbolicaPlot.PrintFile", exCtb, TORTERIOMessaging.MsgTypes.Default, False, Nothing)
                     End Try
 
+                    ' Read before the plot, so the Catch below can put it back.
+                    Dim saveBackgroundPlotValue As Object = AcadDoc.GetVariable("BACKGROUNDPLOT")
                     Try
                         Dim ValidPlotterNames As String() = CType(PlotConfig.GetPlotDeviceNames(), String())
                         AcadDoc.Plot.QuietErrorMode = True
@@ -818,7 +821,6 @@ Public Class SymbolicaPlot
                         PlotConfig.GetWindowToPlot(PlotWindowllExist, PlotWindowurExist)
 
                         Dim BoolVName1 As Boolean = True
-                        Dim saveBackgroundPlotValue As Object = AcadDoc.GetVariable("BACKGROUNDPLOT")
                         ' With background plotting off, PlotToFile and PlotToDevice run in the
                         ' foreground. The wait loop then only has to wait for the PDF output
                         ' file, not for the plot job.
@@ -898,10 +900,10 @@ Public Class SymbolicaPlot
 
                             If TimerSemaphore Then
 
-                                ' GetTempFileName creates an empty file under its own name.
-                                ' Appending ".pdf" gives a name that does not exist until the
-                                ' rotation writes it, so the FileExists check further down
-                                ' tells whether a rotated copy was produced.
+                                ' GetTempFileName creates an empty file under its own name,
+                                ' deleted at the end. Appending ".pdf" gives a name that does
+                                ' not exist until the rotation writes it, so the FileExists
+                                ' check further down tells whether a rotated copy was produced.
                                 Dim TmpRotationFilename As String = My.Computer.FileSystem.GetTempFileName() & ".pdf"
 
                                 Try
@@ -928,6 +930,8 @@ Public Class SymbolicaPlot
                                     End If
 
                                 Catch ex As System.Exception
+                                    TORTERIOMessaging.MessageAdd(SymbolicaAcad.Symbolica_UiMain.getResStr("Plotfile (PDF/A) could not be rotated"),
+                                                            "TORTERIO.Symbolica.SymbolicaPlot.PrintFile", ex, TORTERIOMessaging.MsgTypes.Default, False, Nothing)
                                 End Try
 
                                 If My.Computer.FileSystem.FileExists(TmpRotationFilename) Then
@@ -944,12 +948,14 @@ Public Class SymbolicaPlot
                                 End Try
 
                                 Try
+                                    My.Computer.FileSystem.DeleteFile(Left(TmpRotationFilename, TmpRotationFilename.Length - 4))
                                     My.Computer.FileSystem.DeleteFile(TmpRotationFilename)
                                 Catch ex As System.Exception
                                 End Try
                             Else
                                 TORTERIOMessaging.MessageAdd(SymbolicaAcad.Symbolica_UiMain.getResStr("Plotfile (PDF/A) could not be created"),
                                                         "TORTERIO.Symbolica.SymbolicaPlot.PrintFile", Nothing, TORTERIOMessaging.MsgTypes.Default, False, Nothing)
+                                RetVal = False
 
                             End If
                         End If
@@ -958,6 +964,7 @@ Public Class SymbolicaPlot
 
                     Catch ex As System.Exception
                         TORTERIOMessaging.MessageAdd(SymbolicaAcad.Symbolica_UiMain.getResStr("Unknown error occured during plotfile-creation"), "TORTERIO.Symbolica.SymbolicaPlot.PrintFile", ex, TORTERIOMessaging.MsgTypes.Default, False, Nothing)
+                        AcadDoc.SetVariable("BACKGROUNDPLOT", saveBackgroundPlotValue)
                     End Try
                 Else
                     TORTERIOMessaging.MessageAdd(SymbolicaAcad.Symbolica_UiMain.getResStr("Error setting PaperFormat/-Orientation"), "TORTERIO.Symbolica.SymbolicaPlot.PrintFile", Nothing, TORTERIOMessaging.MsgTypes.Default, False, Nothing)

@@ -91,6 +91,7 @@ Public Class UC_SymbolicaELVONIADwgToPartner
             If BrowseForFolderResult = Windows.Forms.DialogResult.OK Then
                 TXT_Prepare_Directory.Text = BrowseForFolderObj.SelectedPath
             End If
+            BrowseForFolderObj.Dispose()
         Catch ex As Exception
             MsgBox(getResStr("Error selecting directory"))
         End Try
@@ -111,6 +112,7 @@ Public Class UC_SymbolicaELVONIADwgToPartner
             If BrowseForFolderResult = Windows.Forms.DialogResult.OK Then
                 TXT_Prepare_DestDir.Text = BrowseForFolderObj.SelectedPath
             End If
+            BrowseForFolderObj.Dispose()
         Catch ex As Exception
             MsgBox(getResStr("Error selecting directory"))
         End Try
@@ -279,7 +281,7 @@ Public Class UC_SymbolicaELVONIADwgToPartner
                 For Each FileName As String In CHKLstBox_DwgsToPrepare.CheckedItems
                     ' The list holds bare file names, so the full source path is rebuilt from the
                     ' current directory text. Every drawing gets version "00".
-                    DwgItems.Add(New DwgItem(My.Computer.FileSystem.CombinePath(TXT_Prepare_Directory.Text, FileName), TXT_Prepare_DestDir.Text, TXT_PrepareProjNr.Text, "00"))
+                    DwgItems.Add(New DwgItem(My.Computer.FileSystem.CombinePath(TXT_Prepare_Directory.Text, FileName), TXT_Prepare_DestDir.Text, TXT_PrepareProjNr.Text.Trim, "00"))
                 Next
                 ErrFound = (DwgItems.Count > 0)
             End If
@@ -908,7 +910,7 @@ Public Class UC_SymbolicaELVONIADwgToPartner
                 ' - new Project-nr
                 ' - new Version-nr (changed from ???? to 00)
                 ' - cleared Drawing-date-attributes
-                If FuncOK Then FuncOK = updateTitleBlockAttributes(AcadDbDoc, True, TXT_PrepareProjNr.Text, Nothing, "00", Nothing, My.Settings.OMVspec_TitleBlockAttsToClear)
+                If FuncOK Then FuncOK = updateTitleBlockAttributes(AcadDbDoc, True, TXT_PrepareProjNr.Text.Trim, Nothing, "00", Nothing, My.Settings.OMVspec_TitleBlockAttsToClear)
 
                 ' ''''''''''''''''''''
                 ' clear revision-block-attributes
@@ -1491,6 +1493,7 @@ Public Class UC_SymbolicaELVONIADwgToPartner
 
         Catch ex As Exception
             ' return false
+            TORTERIOTools.TORTERIOMessaging.MessageAdd(getResStr("Error updating revisionblock-attributes") & vbCr & vbLf & AcadDocDB.Filename, "TORTERIO.Symbolica.UC_SymbolicaELVONIADwgToPartner.updateRevisionBlockAttributes", ex, TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
         Finally
             If AcadTrAct IsNot Nothing Then
                 AcadTrAct.Dispose()
@@ -1612,14 +1615,16 @@ Public Class UC_SymbolicaELVONIADwgToPartner
             If My.Computer.FileSystem.FileExists(FileName) Then My.Computer.FileSystem.DeleteFile(FileName)
             My.Computer.FileSystem.CopyFile(TempFileNameWExt, FileName)
             ReturnValue = True
+            My.Computer.FileSystem.DeleteFile(TempFileNameWOExt)
+            My.Computer.FileSystem.DeleteFile(TempFileNameWExt)
 
         Catch ex As Exception
 
             TORTERIOTools.TORTERIOMessaging.MessageAdd(getResStr("Error saving file") & vbCr & vbLf & FileName, "TORTERIO.Symbolica.UC_SymbolicaELVONIADwgToPartner.saveDatabase", ex, TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
 
-            ' delete temp files
+            ' delete temp files; the saved copy stays while the original is gone
             If My.Computer.FileSystem.FileExists(TempFileNameWOExt) Then My.Computer.FileSystem.DeleteFile(TempFileNameWOExt)
-            If My.Computer.FileSystem.FileExists(TempFileNameWExt) Then My.Computer.FileSystem.DeleteFile(TempFileNameWExt)
+            If My.Computer.FileSystem.FileExists(TempFileNameWExt) AndAlso My.Computer.FileSystem.FileExists(FileName) Then My.Computer.FileSystem.DeleteFile(TempFileNameWExt)
 
         End Try
         Return ReturnValue

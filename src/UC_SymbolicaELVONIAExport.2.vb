@@ -49,6 +49,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
 
         Catch ex As Exception
             TORTERIOTools.TORTERIOMessaging.MessageAdd2("Unknown Error during 'ExportDms'", ex, TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
+            Stat = False
         Finally
             'Unlock document
             If docLock IsNot Nothing Then
@@ -502,6 +503,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
 
                 Dim ps As New Teigha.DatabaseServices.PlotSettings(layDest.ModelType)
                 CType(ps, Teigha.Runtime.RXObject).CopyFrom(CType(layDest, Teigha.Runtime.RXObject))
+                ps.Dispose()
 
                 Dim psv = Teigha.DatabaseServices.PlotSettingsValidator.Current
                 psv.SetZoomToPaperOnUpdate(layDest, True)
@@ -637,6 +639,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
 
         Catch ex As Exception
             TORTERIOTools.TORTERIOMessaging.MessageAdd("Unknown Error during 'ExportDms'", "TORTERIO.Symbolica.UC_SymbolicaELVONIAExport.ExportDms", ex, TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
+            Stat = False
         Finally
             'Unlock document
             If docLock IsNot Nothing Then

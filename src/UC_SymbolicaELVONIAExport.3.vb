@@ -40,7 +40,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
                             CurDocLock = TORTERIOAcConn.AcadDocument_Current.LockDocument
                             ' The last item in the selected item's category must hold a non-empty
                             ' value. Any exception in this block, for example with no selected
-                            ' item, ends in the Catch below without a message, and the lock is
+                            ' item, ends in the Catch below with a message, and the lock is
                             ' still released.
                             If Me.PG_DwgProps.SelectedGridItem.Parent.GridItems.Item(Me.PG_DwgProps.SelectedGridItem.Parent.GridItems.Count - 1).Value.ToString.Length > 0 Then
                                 Dim DwgExtents() As Double = CType(PG_DwgProps.SelectedObject, DwgProps).LastDwgExtents
@@ -134,6 +134,8 @@ Partial Public Class UC_SymbolicaELVONIAExport
                                                                 "TORTERIO.Symbolica.UC_SymbolicaELVONIAExport.CMD_ExportStart_Click___2", Nothing, TORTERIOMessaging.MsgTypes.Err, False, Nothing)
                             End If
                         Catch ex As Exception
+                            TORTERIOMessaging.MessageAdd(Symbolica_UiMain.getResStr("ExportValues not defined"),
+                                                    "TORTERIO.Symbolica.UC_SymbolicaELVONIAExport.CMD_ExportStart_Click", ex, TORTERIOMessaging.MsgTypes.Err, False, Nothing)
 
                         Finally
                             If CurDocLock IsNot Nothing Then

@@ -355,7 +355,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
                                             Dim BlockrefIDs As Teigha.DatabaseServices.ObjectIdCollection = explodeBlockRefs(ThisDrawing, False)
                                             ' The block references returned by explodeBlockRefs
                                             ' are erased after this Try whether or not it threw,
-                                            ' because the inner Catch swallows every exception.
+                                            ' because the inner Catch reports every exception.
                                             ' Their erasure is made permanent by the Commit at the
                                             ' end of the function.
                                             Try
@@ -504,10 +504,9 @@ Partial Public Class UC_SymbolicaELVONIAExport
                                                         ElseIf getDbTranslation(TranslationTagRefTR, True) = True Then
                                                             Dim Tagging As String = TranslationTagRefTR.getCSVData(TagRef)
                                                             ' Only the first matching branch runs. A failure
-                                                            ' anywhere in this Try is swallowed by the empty
-                                                            ' Catch, and then nothing is appended for <TagsV02>,
-                                                            ' not even the delimiter, so every later field moves
-                                                            ' one column to the left.
+                                                            ' anywhere in this Try is reported by the Catch,
+                                                            ' which writes <TagsV02> as an empty field, so
+                                                            ' every later field keeps its column.
                                                             Tagging = Tagging.Replace(TagRef, TagRefStamm)
 
                                                             If Tagging.Replace(":", "").Trim.Length > 0 Then
@@ -531,7 +530,8 @@ Partial Public Class UC_SymbolicaELVONIAExport
                                                 ExpLine = ExpLine & StrDelim & TaggingString & StrDelim & Delimiter
 
                                             Catch ex As Exception
-
+                                                TORTERIOTools.TORTERIOMessaging.MessageAdd(SymbolicaAcad.Symbolica_UiMain.getResStr("Error creating CSV-File"), "TORTERIO.Symbolica.UC_SymbolicaELVONIAExport.ExportCSV2", ex, 255, False, Nothing)
+                                                ExpLine = ExpLine & StrDelim & StrDelim & Delimiter
 
                                             End Try
 

@@ -536,7 +536,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
                                         ' The original reference is erased only when the explode
                                         ' produced entities.
                                         If DeleteBlockRef Then
-                                            tmpBlkRef.UpgradeOpen()
+                                            If Not tmpBlkRef.IsWriteEnabled Then tmpBlkRef.UpgradeOpen()
                                             tmpBlkRef.Erase()
                                         End If
                                     End If
@@ -547,9 +547,11 @@ Partial Public Class UC_SymbolicaELVONIAExport
                 End If
             End If
             ' On an exception nothing is committed. Disposing the transaction then discards the
-            ' unlocks and explodes together.
+            ' unlocks and explodes together, and no ids are returned.
             TrAct.Commit()
         Catch exp As Exception
+            TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("Error exploding block references", exp, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
+            Result = New ObjectIdCollection
         Finally
             If (Not TrAct Is Nothing) Then
                 TrAct.Dispose()

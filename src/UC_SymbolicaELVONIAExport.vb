@@ -351,6 +351,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
     Private Sub CMD_DwgPropsNext_Click(sender As Object, e As EventArgs) Handles CMD_DwgPropsNext.Click
 
         Dim docLock As Bricscad.ApplicationServices.DocumentLock = Nothing
+        Dim LastMessageIDBeforeHere As Long = TORTERIOMessaging.MessagesLastID(TORTERIOTools.TORTERIOMessaging.MsgTypes.All)
         Try
             ' A click on this panel runs outside a command, so the drawing is locked for the call.
             ' Finally unlocks it even if the call throws.
@@ -359,6 +360,8 @@ Partial Public Class UC_SymbolicaELVONIAExport
             getDwgPropsNext(True)
 
         Catch ex As Exception
+            TORTERIOMessaging.MessageAdd2("Unknown Error during 'DwgPropsNext'", ex, TORTERIOTools.TORTERIOMessaging.MsgTypes.Err, False, Nothing)
+            TORTERIOMessaging.MessagesShow(LastMessageIDBeforeHere, TORTERIOTools.TORTERIOMessaging.MsgTypes.All, Nothing, False, False)
         Finally
             If docLock IsNot Nothing Then
                 docLock.Dispose()
@@ -440,7 +443,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
 
 
         Catch ex As Exception
-
+            TORTERIOMessaging.MessageAdd2("Unknown Error during 'getDwgPropsNext'", ex, TORTERIOTools.TORTERIOMessaging.MsgTypes.Err, False, Nothing)
         Finally
 
         End Try

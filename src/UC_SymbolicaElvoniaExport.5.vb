@@ -391,9 +391,10 @@ Partial Public Class UC_SymbolicaELVONIAExport
                 SearchRowArr03.GetUpperBound(0) <> 0 Then
                 If TransItem.pAtt_SAPGUID_ELVONIA.Length > 0 Then
                     Try
-                        ' The value is framed by semicolons inside the LIKE pattern, and no
-                        ' wildcard is added. Quotes are doubled as in the other filters.
-                        FilterString01 = "ORA_SAPID like ';" & TransItem.pAtt_SAPGUID_ELVONIA.Replace("'", "''") & ";'"
+                        ' The value is framed by semicolons inside the LIKE pattern, so it is
+                        ' found as one entry of the column's ";"-separated list. Quotes are
+                        ' doubled as in the other filters.
+                        FilterString01 = "ORA_SAPID like '%;" & TransItem.pAtt_SAPGUID_ELVONIA.Replace("'", "''") & ";%'"
                         SearchRowArr03 = pDS03.Tables("TranslationTable").Select(FilterString01)
                     Catch ex As Exception
                         TORTERIOMessaging.MessageAdd("Error in FilterString '" & FilterString01 & "'",
@@ -408,7 +409,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
                 SearchRowArr03.GetUpperBound(0) <> 0 Then
                 If TransItem.pAtt_TAG_NUMMER_NORM.Length > 0 Then
                     Try
-                        FilterString02 = "ORA_TAG like ';" & TransItem.pAtt_TAG_NUMMER_NORM.Replace("'", "''") & ";'"
+                        FilterString02 = "ORA_TAG like '%;" & TransItem.pAtt_TAG_NUMMER_NORM.Replace("'", "''") & ";%'"
                         SearchRowArr03 = pDS03.Tables("TranslationTable").Select(FilterString02)
                     Catch ex As Exception
                         TORTERIOMessaging.MessageAdd("Error in FilterString '" & FilterString02 & "'",

@@ -45,6 +45,8 @@ Partial Public Class UC_SymbolicaMainUI
     If Not String.IsNullOrEmpty(My.Settings.Symbolica_PdsImport_Type) Then
       Try
         COMB_PdsImport_Type.SelectedItem = My.Settings.Symbolica_PdsImport_Type
+        ' A type that is not in the list selects nothing, and the first type is taken then too.
+        If COMB_PdsImport_Type.SelectedIndex < 0 Then COMB_PdsImport_Type.SelectedIndex = 0
       Catch ex As Exception
         ' Falls back to the first import type when the stored type cannot be selected.
         COMB_PdsImport_Type.SelectedIndex = 0
@@ -257,7 +259,7 @@ Partial Public Class UC_SymbolicaMainUI
 
     Call fillPageSizes(COMB_PlotFunctions_PlotterList.Text, COMB_PlotFunctions_PaperSizeList, True)
 
-    If tlastMsgID > MessagesLastID(TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All) Then
+    If tlastMsgID < MessagesLastID(TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All) Then
       Call MessagesShow(tlastMsgID, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, Nothing, False, False)
     End If
   End Sub
@@ -462,6 +464,7 @@ Partial Public Class UC_SymbolicaMainUI
       If objResult = DialogResult.OK Then
         TXT_PlotFunctions_Directory.Text = objDialog.SelectedPath
       End If
+      objDialog.Dispose()
     Catch ex As Exception
       MsgBox(getResStr("Error selecting directory"))
     End Try

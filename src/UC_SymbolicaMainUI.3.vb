@@ -197,6 +197,7 @@ Partial Public Class UC_SymbolicaMainUI
                 TXT_PdsImport_DirectorySource.Text = pFBD.SelectedPath
 
             End If
+            pFBD.Dispose()
 
         Catch ex As Exception
             MsgBox(Symbolica_UiMain.getResStr("Error selecting directory"))
@@ -219,6 +220,7 @@ Partial Public Class UC_SymbolicaMainUI
                 TXT_PdsImport_DirectoryDest.Text = pFBD.SelectedPath
 
             End If
+            pFBD.Dispose()
 
         Catch ex As Exception
             MsgBox(Symbolica_UiMain.getResStr("Error selecting directory"))

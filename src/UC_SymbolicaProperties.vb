@@ -17,7 +17,7 @@ Public Class UC_SymbolicaProperties
     ''' </summary>
     Private Class PropertiesDE
         <DisplayName("Sprachauswahl")>
-        <DefaultValue("Deutsch")>
+        <DefaultValue("de-AT")>
         <Description("Sprachauswahl für die Programmoberfläche/-meldungen von Symbolica, nicht von AutoCAD-Sprachversion abhängig")>
         <Category("Sprache")> <TypeConverter(GetType(UC_SymbolicaProperties.LanguageSelectConverter))>
         Public Property SymbolicaLanguageCode() As String
@@ -168,7 +168,7 @@ Public Class UC_SymbolicaProperties
     ''' </summary>
     Private Class PropertiesEN
         <DisplayName("Language selection")>
-        <DefaultValue("English")>
+        <DefaultValue("en-US")>
         <Description("Select language of Symbolica-userinterface/-messages, (independent from AutoCAD-language)")>
         <Category("Language")> <TypeConverter(GetType(UC_SymbolicaProperties.LanguageSelectConverter))>
         Public Property SymbolicaLanguageCode() As String
@@ -307,11 +307,11 @@ Public Class UC_SymbolicaProperties
             ByVal culture As System.Globalization.CultureInfo, _
             ByVal value As Object) As Object
 
-            Dim r As String = ""
+            Dim r As String = My.Settings.SymbolicaLanguageCode
             Dim bFoundOutValue As Boolean = False
             For i As Integer = pID.GetLowerBound(0) To pID.GetUpperBound(0)
-                ' Matching is exact and case-sensitive. Text not in pArr yields an empty string,
-                ' which is then written as the language code.
+                ' Matching is exact and case-sensitive. Text not in pArr keeps the current
+                ' language code, so nothing changes.
                 If pArr(i) = CStr(value) Then
                     r = pID(i) : bFoundOutValue = True : Exit For
                 End If

@@ -315,7 +315,7 @@ Public Class MainTabTests
         Dim doc = Start()
         Dim xref = IO.Path.Combine(IO.Path.GetTempPath(), "maintab_xref.dwg")
         Using db As New Database(True, False)
-            AddLayers(db, "PIPES=1", "FRAME=8")
+            AddLayers(db, "PIPES=1", "FRAME=8", "DARK=0")
             db.SaveAs(xref, DwgVersion.Current)
         End Using
         doc.Database.AttachXref(xref, "XR")
@@ -329,11 +329,12 @@ Public Class MainTabTests
                                       End Sub)
         Click(UI.CMD_XRefLayerColorDialog)
 
-        ' Greys are shown as the default colour, and written so after OK.
-        Assert.Equal(TestEnv.Settings.OMVspec_XRefLayerColorDefault.ToArgb, CType(listed, Drawing.Color).ToArgb)
+        ' A grey keeps its own colour; only black is shown as the default colour, and written so after OK.
+        Assert.Equal(Drawing.Color.FromArgb(128, 128, 128).ToArgb, CType(listed, Drawing.Color).ToArgb)
         Assert.Equal("0,0,255", Layer(doc.Database, "XR|PIPES").Color.ToString)
-        Dim grey = TestEnv.Settings.OMVspec_XRefLayerColorDefault
-        Assert.Equal(grey.R & "," & grey.G & "," & grey.B, Layer(doc.Database, "XR|FRAME").Color.ToString)
+        Assert.Equal("128,128,128", Layer(doc.Database, "XR|FRAME").Color.ToString)
+        Dim silver = TestEnv.Settings.OMVspec_XRefLayerColorDefault
+        Assert.Equal(silver.R & "," & silver.G & "," & silver.B, Layer(doc.Database, "XR|DARK").Color.ToString)
         IO.File.Delete(xref)
     End Sub
 #End Region

@@ -330,8 +330,8 @@ Public Class Symbolica_UiMain
         End Function
 
         ''' <summary>
-        ''' The PDF pair is optional. A missing .pc3 returns False without any message, so startup
-        ''' continues.
+        ''' The PDF pair is optional. A missing .pc3 or .pmp returns False without any message, so
+        ''' startup continues.
         ''' </summary>
         Public Shared Function InitializeValues_PrintConfigFiles2() As Boolean
             Dim bRet As Boolean = False
@@ -346,11 +346,9 @@ Public Class Symbolica_UiMain
                     My.Computer.FileSystem.CopyFile(sSourceFolder & sFileName, acad.Preferences.Files.PrinterConfigPath & "\" & sFileName, True)
                     bRet = True
                 End If
-                ' sFileName still holds the .pc3 name here; the .pmp name is assigned inside the
-                ' branch. If the .pmp source is absent, CopyFile throws and the catch records an
-                ' error.
+                ' The .pmp is copied only when its source is there as well.
+                sFileName = "ELVONIA_PdfFileOut_AdobePro9.pmp"
                 If bRet AndAlso My.Computer.FileSystem.FileExists(sSourceFolder & sFileName) Then
-                    sFileName = "ELVONIA_PdfFileOut_AdobePro9.pmp"
                     My.Computer.FileSystem.CopyFile(sSourceFolder & sFileName, acad.Preferences.Files.PrinterConfigPath & "\PMP\" & sFileName, True)
                 Else
                     bRet = False
@@ -397,19 +395,23 @@ Public Class Symbolica_UiMain
                         End If
 
                         If sSuppFolderKey.EndsWith("\FONTS") Then
+                            ' copyFile copies only a missing font and is True whenever the font is
+                            ' there afterwards, so fonts copied at an earlier start count. The folder
+                            ' counts only when it holds every font.
+                            Dim bAllCopied As Boolean = True
                             For Each sFontFilePath As String In collFontFiles
-                                ' copyFile copies only a missing font and is True whenever the
-                                ' font is there afterwards, so fonts copied at an earlier start count.
-                                bCopied = copyFile(sFontFilePath, sSuppFolder)
+                                bAllCopied = copyFile(sFontFilePath, sSuppFolder) AndAlso bAllCopied
                             Next
+                            bCopied = bCopied OrElse bAllCopied
                         End If
                     Next
 
                     ' The fallback runs only when no fonts folder holds the fonts.
                     If Not bCopied Then
                         If Not String.IsNullOrEmpty(sUserFontFolder) Then
+                            bCopied = True
                             For Each sFontFilePath As String In collFontFiles
-                                bCopied = copyFile(sFontFilePath, sUserFontFolder)
+                                bCopied = copyFile(sFontFilePath, sUserFontFolder) AndAlso bCopied
                             Next
                         End If
                     End If

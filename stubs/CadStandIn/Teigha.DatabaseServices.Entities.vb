@@ -31,7 +31,7 @@ Namespace Global.Teigha.DatabaseServices
         Public Property Visible As Boolean = True
 
         Public Sub TransformBy(m As Matrix3d)
-            UpgradeOpen()
+            Touch()
             Transform(m)
         End Sub
         Friend MustOverride Sub Transform(m As Matrix3d)
@@ -273,7 +273,7 @@ Namespace Global.Teigha.DatabaseServices
         ''' <summary>Adds the attribute to the block reference's database, owned by the reference.</summary>
         Public Function AppendAttribute(attr As AttributeReference) As ObjectId
             If owner.Database Is Nothing Then Throw New Teigha.Runtime.Exception("eNoDatabase")
-            owner.UpgradeOpen()
+            owner.Touch()
             Dim id = owner.Database.AddObject(attr, owner.Id)
             owner.AttributeIds.Add(id)
             Return id
@@ -654,7 +654,7 @@ Namespace Global.Teigha.DatabaseServices
         End Property
         ''' <summary>Freezes the layers (ids) in this viewport only.</summary>
         Public Sub FreezeLayersInViewport(layerIds As IEnumerator)
-            UpgradeOpen()
+            Touch()
             While layerIds.MoveNext()
                 If Not FrozenLayers.Contains(layerIds.Current) Then FrozenLayers.Add(layerIds.Current)
             End While

@@ -26,7 +26,7 @@ Namespace Global.Teigha.DatabaseServices
         Public Function Add(record As SymbolTableRecord) As ObjectId
             If Database Is Nothing Then Throw New Teigha.Runtime.Exception("eNoDatabase")
             If Has(record.Name) Then Throw New Teigha.Runtime.Exception("eDuplicateRecordName: " & record.Name)
-            UpgradeOpen()
+            Touch()
             Dim id = Database.AddObject(record, Me.Id)
             Records.Add(id)
             Return id
@@ -165,7 +165,7 @@ Namespace Global.Teigha.DatabaseServices
         End Property
         Public Function AppendEntity(entity As Entity) As ObjectId
             If Database Is Nothing Then Throw New Teigha.Runtime.Exception("eNoDatabase")
-            UpgradeOpen()
+            Touch()
             Dim id = Database.AddObject(entity, Me.Id)
             EntityIds.Add(id)
             Return id
@@ -377,7 +377,7 @@ Namespace Global.Teigha.DatabaseServices
             Return Values(i)
         End Function
         Public Function SetAt(key As String, value As ObjectId) As ObjectId
-            UpgradeOpen()
+            Touch()
             Dim i = IndexOf(key)
             If i < 0 Then
                 Keys.Add(key)
@@ -388,7 +388,7 @@ Namespace Global.Teigha.DatabaseServices
             Return value
         End Function
         Public Sub Remove(key As String)
-            UpgradeOpen()
+            Touch()
             Dim i = IndexOf(key)
             If i < 0 Then Throw New Teigha.Runtime.Exception("eKeyNotFound: " & key)
             Keys.RemoveAt(i)
@@ -677,7 +677,7 @@ Namespace Global.Teigha.DatabaseServices
             If Not DeviceNames().Contains(plotDeviceName, StringComparer.OrdinalIgnoreCase) Then Throw New Teigha.Runtime.Exception("eInvalidInput: unknown device " & plotDeviceName)
             plotSet.DeviceName = plotDeviceName
             If Not String.IsNullOrEmpty(mediaName) Then
-                Dim canonical = MediaNames(plotDeviceName).FirstOrDefault(Function(m) m = mediaName OrElse LocaleName(m) = mediaName)
+                Dim canonical = MediaNames(plotDeviceName).FirstOrDefault(Function(m) m = mediaName)
                 If canonical Is Nothing Then Throw New Teigha.Runtime.Exception("eInvalidInput: unknown media " & mediaName)
                 plotSet.MediaName = canonical
             End If

@@ -218,14 +218,20 @@ Namespace Global.Teigha.DatabaseServices
                 Return Me
             End Get
         End Property
+        ''' <summary>Opens the object for write; one already open for write fails, as in the host.</summary>
         Public Sub UpgradeOpen()
+            If WriteEnabled Then Throw New Teigha.Runtime.Exception("eWasOpenedForWrite")
             If Not Id.IsNull Then Database.Touch(Me, False)
         End Sub
         Public Sub [Erase]()
             [Erase](True)
         End Sub
+        ''' <summary>Records a change made through one of the object's own members.</summary>
+        Friend Sub Touch()
+            If Not Id.IsNull Then Database.Touch(Me, False)
+        End Sub
         Public Sub [Erase](eraseIt As Boolean)
-            UpgradeOpen()
+            Touch()
             Erased = eraseIt
         End Sub
         ''' <summary>The object's fields as the drawing file has them (erased ones kept), for a transaction to put back.</summary>

@@ -26,7 +26,7 @@ Namespace Global.BlockDefUpdateLoad
                         If def.IsLayout OrElse def.IsFromExternalReference OrElse def.Name.StartsWith("*") Then Continue For
                         Dim fileName As String = TORTERIOAcTools.BlockNameToFullName(tr, doc, def.Name, {symbolDir}, True)
                         If fileName = "" Then Continue For
-                        def.UpgradeOpen()
+                        If Not def.IsWriteEnabled Then def.UpgradeOpen()
                         For Each entId As ObjectId In def.Cast(Of ObjectId).ToList
                             tr.GetObject(entId, OpenMode.ForWrite).Erase()
                         Next

@@ -41,7 +41,7 @@ Namespace Global.TORTERIO.TORTERIOAcadConn
                 Dim ltDef As LinetypeTableRecord = getLinetypeDef(Tr, Db, Linetype, OpenMode.ForRead)
                 If ltDef IsNot Nothing Then ltr.LinetypeObjectId = ltDef.ObjectId
             End If
-            lt.UpgradeOpen()
+            If Not lt.IsWriteEnabled Then lt.UpgradeOpen()
             Dim id As ObjectId = lt.Add(ltr)
             Tr.AddNewlyCreatedDBObject(ltr, True)
             Return id
@@ -130,7 +130,7 @@ Namespace Global.TORTERIO.TORTERIOAcadConn
             Dim bt As BlockTable = Tr.GetObject(Space.Database.BlockTableId, OpenMode.ForRead)
             If Not bt.Has(blockName) Then
                 Dim def As New BlockTableRecord With {.Name = blockName}
-                bt.UpgradeOpen()
+                If Not bt.IsWriteEnabled Then bt.UpgradeOpen()
                 bt.Add(def)
                 Tr.AddNewlyCreatedDBObject(def, True)
                 copyModelSpace(Tr, BlockFileName, def)

@@ -47,7 +47,7 @@ Namespace Global.TORTERIO.TORTERIOAcadConn
             If angle <= MinAngle OrElse angle >= MaxAngle Then Return
             Dim ext As Extents3d = txt.GeometricExtents
             Dim middle As New Point3d((ext.MinPoint.X + ext.MaxPoint.X) / 2, (ext.MinPoint.Y + ext.MaxPoint.Y) / 2, 0)
-            txt.UpgradeOpen()
+            If Not txt.IsWriteEnabled Then txt.UpgradeOpen()
             txt.TransformBy(Matrix3d.Rotation(Math.PI, Vector3d.ZAxis, middle))
         End Sub
     End Class

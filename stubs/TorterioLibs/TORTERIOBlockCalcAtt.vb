@@ -82,7 +82,7 @@ Namespace Global.TORTERIO
         ' Writes only a changed value, so unchanged attributes are not marked as modified.
         Private Shared Sub setValue(Att As AttributeReference, Value As String)
             If Att.TextString = Value Then Return
-            Att.UpgradeOpen()
+            If Not Att.IsWriteEnabled Then Att.UpgradeOpen()
             Att.TextString = Value
         End Sub
     End Class
