@@ -529,7 +529,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
 
                                                 ExpLine = ExpLine & StrDelim & TaggingString & StrDelim & Delimiter
 
-                                            Catch ex As Exception
+                                            Catch ex As System.Exception
                                                 TORTERIOTools.TORTERIOMessaging.MessageAdd(SymbolicaAcad.Symbolica_UiMain.getResStr("Error creating CSV-File"), "TORTERIO.Symbolica.UC_SymbolicaELVONIAExport.ExportCSV2", ex, 255, False, Nothing)
                                                 ExpLine = ExpLine & StrDelim & StrDelim & Delimiter
 
@@ -607,7 +607,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
             ' The objects erased in the <TagsV02> case stay erased from this point on.
             If Not DocTransaction Is Nothing Then DocTransaction.Commit()
 
-        Catch ex As Exception
+        Catch ex As System.Exception
             TORTERIOTools.TORTERIOMessaging.MessageAdd(SymbolicaAcad.Symbolica_UiMain.getResStr("Error creating CSV-File"), "TORTERIO.Symbolica.UC_SymbolicaELVONIAExport.ExportCSV2", ex, 255, False, Nothing)
         Finally
 

@@ -106,7 +106,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
                         If TmpResult > 0 Then
                             Result = TmpResult
                         End If
-                    Catch exp As Exception
+                    Catch exp As System.Exception
                         TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd("Error in calculating drawing-scale to plot-scale, value '" & Me.LastMassstabStr & "' seems to be invalid",
                                            "TORTERIO.Symbolica.UC_SymbolicaELVONIAExport.DwgProps.LastMassStab",
                                            exp, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.ExceptionError,
@@ -166,7 +166,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
             If DsRowCount > 0 Then
                 Result = DbDataSet
             End If
-        Catch exp As Exception
+        Catch exp As System.Exception
             TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd(getResStr("Tag-Translation DB '" & AcFileName & "' could not be opened/accessed"),
                                                  "TORTERIO.Symbolica.UC_SymbolicaELVONIAExport.getDbTranslationDataSet_SQLite",
                                                  exp,
@@ -224,7 +224,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
             If DsRowCount > 0 Then
                 Result = DbDataSet
             End If
-        Catch exp As Exception
+        Catch exp As System.Exception
             TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd(getResStr("Tag-Translation DB '" & AcFileName & "' could not be opened/accessed"),
                                                  "TORTERIO.Symbolica.UC_SymbolicaELVONIAExport.getDbTranslationDataSet_SQLite",
                                                  exp,
@@ -279,7 +279,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
             If DsRowCount > 0 Then
                 Result = DbDataSet
             End If
-        Catch exp As Exception
+        Catch exp As System.Exception
             TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd(getResStr("Tag-Translation DB '" & ConnStrDisplay & "' could not be opened/accessed"),
                                                  "TORTERIO.Symbolica.UC_SymbolicaELVONIAExport.getDbTranslationDataSet_SQLite",
                                                  exp,
@@ -343,7 +343,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
             ' Commit happens only after every style is processed. On failure the transaction is
             ' disposed uncommitted, so either all styles change or none do.
             TrAct.Commit()
-        Catch exp As Exception
+        Catch exp As System.Exception
             TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd(getResStr("Error changing TextStyles to TTF"),
                                                  "TORTERIO.Symbolica.UC_SymbolicaELVONIAExport.changeTextStylesToTTF",
                                                  Nothing,
@@ -388,7 +388,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
             ' Commit happens once for all entities. An exception aborts every width change made in
             ' this run.
             TrAct.Commit()
-        Catch exp As Exception
+        Catch exp As System.Exception
             TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd(getResStr("Error changing TextWidthFactors"),
                                                  "TORTERIO.Symbolica.UC_SymbolicaELVONIAExport.changeTextWidthFactors",
                                                  Nothing,
@@ -456,7 +456,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
                         Next
                     End If
             End Select
-        Catch exp As Exception
+        Catch exp As System.Exception
             TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd(getResStr("Error changing TextWidthFactors"),
                                                  "TORTERIO.Symbolica.UC_SymbolicaELVONIAExport.changeTextWidthFactor",
                                                  Nothing,
@@ -549,7 +549,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
             ' On an exception nothing is committed. Disposing the transaction then discards the
             ' unlocks and explodes together, and no ids are returned.
             TrAct.Commit()
-        Catch exp As Exception
+        Catch exp As System.Exception
             TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd2("Error exploding block references", exp, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
             Result = New ObjectIdCollection
         Finally
@@ -576,7 +576,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
                 End If
             Next
 
-        Catch exp As Exception
+        Catch exp As System.Exception
 
         End Try
         ' Returns False when the definition cannot be read.

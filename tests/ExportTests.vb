@@ -150,14 +150,21 @@ Public Class ExportTests
     Public Sub ExportPdfButtonWritesPdfAndDmsCsvAndUndoesThePreparations()
         Dim t = Tab()
         Dim file = MakeDrawing("PDF_A3.dwg")
+        Dim db = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
+        ' The label block holds a line as well, and its scale is even only to four places: it is exploded all the same.
+        Using tr = db.TransactionManager.StartTransaction()
+            Dim label As BlockTableRecord = tr.GetObject(CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)("ELV_LABEL"), OpenMode.ForWrite)
+            Append(tr, label, New Line(New Point3d(0, 0, 0), New Point3d(10, 0, 0)))
+            CType(tr.GetObject(label.GetBlockReferenceIds(True, False)(0), OpenMode.ForWrite), BlockReference).ScaleFactors = New Scale3d(1, 1, 1.00001)
+            tr.Commit()
+        End Using
         FillGrid(t)
         t.CMD_ExportStart_PDF.PerformClick()
         Host.RunCommand("")
-        Assert.True(IO.File.Exists(Left(file, file.Length - 4) & ".pdf"))
+        Assert.Contains("entities=10", IO.File.ReadAllText(Left(file, file.Length - 4) & ".pdf"))
         Dim csv = DmsCsv(file)
         Assert.Equal({"PDF_A3.PDF", "RUI Fließbild Anlage 1"}, csv.Take(2))
         Assert.Contains("5F0C2A1E-0001", csv(9))
-        Dim db = Bricscad.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
         Using tr = db.TransactionManager.StartTransaction()
             Dim bt As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
             Assert.Equal(1, CType(tr.GetObject(bt("ELV_LABEL"), OpenMode.ForRead), BlockTableRecord).GetBlockReferenceIds(True, False).Count)

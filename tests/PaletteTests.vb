@@ -18,18 +18,23 @@ Public Class PaletteTests
     ''' the row's converter, as the .NET Framework's grid does (Mono's grid hands a picked text on unconverted).
     ''' </summary>
     Private Shared Sub SetGridValue(label As String, value As String)
-        PaletteTabs().SelectedIndex = 2
-        Dim root As GridItem = Find(Of PropertyGrid)(PaletteTabs().TabPages(2), "PG_Properties").SelectedGridItem
-        Do While root.Parent IsNot Nothing
-            root = root.Parent
-        Loop
-        Dim row = root.GridItems.Cast(Of GridItem).SelectMany(Function(c) c.GridItems.Cast(Of GridItem)).Single(Function(i) i.Label = label)
+        Dim row = GridRow(label)
         ' Mono's grid stores a typed text or a picked standard value as it is, without ConvertFrom.
         Dim converter = row.PropertyDescriptor.Converter
         Dim picked As Object = value
         If converter.GetStandardValuesSupported() Then picked = converter.GetStandardValues().Cast(Of Object).Single(Function(v) converter.ConvertToString(v) = value)
         row.GetType.GetMethod("SetValue").Invoke(row, {picked, Nothing})
     End Sub
+
+    ''' <summary>The properties tab's grid row shown with the label.</summary>
+    Private Shared Function GridRow(label As String) As GridItem
+        PaletteTabs().SelectedIndex = 2
+        Dim root As GridItem = Find(Of PropertyGrid)(PaletteTabs().TabPages(2), "PG_Properties").SelectedGridItem
+        Do While root.Parent IsNot Nothing
+            root = root.Parent
+        Loop
+        Return root.GridItems.Cast(Of GridItem).SelectMany(Function(c) c.GridItems.Cast(Of GridItem)).Single(Function(i) i.Label = label)
+    End Function
 
     <Fact>
     Public Sub StartUpStepsCopyPlotFilesAndFontsWithoutErrorAlsoOnALaterStart()
@@ -46,6 +51,31 @@ Public Class PaletteTests
         Assert.True(IO.File.Exists(IO.Path.Combine(files.PrinterConfigPath, "ELVONIA_TiffFileOut.pc3")))
         Assert.True(IO.File.Exists(IO.Path.Combine(files.PrinterConfigPath, "PMP", "ELVONIA_PdfFileOut_AdobePro9.pmp")))
         Assert.True(IO.File.Exists(IO.Path.Combine(files.PrinterStyleSheetPath, "ELVONIA_BlackWhite.ctb")))
+    End Sub
+
+    <Fact>
+    Public Sub StartUpStepsSkipAPdfDeviceWithoutItsPmpAndReportAFontTheFontsFolderLacks()
+        Start()
+        Dim files = TORTERIO.TORTERIOAcadConn.TORTERIOAcConn.AcadAppCOM.Preferences.Files
+        Dim apps = IO.Path.Combine(IO.Path.GetTempPath(), "SymbolicaStartApps") & "/"
+        IO.Directory.CreateDirectory(apps & "SymbolicaNET/PlotDescriptions")
+        IO.File.Copy(AppsPath & "SymbolicaNET/PlotDescriptions/ELVONIA_PdfFileOut_AdobePro9.pc3", apps & "SymbolicaNET/PlotDescriptions/ELVONIA_PdfFileOut_AdobePro9.pc3", True)
+        IO.Directory.CreateDirectory(apps & "SymbolicaNET/fonts")
+        IO.File.WriteAllText(apps & "SymbolicaNET/fonts/A.shx", "font A")
+        IO.File.WriteAllText(apps & "SymbolicaNET/fonts/B.shx", "font B")
+        ' A folder stands where font A would go, so A can't be copied; B can.
+        Dim blocked = IO.Directory.CreateDirectory(IO.Path.Combine(files.SupportPath.Split(";"c).Single(Function(p) p.ToUpper.EndsWith("FONTS")), "A.shx"))
+        Settings.TORTERIOAcadAppsPath = apps
+        TORTERIOMessaging.clearMessages()
+        Try
+            Assert.False(Symbolica_UiMain.SymbolicaInitialize.InitializeValues_PrintConfigFiles2())
+            Assert.False(TORTERIOMessaging.MessagesErrOccured(0))
+            Assert.False(Symbolica_UiMain.SymbolicaInitialize.InitializeValues_FontFiles())
+            Assert.True(TORTERIOMessaging.MessagesErrOccured(0))
+        Finally
+            blocked.Delete()
+            TORTERIOMessaging.clearMessages()
+        End Try
     End Sub
 
     <Fact>
@@ -93,6 +123,16 @@ Public Class PaletteTests
         Assert.StartsWith("Listet die Ordner", Symbolica_UiMain.ExportUI.ToolTipSubInfo.GetToolTip(versions))
 
         SetGridValue("Sprachauswahl", "English")
+        Assert.Equal("en-US", Settings.SymbolicaLanguageCode)
+        Assert.Equal("Main menu", TabTitles()(0))
+
+        ' Typed text that names no language, and a reset of the row, keep the language.
+        Dim row = GridRow("Language selection")
+        row.GetType.GetMethod("SetValue").Invoke(row, {row.PropertyDescriptor.Converter.ConvertFromString("Klingon"), Nothing})
+        Assert.Equal("en-US", Settings.SymbolicaLanguageCode)
+        Dim grid = Find(Of PropertyGrid)(PaletteTabs().TabPages(2), "PG_Properties")
+        grid.SelectedGridItem = GridRow("Language selection")
+        grid.ResetSelectedProperty()
         Assert.Equal("en-US", Settings.SymbolicaLanguageCode)
         Assert.Equal("Main menu", TabTitles()(0))
     End Sub

@@ -118,6 +118,27 @@ Public Class PdsImportTests
     End Sub
 
     <Fact>
+    Public Sub PublishThatFails_IsReported_DocumentEventsStayOn()
+        SymbolicaHost.Host.OpenDrawing(MakePdsDrawing("ISO5.dwg"))
+        Dim dest As String = Path.Combine(pDir, "dest")
+        Directory.CreateDirectory(dest)
+        ' A folder stands where the publish script is written.
+        Dim dsd As String = Path.Combine(Path.GetTempPath(), "PdfExport.DSD")
+        If File.Exists(dsd) Then File.Delete(dsd)
+        Directory.CreateDirectory(dsd)
+        DocEvents.EventsActive = True
+        Dim lastId As Long = TORTERIOMessaging.MessagesLastID()
+        Try
+            ClickImport(True, "", dest, "PDS")
+        Finally
+            Directory.Delete(dsd)
+        End Try
+
+        Assert.True(DocEvents.EventsActive)
+        Assert.Contains(PlotTests.MessagesSince(lastId), Function(m) m.Contains("Error during PDS-Import"))
+    End Sub
+
+    <Fact>
     Public Sub DimensionErase_DropsDimensions_PublishesTheSmallestFittingFormat_RemembersTheType()
         SymbolicaHost.Host.OpenDrawing(MakePdsDrawing("ISO4.dwg"))
         Dim dest As String = Path.Combine(pDir, "dest")

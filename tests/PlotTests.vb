@@ -92,6 +92,14 @@ Public Class PlotTests
         Assert.False(TestEnv.Settings.AppForm_RAD_PlotFunctions_ToPlotter)
         Assert.True(ui.PAN_PlotFunctions_TiffSelect.Visible)
         Assert.False(ui.PAN_PlotFunctions_PlotterSelect.Visible)
+
+        ' A plotter whose configuration is gone when it is chosen: the paper size error is shown.
+        Dim gone As String = Path.Combine(TORTERIO.TORTERIOAcadConn.TORTERIOAcConn.AcadAppCOM.Preferences.Files.PrinterConfigPath, "Gone.pc3")
+        File.WriteAllText(gone, "description=removed plotter")
+        ui.fillPlotDevices()
+        File.Delete(gone)
+        ui.COMB_PlotFunctions_PlotterList.SelectedItem = "Gone.pc3"
+        Assert.Contains(Application.OpenForms.Cast(Of Form), Function(f) f.Text = "Messages" AndAlso f.Controls(0).Text.Contains("Gone.pc3"))
     End Sub
 
     <Fact>
@@ -154,6 +162,12 @@ Public Class PlotTests
 
         Assert.True(SymbolicaPlot.WritePDFAFile(comDoc, Path.Combine(pDir, "export.pdf"), "A3", -99999, {0, 0}, {400, 200}, sizePixel, scaleToPixel))
         Assert.Contains("ELVONIA_PdfFileOut_AdobePro9.pc3", File.ReadAllText(Path.Combine(pDir, "export.pdf")))
+
+        ' A raster device without sheets of its own names: the paper is found by its size in millimetres.
+        File.WriteAllText(Path.Combine(TORTERIO.TORTERIOAcadConn.TORTERIOAcConn.AcadAppCOM.Preferences.Files.PrinterConfigPath, "ELVONIA_TiffFileOut.pc3"), "dpi=300")
+        comDoc = SymbolicaHost.Host.OpenDrawing(SaveLineDrawing("iso.dwg")).AcadDocument
+        Assert.True(SymbolicaPlot.WriteTIFFFile(comDoc, Path.Combine(pDir, "iso.tif"), "A3", 1, {0, 0}, {400, 200}, sizePixel, scaleToPixel))
+        Assert.Contains("media=ISO_A3_(420.00_x_297.00_MM)", File.ReadAllText(Path.Combine(pDir, "iso.tif")))
     End Sub
 
     <Fact>

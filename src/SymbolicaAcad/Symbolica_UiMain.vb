@@ -209,7 +209,7 @@ Public Class Symbolica_UiMain
                         ' Opens the palette; it also finalizes everything if it records an error
                         ' of its own.
                         If Not MessagesErrOccured(lMessagesFilterID) Then Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad()
-                    Catch ex As Exception
+                    Catch ex As System.Exception
                         TORTERIOMessaging.MessageAdd(getResStr("Could not initialize SYMBOLICA"),
                                                 "TORTERIO.Symbolica.SymbolicaAcad.Symbolica_UiMain.SymbolicaInitialize.Initialize",
                                                 ex, MsgTypes.mfilter_Files, False, Nothing)
@@ -272,7 +272,7 @@ Public Class Symbolica_UiMain
                 TORTERIOBlockCalcAtt.ResStrings = pResStrings
 
                 TORTERIOAcConn.AcSendMessage("TORTERIOBlockCalcAtt " & getResStr("loaded"), True, False, True)
-            Catch ex As Exception
+            Catch ex As System.Exception
                 TORTERIOMessaging.MessageAdd("Error initializing TORTERIOBlockCalcAtt",
                                         "TORTERIO.Symbolica.SymbolicaAcad.Symbolica_UiMain.SymbolicaInitialize.InitializeValues_BlockCalcAtt",
                                         ex, MsgTypes.mfilter_Files, False, Nothing)
@@ -286,7 +286,7 @@ Public Class Symbolica_UiMain
 
             Try
                 '' Register Lisp-Functions
-            Catch ex As Exception
+            Catch ex As System.Exception
                 TORTERIOMessaging.MessageAdd("Error initializing LispFunctions",
                                         "TORTERIO.Symbolica.SymbolicaAcad.Symbolica_UiMain.SymbolicaInitialize.InitializeValues_Lisp",
                                         ex, MsgTypes.mfilter_Files, False, Nothing)
@@ -320,7 +320,7 @@ Public Class Symbolica_UiMain
                 My.Computer.FileSystem.CopyFile(sSourceFolder & sFileName, acad.Preferences.Files.PrinterStyleSheetPath & "\" & sFileName, True)
 
                 bRet = True
-            Catch ex As Exception
+            Catch ex As System.Exception
                 TORTERIOMessaging.MessageAdd("Error preparing plot-config-files",
                                         "TORTERIO.Symbolica.SymbolicaAcad.Symbolica_UiMain.SymbolicaInitialize.InitializeValues_PrintConfigFiles",
                                         ex, MsgTypes.mfilter_Files, False, Nothing)
@@ -353,7 +353,7 @@ Public Class Symbolica_UiMain
                 Else
                     bRet = False
                 End If
-            Catch ex As Exception
+            Catch ex As System.Exception
                 TORTERIOMessaging.MessageAdd2("Error preparing plot-config-files", ex, MsgTypes.mfilter_Files, False, Nothing)
                 bRet = False
             End Try
@@ -423,7 +423,7 @@ Public Class Symbolica_UiMain
                         bRet = False
                     End If
                 End If
-            Catch ex As Exception
+            Catch ex As System.Exception
                 TORTERIOMessaging.MessageAdd2("Error preparing font-files", ex, CType(160, MsgTypes), False, Nothing)
                 bRet = False
             End Try
@@ -446,7 +446,7 @@ Public Class Symbolica_UiMain
                 End If
 
                 bRet = My.Computer.FileSystem.FileExists(sDestFilePath)
-            Catch ex As Exception
+            Catch ex As System.Exception
                 TORTERIOMessaging.MessageAdd2("Error copying file '" & SourceFileName & "' to '" & DestFolder, ex, CType(160, MsgTypes), False, Nothing)
                 bRet = False
             End Try
@@ -477,7 +477,7 @@ Public Class Symbolica_UiMain
                     Try
                         '' CultureInfo anpassen '' "en-US")
                         My.Application.ChangeUICulture(My.Settings.SymbolicaLanguageCode)
-                    Catch ex As Exception
+                    Catch ex As System.Exception
                         TORTERIOMessaging.MessageAdd("Language-Setting Error, language code '" & My.Settings.SymbolicaLanguageCode & "' not supported on this System",
                                                 "TORTERIO.Symbolica.SymbolicaAcad.Symbolica_UiMain.SymbolicaInitialize.InitializeValues_UserInterface",
                                                 Err, MsgTypes.mfilter_Files, False, Nothing)
@@ -495,7 +495,7 @@ Public Class Symbolica_UiMain
                             ' the culture change fails.
                             My.Settings.SymbolicaLanguageCode = "en-US"
                             My.Application.ChangeUICulture(My.Settings.SymbolicaLanguageCode)
-                        Catch ex As Exception
+                        Catch ex As System.Exception
                             TORTERIOMessaging.MessageAdd("Language-Setting Error, language code '" & My.Settings.SymbolicaLanguageCode & "' not supported on this System",
                                                     "TORTERIO.Symbolica.SymbolicaAcad.Symbolica_UiMain.SymbolicaInitialize.InitializeValues_UserInterface",
                                                     Err, MsgTypes.mfilter_Files, False, Nothing)
@@ -514,7 +514,7 @@ Public Class Symbolica_UiMain
                     If pSymbolicaDevEnv Is Nothing Then pSymbolicaDevEnv = New UC_SymbolicaDevEnv
                     If pSymbolicaELVONIADwgToPartner Is Nothing Then pSymbolicaELVONIADwgToPartner = New UC_SymbolicaELVONIADwgToPartner
 
-                Catch ex As Exception
+                Catch ex As System.Exception
                     TORTERIOMessaging.MessageAdd(getResStr("Error initializing SYMBOLICA-Palettes"),
                                             "TORTERIO.Symbolica.SymbolicaAcad.Symbolica_UiMain.SymbolicaInitialize.InitializeValues_UserInterface",
                                             Err, MsgTypes.mfilter_Files, False, Nothing)
@@ -550,7 +550,7 @@ Public Class Symbolica_UiMain
                             ' failing tab, and a failure skips all later tabs.
                             pSymbolicaPalette.Add(sMainMenu, pSymbolicaMainUI)
                             TORTERIOAcConn.AcSendMessage("SYMBOLICA-" & sMainMenu & " " & getResStr("loaded"), True, False, True)
-                        Catch ex As Exception
+                        Catch ex As System.Exception
                             TORTERIOMessaging.MessageAdd(getResStr("Symbolica loading") & "(" & sMainMenu & ") - " & getResStr("Error"),
                                                     "TORTERIO.Symbolica.SymbolicaAcad.Symbolica_UiMain.SymbolicaInitialize.InitializeValues_UserInterface",
                                                     ex, MsgTypes.mfilter_Files, False, Nothing)
@@ -561,7 +561,7 @@ Public Class Symbolica_UiMain
                         Try
                             pSymbolicaPalette.Add(sELVONIAExport, pSymbolicaELVONIAExport)
                             TORTERIOAcConn.AcSendMessage("SYMBOLICA-" & sELVONIAExport & " " & getResStr("loaded"), True, False, True)
-                        Catch ex As Exception
+                        Catch ex As System.Exception
                             TORTERIOMessaging.MessageAdd(getResStr("Symbolica loading") & "(" & sELVONIAExport & ") - " & getResStr("Error"),
                                                     "TORTERIO.Symbolica.SymbolicaAcad.Symbolica_UiMain.SymbolicaInitialize.InitializeValues_UserInterface",
                                                     ex, MsgTypes.mfilter_Files, False, Nothing)
@@ -572,7 +572,7 @@ Public Class Symbolica_UiMain
                         Try
                             pSymbolicaPalette.Add(sAppProperties, pSymbolicaProperties)
                             TORTERIOAcConn.AcSendMessage("SYMBOLICA-" & sAppProperties & " " & getResStr("loaded"), True, False, True)
-                        Catch ex As Exception
+                        Catch ex As System.Exception
                             TORTERIOMessaging.MessageAdd(getResStr("Symbolica loading") & "(" & sAppProperties & ") - " & getResStr("Error"),
                                                     "TORTERIO.Symbolica.SymbolicaAcad.Symbolica_UiMain.SymbolicaInitialize.InitializeValues_UserInterface",
                                                     ex, MsgTypes.mfilter_Files, False, Nothing)
@@ -583,7 +583,7 @@ Public Class Symbolica_UiMain
                         Try
                             pSymbolicaPalette.Add(sDevEnv, pSymbolicaDevEnv)
                             TORTERIOAcConn.AcSendMessage("SYMBOLICA-" & sDevEnv & " " & getResStr("loaded"), True, False, True)
-                        Catch ex As Exception
+                        Catch ex As System.Exception
                             TORTERIOMessaging.MessageAdd(getResStr("Symbolica loading") & "(" & sDevEnv & ") - " & getResStr("Error"),
                                                     "TORTERIO.Symbolica.SymbolicaAcad.Symbolica_UiMain.SymbolicaInitialize.InitializeValues_UserInterface",
                                                     ex, MsgTypes.mfilter_Files, False, Nothing)
@@ -596,7 +596,7 @@ Public Class Symbolica_UiMain
                         Try
                             pSymbolicaPalette.Add(sOMVsend, pSymbolicaELVONIADwgToPartner)
                             TORTERIOAcConn.AcSendMessage("SYMBOLICA-" & sOMVsend & " " & getResStr("loaded"), True, False, True)
-                        Catch ex As Exception
+                        Catch ex As System.Exception
                             TORTERIOMessaging.MessageAdd(getResStr("Symbolica loading") & "(" & sOMVsend & ") - " & getResStr("Error"),
                                                     "TORTERIO.Symbolica.SymbolicaAcad.Symbolica_UiMain.SymbolicaInitialize.InitializeValues_UserInterface",
                                                     ex, MsgTypes.mfilter_Files, False, Nothing)
@@ -604,7 +604,7 @@ Public Class Symbolica_UiMain
                         End Try
                     End If
                 End If
-            Catch ex As Exception
+            Catch ex As System.Exception
                 TORTERIOMessaging.MessageAdd(getResStr("Error initializing SYMBOLICA-Userinterface"),
                                         "TORTERIO.Symbolica.SymbolicaAcad.Symbolica_UiMain.SymbolicaInitialize.InitializeValues_UserInterface",
                                         ex, MsgTypes.mfilter_Files, False, Nothing)
@@ -621,7 +621,7 @@ Public Class Symbolica_UiMain
                 ' The document collection is assigned before the events are enabled.
                 DocEvents.AcadDocColl = TORTERIOAcConn.AcadDocCOLL
                 DocEvents.EventsActive = True
-            Catch ex As Exception
+            Catch ex As System.Exception
                 TORTERIOMessaging.MessageAdd(getResStr("Symbolica loading") & " AcadEvents-" & getResStr("Error"),
                                         "TORTERIO.Symbolica.SymbolicaAcad.Symbolica_UiMain.SymbolicaInitialize.InitializeValues_AcadEvents",
                                         ex, MsgTypes.mfilter_Files, False, Nothing)
@@ -718,7 +718,7 @@ Public Class Symbolica_UiMain
                                                 "TORTERIO.Symbolica.SymbolicaAcad.Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad",
                                                 Nothing, MsgTypes.mfilter_Files, False, Nothing)
                     End If
-                Catch ex As Exception
+                Catch ex As System.Exception
                     TORTERIOMessaging.MessageAdd("Error loading Symbolica-UserInterface",
                                             "TORTERIO.Symbolica.SymbolicaAcad.Symbolica_UiMain.SymbolicaCommands.SymbolicaLoad",
                                             ex, MsgTypes.mfilter_Files, False, Nothing)
@@ -885,7 +885,7 @@ Public Class Symbolica_UiMain
                             My.Settings.Save()
                     End Select
                 End If
-            Catch ex As Exception
+            Catch ex As System.Exception
                 TORTERIOMessaging.MessageAdd("Unknown error occured",
                                         "TORTERIO.Symbolica.SymbolicaAcad.Symbolica_UiMain.SymbolicaCommands.ExportDms_SetDbConnection",
                                         ex, MsgTypes.mfilter_Files, False, Nothing)
