@@ -23,10 +23,10 @@ Public Class ExportTests
 
     ''' <summary>
     ''' An A3 sheet at 1:1: border, title block (attributes as given), revision block (unless revision is False), the ELVONIA symbol
-    ''' PT 4711 with the SAP GUID given, a text TT4712 on the COO text layer and a block with a text
+    ''' tag (PT 4711) with the SAP GUID given, a text TT4712 on the COO text layer and a block with a text
     ''' and no attributes. Saved under name in the test folder; opened when open is True.
     ''' </summary>
-    Private Shared Function MakeDrawing(name As String, Optional titleAtts As String = "AE=01;F=3;M=1:1", Optional sapGuid As String = "", Optional open As Boolean = True, Optional revision As Boolean = True) As String
+    Private Shared Function MakeDrawing(name As String, Optional titleAtts As String = "AE=01;F=3;M=1:1", Optional sapGuid As String = "", Optional open As Boolean = True, Optional revision As Boolean = True, Optional tag As String = "PT4711") As String
         Directory.CreateDirectory(Dir)
         Dim file = Path.Combine(Dir, name)
         For Each old In Directory.GetFiles(Dir, Path.GetFileNameWithoutExtension(name) & "*")
@@ -48,7 +48,7 @@ Public Class ExportTests
                     Insert(tr, bt, ms, TitleBlock, New Point3d(240, 0, 0), "BEZEICHNUNG=RUI Fließbild Anlage 1;ZNR=H4711-001;MRP-NR=0ABD002.07;ANLCODE=AT01;AG=M1;AUSFUEHRUNGSQUALITAET=Standard;TAGNR=;" & titleAtts)
                 End If
                 If revision Then Insert(tr, bt, ms, "SK-EDMS_AENDERUNG_BLOCK", New Point3d(240, 60, 0), "G_AE=02")
-                Insert(tr, bt, ms, "ELV_MESS", New Point3d(100, 150, 0), "MESSGROESSE_ELVONIA01=PT;NUMMER_ELVONIA02=4711;TAG_NUMMER_NORM=;SAPGUID_ELVONIA=" & sapGuid)
+                Insert(tr, bt, ms, "ELV_MESS", New Point3d(100, 150, 0), "MESSGROESSE_ELVONIA01=" & Left(tag, 2) & ";NUMMER_ELVONIA02=" & Mid(tag, 3) & ";TAG_NUMMER_NORM=;SAPGUID_ELVONIA=" & sapGuid)
                 Insert(tr, bt, ms, "ELV_LABEL", New Point3d(50, 50, 0), "")
                 Dim txt As New DBText With {.TextString = "TT4712", .Position = New Point3d(200, 200, 0), .Height = 2.5, .Layer = "X_EDM_TXT_____"}
                 Append(tr, ms, txt)
@@ -254,6 +254,11 @@ Public Class ExportTests
         Dim tags = DmsCsv(file)(9)
         Assert.DoesNotContain("PT4711", tags)
         Assert.Contains("TT4712", tags)
+
+        ' A GUID that is one of a record's several tells that record from another of the same name.
+        file = MakeDrawing("GUIDS_A3.dwg", sapGuid:="5F0C2A1E-0021", tag:="LT4720")
+        Host.RunCommand("ExportDmsCSVOnly")
+        Assert.Contains("LT4720", DmsCsv(file)(9))
     End Sub
     <Fact>
     Public Sub RevisionNumberIsTheRevisionBlocksOrZeroWhenTheTitleBlockHasNone()
