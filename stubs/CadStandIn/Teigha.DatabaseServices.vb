@@ -221,7 +221,7 @@ Namespace Global.Teigha.DatabaseServices
         ''' <summary>Opens the object for write; one already open for write fails, as in the host.</summary>
         Public Sub UpgradeOpen()
             If WriteEnabled Then Throw New Teigha.Runtime.Exception("eWasOpenedForWrite")
-            If Not Id.IsNull Then Database.Touch(Me, False)
+            Touch()
         End Sub
         Public Sub [Erase]()
             [Erase](True)
