@@ -6,7 +6,7 @@ Imports TORTERIO.Symbolica.SymbolicaAcad
 Imports Host = SymbolicaHost.Host
 
 ''' <summary>
-''' The document events (issue 10) in the host program: blocks are inserted and attributes changed
+''' The document events in the host program: blocks are inserted and attributes changed
 ''' through the CAD stand-in's API as the CAD program's own commands would, then the command ends in
 ''' the host. An ELVONIA block takes its description (BEZEICHNUNG) from the text whose handle its
 ''' REF attribute holds.

@@ -6,7 +6,7 @@ Imports TORTERIO.Symbolica
 Imports TORTERIO.Symbolica.SymbolicaAcad
 
 ''' <summary>
-''' The DWG exchange tab (issue 9): folders of drawings with title blocks and xrefs, some nested,
+''' The DWG exchange tab: folders of drawings with title blocks and xrefs, some nested,
 ''' are made through the CAD stand-in's API, the tab's buttons are pressed, the dialogs it opens
 ''' are answered, and the written files are read back.
 ''' </summary>

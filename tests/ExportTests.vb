@@ -7,7 +7,7 @@ Imports TORTERIO.Symbolica.SymbolicaAcad
 Imports TORTERIO.TORTERIOTools
 Imports SymbolicaHost
 
-''' <summary>The ELVONIA export tab and the DMS export commands (issue 8), on drawings made for them.</summary>
+''' <summary>The ELVONIA export tab and the DMS export commands, on drawings made for them.</summary>
 Public Class ExportTests
     Private Shared ReadOnly Dir As String = Path.Combine(Path.GetTempPath, "SymbolicaExportTests")
     Private Const TitleBlock As String = "SK-EDMS_ELVONIA-PK_STANDARD_OHNE-AENDERUNGEN"

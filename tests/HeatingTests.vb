@@ -8,7 +8,7 @@ Imports TORTERIO.Symbolica.SymbolicaAcad
 Imports TORTERIO.TORTERIOAcadConn
 
 ''' <summary>
-''' Heating circuits (issue 11): the main tab's heating panel (SymbolicaHeatingCircuit_*) on a
+''' Heating circuits: the main tab's heating panel (SymbolicaHeatingCircuit_*) on a
 ''' drawing whose title block names the pipe, with the shipped circuit list and symbol drawings.
 ''' </summary>
 Public Class HeatingTests

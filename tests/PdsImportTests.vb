@@ -7,7 +7,7 @@ Imports TORTERIO.Symbolica.SymbolicaAcad
 Imports TORTERIO.TORTERIOTools
 
 ''' <summary>
-''' The main tab's PDS import (issue 12): the button, DocCommands.PDSImport, PDSExchange.PDSImport
+''' The main tab's PDS import: the button, DocCommands.PDSImport, PDSExchange.PDSImport
 ''' with the shipped config database and template, and the PDF publish.
 ''' </summary>
 Public Class PdsImportTests

@@ -7,7 +7,7 @@ Imports TORTERIO.Symbolica.SymbolicaAcad
 Imports TORTERIO.TORTERIOTools
 
 ''' <summary>
-''' Plotting (issue 7): the main tab's plot panel and plot button (SymbolicaPlotInternal,
+''' Plotting: the main tab's plot panel and plot button (SymbolicaPlotInternal,
 ''' DocCommands.SymbolicaPlot, SymbolicaPlot.execPlotSingle) and the export's WriteTIFFFile and
 ''' WritePDFAFile. The CAD stand-in's plot writes a text file recording what was plotted.
 ''' </summary>
