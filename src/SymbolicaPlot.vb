@@ -1002,9 +1002,9 @@ Public Class SymbolicaPlot
         Public Shared Function getFileList(ByRef DirName As String, ByVal FilterStr As String) As Collection
             getFileList = New Collection
             ' Only the top level of the folder is listed.
-            Dim umlause As System.Collections.ObjectModel.ReadOnlyCollection(Of String) = My.Computer.FileSystem.GetFiles(DirName, FileIO.SearchOption.SearchTopLevelOnly, FilterStr)
-            If Not umlause Is Nothing Then
-                For Each fi As String In umlause
+            Dim fileNames As System.Collections.ObjectModel.ReadOnlyCollection(Of String) = My.Computer.FileSystem.GetFiles(DirName, FileIO.SearchOption.SearchTopLevelOnly, FilterStr)
+            If Not fileNames Is Nothing Then
+                For Each fi As String In fileNames
                     Dim fiNew As New myFileInfo(fi)
                     ' The key is the upper-case file name, so the list can be looked up by
                     ' name as in the comparison loop.
