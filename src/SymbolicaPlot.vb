@@ -702,9 +702,9 @@ Public Class SymbolicaPlot
 
         Try
             ' avoid 3D viewpoint
-            Dim SavedTileMode As Double() = CType(AcadDoc.GetVariable("TARGET"), Double())
+            Dim ViewTarget As Double() = CType(AcadDoc.GetVariable("TARGET"), Double())
             ' reset the viewpoint to TOP
-            If SavedTileMode(0) <> 0 Or SavedTileMode(1) <> 0 Or SavedTileMode(2) <> 0 Then
+            If ViewTarget(0) <> 0 Or ViewTarget(1) <> 0 Or ViewTarget(2) <> 0 Then
                 AcadDoc.SendCommand("(sssetfirst nil nil)" & vbCr) ' deselect all
                 AcadDoc.SendCommand("_dview" & vbCr & vbCr & "_point" & vbCr & "0,0,0" & vbCr & "0,0,1000" & vbCr & "_off" & vbCr & vbCr)
                 AcadDoc.SendCommand("_plan" & vbCr & "_world" & vbCr)
