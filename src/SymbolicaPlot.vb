@@ -716,10 +716,10 @@ Public Class SymbolicaPlot
         Dim WindowSize As Double() = {PLWindowUR(0) - PlWindowLL(0), PLWindowUR(1) - PlWindowLL(1)}
         Dim WindowLL As Double() = {PlWindowLL(0), PlWindowLL(1)}
 
-        Dim myMedia As String = "h"
+        Dim MediaOrientation As String = "h"
         ' A window wider than tall is "q"; equal or taller is "h".
         If Math.Abs(PLWindowUR(0) - PlWindowLL(0)) > Math.Abs(PLWindowUR(1) - PlWindowLL(1)) Then
-            myMedia = "q"
+            MediaOrientation = "q"
         End If
 
         Try
@@ -744,16 +744,16 @@ Public Class SymbolicaPlot
                 PlotConfig.PlotHidden = False
 
                 If ManualPlottype = 0 Then
-                    FolderOK = setMediaName(PlotConfig, PaperFormatName, myMedia, "")
+                    FolderOK = setMediaName(PlotConfig, PaperFormatName, MediaOrientation, "")
                 ElseIf ManualPlottype = 1 Then
                     ' For PDF output a landscape window is plotted at 90 degrees onto portrait
                     ' media. After plotting, the same width-greater-than-height test rotates
                     ' the picked-up file back.
-                    If myMedia = "q" Then
-                        myMedia = "h"
+                    If MediaOrientation = "q" Then
+                        MediaOrientation = "h"
                         PlotConfig.PlotRotation = AcPlotRotation.ac90degrees
                     End If
-                    FolderOK = setMediaName(PlotConfig, PaperFormatName, myMedia, "PDF")
+                    FolderOK = setMediaName(PlotConfig, PaperFormatName, MediaOrientation, "PDF")
                 End If
 
                 If FolderOK Then
