@@ -435,19 +435,19 @@ Public Class SymbolicaPlot
                                     "TORTERIO.Symbolica.SymbolicaPlot.WriteTIFFFile", Nothing, TORTERIOMessaging.MsgTypes.Default, False, Nothing)
         End If
 
-        Dim tiffPlotConfigOK As AcadPlotConfiguration = Nothing
+        Dim tiffPlotConfig As AcadPlotConfiguration = Nothing
 
         If setFilenameOK Then
-            tiffPlotConfigOK = setPrinterConfig(AcadDoc, ELVONIA_PlotConfigName)
+            tiffPlotConfig = setPrinterConfig(AcadDoc, ELVONIA_PlotConfigName)
 
-            If tiffPlotConfigOK Is Nothing Then
+            If tiffPlotConfig Is Nothing Then
                 setFilenameOK = False
                 TORTERIOMessaging.MessageAdd(SymbolicaAcad.Symbolica_UiMain.getResStr("Error preparing plot-config"),
                                         "TORTERIO.Symbolica.SymbolicaPlot.WriteTIFFFile", Nothing, TORTERIOMessaging.MsgTypes.Default, False, Nothing)
             End If
         End If
 
-        If setFilenameOK AndAlso PrintFile(AcadDoc, tiffPlotConfigOK, TIFFFileName, ELVONIA_PC3Name, ELVONIA_CTBName, PaperFormatName, PlotScale, ELVONIA_PlotDPI, PlWindowLL, PLWindowUR, RetPlotSizePixel, RetScaleToPixel) Then
+        If setFilenameOK AndAlso PrintFile(AcadDoc, tiffPlotConfig, TIFFFileName, ELVONIA_PC3Name, ELVONIA_CTBName, PaperFormatName, PlotScale, ELVONIA_PlotDPI, PlWindowLL, PLWindowUR, RetPlotSizePixel, RetScaleToPixel) Then
             RetVal = True
         Else
             TORTERIOMessaging.MessageAdd(SymbolicaAcad.Symbolica_UiMain.getResStr("TIFF-Out failed"), "TORTERIO.Symbolica.SymbolicaPlot.WriteTIFFFile", Nothing, TORTERIOMessaging.MsgTypes.Default, False, Nothing)
@@ -487,19 +487,19 @@ Public Class SymbolicaPlot
                                     "TORTERIO.Symbolica.SymbolicaPlot.WritePDFAFile", Nothing, TORTERIOMessaging.MsgTypes.Default, False, Nothing)
         End If
 
-        Dim PDFAPlotConfigOK As AcadPlotConfiguration = Nothing
+        Dim PDFAPlotConfig As AcadPlotConfiguration = Nothing
 
         If setFilenameOK Then
-            PDFAPlotConfigOK = setPrinterConfig(AcadDoc, ELVONIA_PlotConfigNamePDFA)
+            PDFAPlotConfig = setPrinterConfig(AcadDoc, ELVONIA_PlotConfigNamePDFA)
 
-            If PDFAPlotConfigOK Is Nothing Then
+            If PDFAPlotConfig Is Nothing Then
                 setFilenameOK = False
                 TORTERIOMessaging.MessageAdd(SymbolicaAcad.Symbolica_UiMain.getResStr("Error preparing plot-config"),
                                         "TORTERIO.Symbolica.SymbolicaPlot.WritePDFAFile", Nothing, TORTERIOMessaging.MsgTypes.Default, False, Nothing)
             End If
         End If
 
-        If setFilenameOK AndAlso PrintFile(AcadDoc, PDFAPlotConfigOK, PDFAFileName, ELVONIA_PC3NamePDFA, ELVONIA_CTBNamePDFA, PaperFormatName, PlotScale, ELVONIA_PlotDPI, PlWindowLL, PLWindowUR, RetPlotSizePixel, RetScaleToPixel) Then
+        If setFilenameOK AndAlso PrintFile(AcadDoc, PDFAPlotConfig, PDFAFileName, ELVONIA_PC3NamePDFA, ELVONIA_CTBNamePDFA, PaperFormatName, PlotScale, ELVONIA_PlotDPI, PlWindowLL, PLWindowUR, RetPlotSizePixel, RetScaleToPixel) Then
             RetVal = True
         Else
             TORTERIOMessaging.MessageAdd(SymbolicaAcad.Symbolica_UiMain.getResStr("PDF/A-Out failed"), "TORTERIO.Symbolica.SymbolicaPlot.WritePDFAFile", Nothing, TORTERIOMessaging.MsgTypes.Default, False, Nothing)
