@@ -846,7 +846,7 @@ Public Class SymbolicaPlot
 
                             Dim SourceFileList As Collection
 
-                            Dim TimerSemaphore As Boolean = False
+                            Dim SourceFileFound As Boolean = False
                             Dim FoundFiles As System.Collections.ObjectModel.ReadOnlyCollection(Of String) = Nothing
                             Dim sourcefilename As String = ""
 
@@ -893,12 +893,12 @@ Public Class SymbolicaPlot
 
                                     System.Threading.Thread.Sleep(1000)
                                 Else
-                                    TimerSemaphore = True
+                                    SourceFileFound = True
                                     Exit For
                                 End If
                             Next
 
-                            If TimerSemaphore Then
+                            If SourceFileFound Then
 
                                 ' GetTempFileName creates an empty file under its own name,
                                 ' deleted at the end. Appending ".pdf" gives a name that does
