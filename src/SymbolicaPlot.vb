@@ -107,9 +107,9 @@ Public Class SymbolicaPlot
                     plSet.CopyFrom(NewLayout)
                     Dim psv As PlotSettingsValidator = PlotSettingsValidator.[Current]
 
-                    Dim w As Point2d = plSet.PlotPaperSize
-                    Dim ActualWidth As Double = w.X
-                    Dim ActualHeight As Double = w.Y
+                    Dim PaperSize As Point2d = plSet.PlotPaperSize
+                    Dim ActualWidth As Double = PaperSize.X
+                    Dim ActualHeight As Double = PaperSize.Y
 
                     ' Rotate the paper size if the drawing requires it
                     Dim ll As Double() = New Double(1) {}
