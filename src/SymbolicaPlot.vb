@@ -164,9 +164,7 @@ Public Class SymbolicaPlot
                             NewVp.Width = ActualWidth
                             NewVp.Height = ActualHeight
 
-                            Dim CurDb As Database = AcadDoc.Database
-                            Dim VpLayerId As ObjectId = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.createLayer(trans, CurDb, My.Settings.ELVONIAPlot_ViewPortLayer, 7S, -1, 0.0, "", False, True, 0S)
-                            NewVp.LayerId = VpLayerId
+                            NewVp.LayerId = TORTERIO.TORTERIOAcadConn.TORTERIOAcTools.createLayer(trans, AcadDoc.Database, My.Settings.ELVONIAPlot_ViewPortLayer, 7S, -1, 0.0, "", False, True, 0S)
 
                             PaperSpaceBtr.AppendEntity(NewVp)
                             trans.AddNewlyCreatedDBObject(NewVp, True)
