@@ -805,13 +805,13 @@ Public Class SymbolicaPlot
 
                         ' The configuration is copied onto the model-space layout, whose
                         ' settings the plot calls use.
-                        DirectCast(AcadDoc.ModelSpace.Layout, BricscadDb.IAcadLayout).CopyFrom(PlotConfig)
+                        AcadDoc.ModelSpace.Layout.CopyFrom(PlotConfig)
 
                         Dim CustomScaleNum As Double
                         Dim CustomScaleDen As Double
                         PlotConfig.GetCustomScale(CustomScaleNum, CustomScaleDen) ' for refresh ..
 
-                        DirectCast(AcadDoc.ModelSpace.Layout, BricscadDb.IAcadLayout).GetPaperSize(CustomScaleNum, CustomScaleDen)
+                        AcadDoc.ModelSpace.Layout.GetPaperSize(CustomScaleNum, CustomScaleDen)
 
                         Dim PlotWindowllExist As Object = Nothing
                         Dim PlotWindowurExist As Object = Nothing
