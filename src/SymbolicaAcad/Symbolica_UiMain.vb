@@ -58,15 +58,15 @@ Public Class Symbolica_UiMain
     Public Shared Function translateUserControls() As Boolean
         Dim ret As Boolean = True
 
-        Dim nBute As Integer = 0
+        Dim nTab As Integer = 0
 
-        pSymbolicaPalette(nBute).Name = getResStr("MainMenu")
-        nBute += 1
-        pSymbolicaPalette(nBute).Name = getResStr("ELVONIAExport")
-        nBute += 1
-        pSymbolicaPalette(nBute).Name = getResStr("AppProperties")
-        nBute += 1
-        pSymbolicaPalette(nBute).Name = getResStr("DevEnv")
+        pSymbolicaPalette(nTab).Name = getResStr("MainMenu")
+        nTab += 1
+        pSymbolicaPalette(nTab).Name = getResStr("ELVONIAExport")
+        nTab += 1
+        pSymbolicaPalette(nTab).Name = getResStr("AppProperties")
+        nTab += 1
+        pSymbolicaPalette(nTab).Name = getResStr("DevEnv")
 
         If isRegisteredOMVinternalTools Then
             ' Tab 4 exists only if the flag was already True when the tabs were added; the flag
