@@ -381,7 +381,7 @@ Public Class Symbolica_UiMain
                     ' slashes replaced, so they match regardless of case and separator, while the
                     ' fonts are copied into the entry as written. Entries ending in a backslash
                     ' do not match EndsWith.
-                    Dim sSuppPaths() As String = sSuppPath.Split(CChar(";"))
+                    Dim sSuppPaths() As String = sSuppPath.Split(";"c)
                     Dim sUserFontFolder As String = ""
                     Dim bCopied As Boolean = False
 
