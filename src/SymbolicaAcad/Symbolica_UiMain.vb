@@ -708,8 +708,8 @@ Public Class Symbolica_UiMain
                         ' floated at 100,100.
                         If pSymbolicaPalette.Dock <> Bricscad.Windows.DockSides.None Then
                             If TORTERIOAcConn.AcadApp_VersionMain < "18" Then
-                                pSymbolicaPalette.DockEnabled = 0
-                                pSymbolicaPalette.Dock = 0
+                                pSymbolicaPalette.DockEnabled = Bricscad.Windows.DockSides.None
+                                pSymbolicaPalette.Dock = Bricscad.Windows.DockSides.None
                                 pSymbolicaPalette.Location = New Drawing.Point(100, 100)
                             End If
                         End If
