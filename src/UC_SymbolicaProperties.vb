@@ -285,11 +285,11 @@ Public Class UC_SymbolicaProperties
         Inherits System.ComponentModel.StringConverter
 
         ''' <summary>
-        ''' pID and pArr are parallel arrays: entry i of one belongs to entry i of the other. Both
+        ''' pID and pNames are parallel arrays: entry i of one belongs to entry i of the other. Both
         ''' must keep the same length and order.
         ''' </summary>
         Private pID() As String = {"en-US", "de-AT"}
-        Private pArr() As String = {"English", "German/Deutsch"}
+        Private pNames() As String = {"English", "German/Deutsch"}
 
         Public Overrides Function GetStandardValuesSupported( _
             ByVal context As System.ComponentModel.ITypeDescriptorContext) As Boolean
@@ -310,9 +310,9 @@ Public Class UC_SymbolicaProperties
             Dim r As String = My.Settings.SymbolicaLanguageCode
             Dim bFoundOutValue As Boolean = False
             For i As Integer = pID.GetLowerBound(0) To pID.GetUpperBound(0)
-                ' Matching is exact and case-sensitive. Text not in pArr keeps the current
+                ' Matching is exact and case-sensitive. Text not in pNames keeps the current
                 ' language code, so nothing changes.
-                If pArr(i) = CStr(value) Then
+                If pNames(i) = CStr(value) Then
                     r = pID(i) : bFoundOutValue = True : Exit For
                 End If
             Next
@@ -328,7 +328,7 @@ Public Class UC_SymbolicaProperties
             Dim bFoundOutValue As Boolean = False
             For i As Integer = pID.GetLowerBound(0) To pID.GetUpperBound(0)
                 If pID(i).ToString = CStr(value) Then
-                    r = pArr(i) : bFoundOutValue = True : Exit For
+                    r = pNames(i) : bFoundOutValue = True : Exit For
                 End If
             Next
             ' Codes outside pID are shown through the base converter, so a stored "DE" appears as
