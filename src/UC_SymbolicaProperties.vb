@@ -298,8 +298,7 @@ Public Class UC_SymbolicaProperties
 
         Public Overrides Function GetStandardValues( _
             ByVal context As System.ComponentModel.ITypeDescriptorContext) As System.ComponentModel.TypeConverter.StandardValuesCollection
-            Dim sc As System.ComponentModel.TypeConverter.StandardValuesCollection = New StandardValuesCollection(pID)
-            Return sc
+            Return New StandardValuesCollection(pID)
         End Function
 
         Public Overrides Function ConvertFrom( _
