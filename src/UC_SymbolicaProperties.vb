@@ -326,7 +326,7 @@ Public Class UC_SymbolicaProperties
             Dim r As String = ""
             Dim bFoundOutValue As Boolean = False
             For i As Integer = pID.GetLowerBound(0) To pID.GetUpperBound(0)
-                If pID(i).ToString = CStr(value) Then
+                If pID(i) = CStr(value) Then
                     r = pNames(i) : bFoundOutValue = True : Exit For
                 End If
             Next
