@@ -158,9 +158,7 @@ Public Class SymbolicaPlot
                         ' must stay inside this Using block, before the wrapper is disposed at
                         ' End Using.
                         Using NewVp As New Viewport
-                            Dim VpCenterPoint As New Point3d(ActualWidth / 2, ActualHeight / 2, 0)
-
-                            NewVp.CenterPoint = VpCenterPoint
+                            NewVp.CenterPoint = New Point3d(ActualWidth / 2, ActualHeight / 2, 0)
                             NewVp.Width = ActualWidth
                             NewVp.Height = ActualHeight
 
