@@ -342,11 +342,10 @@ Public Class UC_SymbolicaProperties
         ' True only while Load runs.
         pIsLoading = True
 
-        Dim lang As String = My.Settings.SymbolicaLanguageCode.ToUpper
         ' ToUpper makes the match case-insensitive. It covers both the short codes and the
         ' "en-US"/"de-AT" values the converter writes. Any other code leaves the grid with no
         ' selected object.
-        Select Case lang
+        Select Case My.Settings.SymbolicaLanguageCode.ToUpper
             Case "EN", "EN-US"
                 Me.PG_Properties.SelectedObject = New PropertiesEN
             Case "DE", "DE-AT"
@@ -361,8 +360,7 @@ Public Class UC_SymbolicaProperties
         ' class, so names, descriptions and categories switch at once. This name test relies on
         ' both classes keeping the property name SymbolicaLanguageCode.
         If e.ChangedItem.PropertyDescriptor.Name = "SymbolicaLanguageCode" Then
-            Dim lang As String = My.Settings.SymbolicaLanguageCode.ToUpper
-            Select Case lang
+            Select Case My.Settings.SymbolicaLanguageCode.ToUpper
                 Case "EN", "EN-US"
                     Me.PG_Properties.SelectedObject = New PropertiesEN
                 Case "DE", "DE-AT"
