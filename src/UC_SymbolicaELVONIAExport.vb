@@ -261,7 +261,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
 
             ' Mid is 1-based, so +2 turns the 0-based (back)slash index into the position after it,
             ' and the prefix length skips "config_ELVONIA_". Example: "C:\apps\config_ELVONIA_V2" has its
-            ' last backslash at 7, and 7+11+2 = 20 gives "V2".
+            ' last backslash at 7, and 7+15+2 = 24 gives "V2".
             Dim shortname As String = Mid(RoboDir, RoboDir.LastIndexOfAny("\/".ToCharArray) + ConfigDirNamePrefix.Length + 2)
 
             COMB_ExportConfigVersion.Items.Add(shortname)
