@@ -257,12 +257,12 @@ Partial Public Class UC_SymbolicaELVONIAExport
 
         Dim chosenDirIdex As Integer = -1
 
-        For Each RoboDir As String In My.Computer.FileSystem.GetDirectories(My.Settings.TORTERIOAcadAppsPath & SymbolicaAppDir, Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly, ConfigDirNamePrefix & "*")
+        For Each ConfigDir As String In My.Computer.FileSystem.GetDirectories(My.Settings.TORTERIOAcadAppsPath & SymbolicaAppDir, Microsoft.VisualBasic.FileIO.SearchOption.SearchTopLevelOnly, ConfigDirNamePrefix & "*")
 
             ' Mid is 1-based, so +2 turns the 0-based (back)slash index into the position after it,
             ' and the prefix length skips "config_ELVONIA_". Example: "C:\apps\config_ELVONIA_V2" has its
             ' last backslash at 7, and 7+15+2 = 24 gives "V2".
-            Dim shortname As String = Mid(RoboDir, RoboDir.LastIndexOfAny("\/".ToCharArray) + ConfigDirNamePrefix.Length + 2)
+            Dim shortname As String = Mid(ConfigDir, ConfigDir.LastIndexOfAny("\/".ToCharArray) + ConfigDirNamePrefix.Length + 2)
 
             COMB_ExportConfigVersion.Items.Add(shortname)
 
