@@ -121,8 +121,8 @@ Partial Public Class UC_SymbolicaELVONIAExport
                 Dim activeDB As Teigha.DatabaseServices.Database
 
                 ' With the template, a new document made from it receives the layouts.
-                ' Otherwise they go into the current document, whose Insunits is set to 4
-                ' (millimetres).
+                ' Otherwise they go into the current document, whose Insunits is set to
+                ' millimetres.
                 If My.Computer.FileSystem.FileExists(DefaultTemplateFn) Then
 
                     AcadDoc_Current = BC.Application.DocumentManager.Add(DefaultTemplateFn)
@@ -138,7 +138,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
 
                     activeDB = AcadDoc_Current.Database
                     TrAct = activeDB.TransactionManager.StartTransaction()
-                    AcadDoc_Current.Database.Insunits = 4
+                    AcadDoc_Current.Database.Insunits = Teigha.DatabaseServices.UnitsValue.Millimeters
 
                 End If
 
