@@ -338,8 +338,6 @@ Partial Public Class UC_SymbolicaELVONIAExport
     ''' </summary>
     Private Function getFileName(ByVal tFileNames() As String) As String
 
-        Dim refName As String = tFileNames(0)
-
         Dim fileName As String = tFileNames(0)
 
         Dim dwgPath As String = My.Computer.FileSystem.GetFileInfo(fileName).DirectoryName
