@@ -342,9 +342,9 @@ Partial Public Class UC_SymbolicaELVONIAExport
 
         Dim dwgPath As String = My.Computer.FileSystem.GetFileInfo(fileName).DirectoryName
         Dim dwgFileName = My.Computer.FileSystem.GetFileInfo(fileName).Name.ToUpper.Replace(".DWG", "")
-        Dim tmpStrCal04 = TORTERIOTools.TORTERIOString.TORTERIO_StringPart(dwgFileName, 0, "-")
+        Dim dwgPrefix = TORTERIOTools.TORTERIOString.TORTERIO_StringPart(dwgFileName, 0, "-")
 
-        Dim restDwgFileName As String = Mid(dwgFileName, tmpStrCal04.Length + 2)
+        Dim restDwgFileName As String = Mid(dwgFileName, dwgPrefix.Length + 2)
         Dim restDwgFileNameParts() As String = restDwgFileName.Split("_")
 
         ' _ISO and _BL are checked on the whole upper-cased path, folders included. The second
@@ -356,7 +356,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
             If restDwgFileNameParts.GetUpperBound(0) > 1 Then
                 ret = ret & "_" & restDwgFileNameParts(1)
             End If
-            dwgFileName = tmpStrCal04 & "-" & ret
+            dwgFileName = dwgPrefix & "-" & ret
             Return My.Computer.FileSystem.CombinePath(dwgPath, dwgFileName & ".dwg")
 
         Else
