@@ -527,8 +527,6 @@ Partial Public Class UC_SymbolicaELVONIAExport
 
         Dim retval As New Teigha.DatabaseServices.Extents3d
 
-        Dim spaceIs3d As Boolean = False
-
         ' Only external references are measured; any other block gives a default Extents3d.
         ' The extents are the xref database's stored Extmin and Extmax values.
         If XRefBlDef.IsFromExternalReference Then
