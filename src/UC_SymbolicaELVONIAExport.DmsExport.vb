@@ -582,15 +582,15 @@ Partial Public Class UC_SymbolicaELVONIAExport
 
                 Using entries As New Bricscad.PlottingServices.DsdEntryCollection
 
-                    For Each kvp As String In LayoutNames
+                    For Each LayoutName As String In LayoutNames
 
                         Using dsdEntry As New Bricscad.PlottingServices.DsdEntry
 
                             ' Every sheet comes from the same drawing, and the layout name
                             ' doubles as the sheet title.
                             dsdEntry.DwgName = DwgFn
-                            dsdEntry.Layout = kvp
-                            dsdEntry.Title = kvp
+                            dsdEntry.Layout = LayoutName
+                            dsdEntry.Title = LayoutName
                             dsdEntry.Nps = ""
                             dsdEntry.NpsSourceDwg = ""
 
