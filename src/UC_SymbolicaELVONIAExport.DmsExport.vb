@@ -321,10 +321,10 @@ Partial Public Class UC_SymbolicaELVONIAExport
     ''' </summary>
     Private Function getLayoutName(ByVal tFileNames() As String, ByVal CurrentFileName As String) As String
 
-        Dim tmp As String = My.Computer.FileSystem.GetFileInfo(CurrentFileName).Name.ToUpper.Replace(".DWG", "")
-        Dim tmpParts() As String = tmp.Split("_")
-        ReDim Preserve tmpParts(tmpParts.GetLength(0) - 1)
-        Dim retVal As String = Join(tmpParts, "_")
+        Dim baseName As String = My.Computer.FileSystem.GetFileInfo(CurrentFileName).Name.ToUpper.Replace(".DWG", "")
+        Dim nameParts() As String = baseName.Split("_")
+        ReDim Preserve nameParts(nameParts.GetLength(0) - 1)
+        Dim retVal As String = Join(nameParts, "_")
 
 
         Return retVal
