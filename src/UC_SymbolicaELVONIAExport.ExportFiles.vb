@@ -344,14 +344,14 @@ Partial Public Class UC_SymbolicaELVONIAExport
                 My.Computer.FileSystem.DeleteFile(FullExportFilename)
             End If
 
-            Dim L00Blocks As Teigha.DatabaseServices.ObjectIdCollection = ELVONIAAttributeTranslate.getC00Blocks()
-            Dim L00TextObjs As Teigha.DatabaseServices.ObjectIdCollection = ELVONIAAttributeTranslate.getC00TextObjs(CType(PG_DwgProps.SelectedObject, DwgProps).LastCOOTextLayer, False)
+            Dim COOBlocks As Teigha.DatabaseServices.ObjectIdCollection = ELVONIAAttributeTranslate.getC00Blocks()
+            Dim COOTextObjs As Teigha.DatabaseServices.ObjectIdCollection = ELVONIAAttributeTranslate.getC00TextObjs(CType(PG_DwgProps.SelectedObject, DwgProps).LastCOOTextLayer, False)
 
             ' Text positions are measured from the lower-left corner of the stored extents, with Z
             ' set to 0.
             Dim StartPt As Teigha.Geometry.Point3d = New Teigha.Geometry.Point3d((CType(PG_DwgProps.SelectedObject, DwgProps).LastExtentsLL(WorkingDocument.Database))(0),
                                                                                  (CType(PG_DwgProps.SelectedObject, DwgProps).LastExtentsLL(WorkingDocument.Database))(1), 0)
-            Dim COO_Str As String = ELVONIAAttributeTranslate.getTranslatedAttStringsCOO(L00Blocks, L00TextObjs, StartPt,
+            Dim COO_Str As String = ELVONIAAttributeTranslate.getTranslatedAttStringsCOO(COOBlocks, COOTextObjs, StartPt,
                                                                                     CType(PG_DwgProps.SelectedObject, DwgProps).LastPlotSizePixel,
                                                                                     CType(PG_DwgProps.SelectedObject, DwgProps).LastScaleToPixel)
             If COO_Str IsNot Nothing Then
