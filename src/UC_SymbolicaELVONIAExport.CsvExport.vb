@@ -574,11 +574,11 @@ Partial Public Class UC_SymbolicaELVONIAExport
                         If ExpLine.Length > 0 Then
                             ' This assumes a four-character extension. Example: "C:\P\A1.dwg"
                             ' becomes "C:\P\A1Symbolica.csv", written next to the drawing.
-                            Dim TempSymbolicaNAmeD As String = Microsoft.VisualBasic.Left(ThisDrawing.Name, ThisDrawing.Name.Length - 4) & "Symbolica.csv"
-                            If My.Computer.FileSystem.FileExists(TempSymbolicaNAmeD) Then
+                            Dim FullExportFilename As String = Microsoft.VisualBasic.Left(ThisDrawing.Name, ThisDrawing.Name.Length - 4) & "Symbolica.csv"
+                            If My.Computer.FileSystem.FileExists(FullExportFilename) Then
                                 ' Any existing CSV is deleted first, so the file holds only this
                                 ' export's header and line.
-                                My.Computer.FileSystem.DeleteFile(TempSymbolicaNAmeD)
+                                My.Computer.FileSystem.DeleteFile(FullExportFilename)
                             End If
 
                             Dim Header As String = "Filename" & Delimiter & "Dokumentenname" & Delimiter & "Dokumentenart" & Delimiter & "Anlagencode" & Delimiter & "Projektnummer" & Delimiter & "Zeichnungsnummer" & Delimiter & "Änderungsnummer" & Delimiter & "Bauhauptgruppe" & Delimiter &
@@ -587,12 +587,12 @@ Partial Public Class UC_SymbolicaELVONIAExport
                             ' The header always has the same 16 column names, whatever the syntax
                             ' file lists. The columns only line up when the syntax file yields its
                             ' fields in this order.
-                            My.Computer.FileSystem.WriteAllText(TempSymbolicaNAmeD, Header & vbNewLine & ExpLine, False, CSVEncoding)
+                            My.Computer.FileSystem.WriteAllText(FullExportFilename, Header & vbNewLine & ExpLine, False, CSVEncoding)
 
                             ' The return value is set only here, from whether the file exists
                             ' after writing. An earlier False from an unknown DocType is replaced
                             ' by True once a line is written.
-                            ExportCSV2 = My.Computer.FileSystem.FileExists(TempSymbolicaNAmeD)
+                            ExportCSV2 = My.Computer.FileSystem.FileExists(FullExportFilename)
                         End If
                     End If
 
