@@ -227,10 +227,10 @@ Partial Public Class UC_SymbolicaELVONIAExport
                                         ' The text is cleared and restored, so its final value is
                                         ' unchanged. Only the write-open, the assignment and Draw
                                         ' take effect.
-                                        Dim LastVal As String = CType(AttObj, DBText).TextString
-                                        CType(AttObj, DBText).TextString = ""
-                                        CType(AttObj, DBText).TextString = LastVal
-                                        CType(AttObj, Entity).Draw()
+                                        Dim LastVal As String = AttObj.TextString
+                                        AttObj.TextString = ""
+                                        AttObj.TextString = LastVal
+                                        AttObj.Draw()
                                     End If
                                 Catch ex As Exception
                                     'irgendein Attribut schreibschützen bzw. im Block-Manager verstecken
@@ -244,7 +244,7 @@ Partial Public Class UC_SymbolicaELVONIAExport
                         ' "1:1".
                         If Attr IsNot Nothing OrElse (acad.Name.ToUpper Like "*ISO*" AndAlso Me.pCfgVar_FuncParams(2) = "M") Then
                             If Attr IsNot Nothing Then
-                                Me.pCfgVar_ResultStr = DirectCast(Attr, DBText).TextString.Trim
+                                Me.pCfgVar_ResultStr = Attr.TextString.Trim
                             Else
                                 Me.pCfgVar_ResultStr = "1:1"
                             End If
