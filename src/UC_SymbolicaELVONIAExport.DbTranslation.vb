@@ -560,9 +560,8 @@ Partial Public Class UC_SymbolicaELVONIAExport
     Private Function getDbTranslationDataSetR1_MDB(ByVal MdbName As String, ByVal SqlStr As String) As DataSet
 
         Dim ret As DataSet = Nothing
-        Dim MdbFile As String = MdbName
 
-        Dim ConnStr As String = ISHDBConnTools.MDBFileToOLEConnectionString(MdbFile)
+        Dim ConnStr As String = ISHDBConnTools.MDBFileToOLEConnectionString(MdbName)
 
         Dim objConn As OleDbConnection = Nothing
         Dim DSet As DataSet = Nothing
