@@ -20,13 +20,13 @@ Partial Public Class UC_SymbolicaELVONIAExport
         Dim ret As Teigha.DatabaseServices.BlockReference = Nothing
 
         Try
-            Dim SS01 As Bricscad.EditorInput.SelectionSet
-            SS01 = TORTERIOAcTools.getSelectionSet_ByBlockNames(AcadDoc.Editor, My.Settings.OMVspec_TitleBlockNames, "*", True, False, "")
+            Dim TitleBlockSelSet As Bricscad.EditorInput.SelectionSet
+            TitleBlockSelSet = TORTERIOAcTools.getSelectionSet_ByBlockNames(AcadDoc.Editor, My.Settings.OMVspec_TitleBlockNames, "*", True, False, "")
             ' More than one title block is treated like none, because the export cannot tell which
             ' one applies.
-            If Not SS01 Is Nothing AndAlso
-                SS01.GetObjectIds.Length = 1 Then
-                ret = TORTERIOAcTools.getObjectByObjectID(TrAct, SS01.GetObjectIds(0), Teigha.DatabaseServices.OpenMode.ForRead)
+            If Not TitleBlockSelSet Is Nothing AndAlso
+                TitleBlockSelSet.GetObjectIds.Length = 1 Then
+                ret = TORTERIOAcTools.getObjectByObjectID(TrAct, TitleBlockSelSet.GetObjectIds(0), Teigha.DatabaseServices.OpenMode.ForRead)
             Else
                 TORTERIOMessaging.MessageAdd(SymbolicaAcad.Symbolica_UiMain.getResStr("Incorrect count of titleblocks (none or more than one)"),
                                         "TORTERIO.Symbolica.UC_SymbolicaELVONIAExport.getTitleBlockRef", Nothing,
@@ -51,37 +51,37 @@ Partial Public Class UC_SymbolicaELVONIAExport
                                      ByRef TrAct As Teigha.DatabaseServices.Transaction) As String
 
         Dim ret As String = "00"
-        Dim BT01 As Teigha.DatabaseServices.BlockTable
-        BT01 = TrAct.GetObject(AcadDocDb.BlockTableId, Teigha.DatabaseServices.OpenMode.ForRead)
-        Dim objId01 As Teigha.DatabaseServices.ObjectId
-        If BT01.Has(My.Settings.OMVspec_RevisionBlockNames) Then objId01 = BT01.Item(My.Settings.OMVspec_RevisionBlockNames)
-        If objId01.IsValid AndAlso Not objId01.IsErased Then
-            Dim BTR01 As Teigha.DatabaseServices.BlockTableRecord
-            BTR01 = TORTERIOAcTools.getObjectByObjectID(TrAct, objId01, Teigha.DatabaseServices.OpenMode.ForRead)
-            Dim ObjIdColl01 As Teigha.DatabaseServices.ObjectIdCollection
+        Dim BlkTable As Teigha.DatabaseServices.BlockTable
+        BlkTable = TrAct.GetObject(AcadDocDb.BlockTableId, Teigha.DatabaseServices.OpenMode.ForRead)
+        Dim RevBlockId As Teigha.DatabaseServices.ObjectId
+        If BlkTable.Has(My.Settings.OMVspec_RevisionBlockNames) Then RevBlockId = BlkTable.Item(My.Settings.OMVspec_RevisionBlockNames)
+        If RevBlockId.IsValid AndAlso Not RevBlockId.IsErased Then
+            Dim RevBlockDef As Teigha.DatabaseServices.BlockTableRecord
+            RevBlockDef = TORTERIOAcTools.getObjectByObjectID(TrAct, RevBlockId, Teigha.DatabaseServices.OpenMode.ForRead)
+            Dim RevBlockRefIds As Teigha.DatabaseServices.ObjectIdCollection
             ' Only references inserted directly are collected, not those nested inside other
             ' blocks.
-            ObjIdColl01 = BTR01.GetBlockReferenceIds(True, False)
-            If Not ObjIdColl01 Is Nothing AndAlso ObjIdColl01.Count > 0 Then
-                Dim ObjId02 As Teigha.DatabaseServices.ObjectId
-                For Each ObjId02 In ObjIdColl01
-                    If ObjId02.IsValid AndAlso
-                        Not ObjId02.IsErased Then
-                        Dim BL01 As Teigha.DatabaseServices.BlockReference
-                        BL01 = TORTERIOAcTools.getObjectByObjectID(TrAct, ObjId02, Teigha.DatabaseServices.OpenMode.ForRead)
-                        Dim aRef01 As Teigha.DatabaseServices.AttributeReference
+            RevBlockRefIds = RevBlockDef.GetBlockReferenceIds(True, False)
+            If Not RevBlockRefIds Is Nothing AndAlso RevBlockRefIds.Count > 0 Then
+                Dim RevBlockRefId As Teigha.DatabaseServices.ObjectId
+                For Each RevBlockRefId In RevBlockRefIds
+                    If RevBlockRefId.IsValid AndAlso
+                        Not RevBlockRefId.IsErased Then
+                        Dim RevBlockRef As Teigha.DatabaseServices.BlockReference
+                        RevBlockRef = TORTERIOAcTools.getObjectByObjectID(TrAct, RevBlockRefId, Teigha.DatabaseServices.OpenMode.ForRead)
+                        Dim RevAttRef As Teigha.DatabaseServices.AttributeReference
                         ' The G_AE attribute takes precedence, and AENR is read only when a block
                         ' has no G_AE.
-                        aRef01 = TORTERIOAcTools.BlockRefGetAttRef(TrAct, BL01.AttributeCollection, "G_AE", Teigha.DatabaseServices.OpenMode.ForRead)
-                        If aRef01 Is Nothing Then
-                            aRef01 = TORTERIOAcTools.BlockRefGetAttRef(TrAct, BL01.AttributeCollection, "AENR", Teigha.DatabaseServices.OpenMode.ForRead)
+                        RevAttRef = TORTERIOAcTools.BlockRefGetAttRef(TrAct, RevBlockRef.AttributeCollection, "G_AE", Teigha.DatabaseServices.OpenMode.ForRead)
+                        If RevAttRef Is Nothing Then
+                            RevAttRef = TORTERIOAcTools.BlockRefGetAttRef(TrAct, RevBlockRef.AttributeCollection, "AENR", Teigha.DatabaseServices.OpenMode.ForRead)
                         End If
-                        If Not aRef01 Is Nothing Then
+                        If Not RevAttRef Is Nothing Then
                             ' Val compares numerically, so "3" beats "02" and "10" beats "9". Text
                             ' without a leading number gives 0 and never replaces "00". On equal
                             ' values the first one found is kept.
-                            If Val(aRef01.TextString) > Val(ret) Then
-                                ret = aRef01.TextString.Trim
+                            If Val(RevAttRef.TextString) > Val(ret) Then
+                                ret = RevAttRef.TextString.Trim
                             End If
                         End If
                     End If
