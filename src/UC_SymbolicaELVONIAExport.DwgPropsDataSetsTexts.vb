@@ -471,15 +471,15 @@ Partial Public Class UC_SymbolicaELVONIAExport
         Dim Result As New ObjectIdCollection
         Dim TrAct As Transaction = Nothing
         Dim TargetBTRMod As BlockTableRecord = Nothing
-        Dim SSet1 As SelectionSet
+        Dim BlkRefSelSet As SelectionSet
         Dim Ed As Editor
         Dim LayColl As LayerTable
         Try
             TrAct = AcadDoc.TransactionManager.StartTransaction()
             Ed = AcadDoc.Editor
-            SSet1 = getSelectionSet_ByObjectType(Ed, "INSERT", "*", True, False, "")
-            If (Not SSet1 Is Nothing) Then
-                If SSet1.GetObjectIds.Length > 0 Then
+            BlkRefSelSet = getSelectionSet_ByObjectType(Ed, "INSERT", "*", True, False, "")
+            If (Not BlkRefSelSet Is Nothing) Then
+                If BlkRefSelSet.GetObjectIds.Length > 0 Then
                     ' first unlock all locked layers
                     LayColl = TrAct.GetObject(AcadDoc.Database.LayerTableId, OpenMode.ForRead)
                     For Each itemId As ObjectId In LayColl
@@ -490,9 +490,9 @@ Partial Public Class UC_SymbolicaELVONIAExport
                             End If
                         End If
                     Next
-                    For Each BlkRefIdx As ObjectId In SSet1.GetObjectIds
+                    For Each BlkRefId As ObjectId In BlkRefSelSet.GetObjectIds
                         Dim tmpBlkRef As Teigha.DatabaseServices.BlockReference =
-                            getObjectByObjectID(TrAct, BlkRefIdx, OpenMode.ForRead)
+                            getObjectByObjectID(TrAct, BlkRefId, OpenMode.ForRead)
                         Dim tmpLayerTR As LayerTableRecord =
                             TrAct.GetObject(tmpBlkRef.LayerId, OpenMode.ForRead)
                         ' References on frozen layers are never exploded.
