@@ -151,13 +151,13 @@ Partial Public Class UC_SymbolicaELVONIAExport
     Public Function getDbTranslationDataSetR1_SQLite(ByRef SQLiteDbName As String, ByVal SqlStr As String) As DataSet
         Dim Result As DataSet = Nothing
         Dim AcFileName As String = SQLiteDbName
-        Dim OLEDBConnStr As String = TORTERIO.TORTERIOTools.ISHDBConnTools.SQLiteFileToOLEConnectionString(AcFileName)
+        Dim ConnStr As String = TORTERIO.TORTERIOTools.ISHDBConnTools.SQLiteFileToOLEConnectionString(AcFileName)
         Dim DbConn As System.Data.SQLite.SQLiteConnection = Nothing
         Dim DbDataSet As DataSet = Nothing
         Dim DsRowCount As Integer = -1
         Dim IsFailed As Boolean = False
         Try
-            DbConn = New System.Data.SQLite.SQLiteConnection(OLEDBConnStr)
+            DbConn = New System.Data.SQLite.SQLiteConnection(ConnStr)
             DbConn.Open()
             DbDataSet = New DataSet("TagDB")
             '' do fill from SQLString
@@ -209,13 +209,13 @@ Partial Public Class UC_SymbolicaELVONIAExport
     Private Function getDbTranslationDataSetR2_SQLite(ByRef SQLiteDbName As String) As DataSet
         Dim Result As DataSet = Nothing
         Dim AcFileName As String = SQLiteDbName
-        Dim OLEDBConnStr As String = TORTERIO.TORTERIOTools.ISHDBConnTools.SQLiteFileToOLEConnectionString(AcFileName)
+        Dim ConnStr As String = TORTERIO.TORTERIOTools.ISHDBConnTools.SQLiteFileToOLEConnectionString(AcFileName)
         Dim DbConn As System.Data.SQLite.SQLiteConnection = Nothing
         Dim DbDataSet As DataSet = Nothing
         Dim DsRowCount As Integer = -1
         Dim IsFailed As Boolean = False
         Try
-            DbConn = New System.Data.SQLite.SQLiteConnection(OLEDBConnStr)
+            DbConn = New System.Data.SQLite.SQLiteConnection(ConnStr)
             DbConn.Open()
             DbDataSet = New DataSet("TagDB")
             '' do fill from SQLString
