@@ -416,7 +416,7 @@ Partial Public Class UC_SymbolicaMainUI
     ' "e.KeyChar <> ControlChars.Back" allows using the Backspace key
     If "01234567890,".IndexOf(e.KeyChar) >= 0 OrElse e.KeyChar = Chr(Keys.Back) Then
       'Ein zweites Komma wird abgewiesen
-      If e.KeyChar = CStr(",") AndAlso TextBox1.Text.IndexOf(",") >= 0 Then
+      If e.KeyChar = "," AndAlso TextBox1.Text.IndexOf(",") >= 0 Then
         e.Handled = True
       End If
     Else
