@@ -93,7 +93,7 @@ Public Class F_XRefLayerColor
 
                 Dim myLayerList As New myLayerList
                 For Each myLayerTableRecord As Teigha.DatabaseServices.LayerTableRecord In myLayerCollection
-                    myLayerList.AddProperty(CType(myLayerTableRecord, Teigha.DatabaseServices.SymbolTableRecord).Name, myLayerTableRecord.Color)
+                    myLayerList.AddProperty(myLayerTableRecord.Name, myLayerTableRecord.Color)
                 Next
                 PG_LayerColors2.SelectedObject = myLayerList
 
@@ -158,7 +158,7 @@ Public Class F_XRefLayerColor
                         Else
                             ' In layer view the lookup key is the layer name, which matches the
                             ' row name given in setLayer.
-                            Dim myNewColor As System.Drawing.Color = CType(If(myLayerList(CType(myLayerTableRecord, Teigha.DatabaseServices.SymbolTableRecord).Name), New System.Drawing.Color), System.Drawing.Color)
+                            Dim myNewColor As System.Drawing.Color = CType(If(myLayerList(myLayerTableRecord.Name), New System.Drawing.Color), System.Drawing.Color)
                             myLayerTableRecord.Color = Teigha.Colors.Color.FromRgb(myNewColor.R, myNewColor.G, myNewColor.B)
                         End If
                     End If
