@@ -201,10 +201,9 @@ Public Class F_XRefLayerColor
     End Sub
 
     Public Sub myShowAsDialog()
-        Dim myResult As DialogResult = Me.ShowDialog()
         ' OK counts only if ShowDialog returned OK and the OK button set the flag. Closing the
         ' window any other way clears it.
-        If myResult = DialogResult.OK AndAlso pButtonPressedOK = True Then
+        If Me.ShowDialog() = DialogResult.OK AndAlso pButtonPressedOK = True Then
         Else
             pButtonPressedOK = False
         End If

@@ -190,9 +190,7 @@ Partial Public Class UC_SymbolicaMainUI
             pFBD.SelectedPath = TXT_PdsImport_DirectorySource.Text
             pFBD.ShowNewFolderButton = False
 
-            Dim pResult As Windows.Forms.DialogResult = pFBD.ShowDialog()
-
-            If pResult = Windows.Forms.DialogResult.OK Then
+            If pFBD.ShowDialog() = Windows.Forms.DialogResult.OK Then
 
                 TXT_PdsImport_DirectorySource.Text = pFBD.SelectedPath
 
@@ -213,9 +211,7 @@ Partial Public Class UC_SymbolicaMainUI
             pFBD.SelectedPath = TXT_PdsImport_DirectoryDest.Text
             pFBD.ShowNewFolderButton = False
 
-            Dim pResult As Windows.Forms.DialogResult = pFBD.ShowDialog()
-
-            If pResult = Windows.Forms.DialogResult.OK Then
+            If pFBD.ShowDialog() = Windows.Forms.DialogResult.OK Then
 
                 TXT_PdsImport_DirectoryDest.Text = pFBD.SelectedPath
 

@@ -460,8 +460,7 @@ Partial Public Class UC_SymbolicaMainUI
       objDialog.SelectedPath = TXT_PlotFunctions_Directory.Text
       ' Only existing folders can be chosen; the dialog offers no way to create a new one.
       objDialog.ShowNewFolderButton = False
-      Dim objResult As DialogResult = objDialog.ShowDialog
-      If objResult = DialogResult.OK Then
+      If objDialog.ShowDialog = DialogResult.OK Then
         TXT_PlotFunctions_Directory.Text = objDialog.SelectedPath
       End If
       objDialog.Dispose()
