@@ -140,11 +140,10 @@ Partial Public Class UC_SymbolicaMainUI
     End Sub
     Private Sub CMD_ElvoniaInternal_BlockDefUpdate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CMD_ElvoniaInternal_BlockDefUpdate.Click
         Dim pPreMessageID As Long = TORTERIOMessaging.MessagesLastID(TORTERIOMessaging.MsgTypes.Exception)
-        Dim pExecDir As String = My.Application.Info.DirectoryPath
 
         ' Built from the last five characters of the program folder, e.g. a folder ending "17_00"
         ' gives "bin_17_00". Only such folders take the LISP route below.
-        Dim pCommand As String = "bin_" & Strings.Right(pExecDir, 5)
+        Dim pCommand As String = "bin_" & Strings.Right(My.Application.Info.DirectoryPath, 5)
 
         ' Saved so the Finally block can restore the event state, whichever branch ran or failed.
         Dim pCurrentEventsState As Boolean = DocEvents.EventsActive
@@ -501,9 +500,8 @@ Partial Public Class UC_SymbolicaMainUI
     ''' </summary>
     Private Function getAssemblyLoaded(ByVal ChkStr As String) As Boolean
         getAssemblyLoaded = False
-        Dim pAssemblys As System.Collections.ObjectModel.ReadOnlyCollection(Of System.Reflection.Assembly) = My.Application.Info.LoadedAssemblies
 
-        For Each pCurrentAssembly As System.Reflection.Assembly In pAssemblys
+        For Each pCurrentAssembly As System.Reflection.Assembly In My.Application.Info.LoadedAssemblies
 
             If pCurrentAssembly.CodeBase.ToUpper.EndsWith(ChkStr.ToUpper) Then
                 getAssemblyLoaded = True
