@@ -143,14 +143,14 @@ Partial Public Class UC_SymbolicaMainUI
 
         ' Built from the last five characters of the program folder, e.g. a folder ending "17_00"
         ' gives "bin_17_00". Only such folders take the LISP route below.
-        Dim pCommand As String = "bin_" & Strings.Right(My.Application.Info.DirectoryPath, 5)
+        Dim pBinFolderName As String = "bin_" & Strings.Right(My.Application.Info.DirectoryPath, 5)
 
         ' Saved so the Finally block can restore the event state, whichever branch ran or failed.
         Dim pCurrentEventsState As Boolean = DocEvents.EventsActive
 
         Try
 
-            If pCommand Like "bin_17*" Then
+            If pBinFolderName Like "bin_17*" Then
 
                 AcSendCommand("(TORTERIO_BlockDefUpdate)" & vbCr)
 
