@@ -243,13 +243,13 @@ Partial Public Class UC_SymbolicaMainUI
 
     ' Height is the bottom of the main panel, plus every visible sub-panel, plus 2. For example,
     ' main top 0, main height 60, directory panel 30 and plotter panel 50 give 142.
-    Dim PAN_PlotFunctions_sizeOrg As Integer = 2
+    Dim subPanelsHeight As Integer = 2
 
-    If PAN_PlotFunctions_DirSelect.Visible Then PAN_PlotFunctions_sizeOrg += PAN_PlotFunctions_DirSelect.height
-    If PAN_PlotFunctions_PlotterSelect.Visible Then PAN_PlotFunctions_sizeOrg += PAN_PlotFunctions_PlotterSelect.height
-    If PAN_PlotFunctions_TiffSelect.Visible Then PAN_PlotFunctions_sizeOrg += PAN_PlotFunctions_TiffSelect.height
+    If PAN_PlotFunctions_DirSelect.Visible Then subPanelsHeight += PAN_PlotFunctions_DirSelect.height
+    If PAN_PlotFunctions_PlotterSelect.Visible Then subPanelsHeight += PAN_PlotFunctions_PlotterSelect.height
+    If PAN_PlotFunctions_TiffSelect.Visible Then subPanelsHeight += PAN_PlotFunctions_TiffSelect.height
 
-    PAN_PlotFunctions.height = PAN_PlotFunctions_Main.top + PAN_PlotFunctions_Main.height + PAN_PlotFunctions_sizeOrg
+    PAN_PlotFunctions.height = PAN_PlotFunctions_Main.top + PAN_PlotFunctions_Main.height + subPanelsHeight
 
     Me.ResumeLayout()
   End Sub
