@@ -39,7 +39,6 @@ Public Class SymbolicaPlot
                                           Optional ByVal HeatingCircuitLayoutsName As String = "") As Boolean
         Dim RetVal As Boolean = False
 
-        Dim execOk As Boolean = True
         Dim Locked As DocumentLock = Nothing
 
         Dim trans As Transaction = Nothing
@@ -112,12 +111,6 @@ Public Class SymbolicaPlot
                     Dim ActualHeight As Double = PaperSize.Y
 
                     ' Rotate the paper size if the drawing requires it
-                    Dim ll As Double() = New Double(1) {}
-                    Dim ur As Double() = New Double(1) {}
-                    Dim CenterPoint As Double() = New Double(1) {}
-                    Dim RetPlotSizePixel As Double() = New Double(1) {}
-                    Dim WindowWidth As Double = 0.0
-                    Dim WindowHeight As Double = 0.0
 
                     ' A ratio above 1 means the drawing is wider than tall. Example: extents
                     ' 400 x 200 give 2; paper 210 x 297 gives about 0.71, so the sheet is
@@ -148,7 +141,6 @@ Public Class SymbolicaPlot
                     ' This check comes after the ratios above. Sizing the viewport with a zero
                     ' side makes no sense, so the plot stops here with a message.
                     If DiffX = 0 Or DiffY = 0 Or ActualWidth = 0 Or ActualHeight = 0 Then
-                        execOk = False
                         TORTERIOMessaging.MessageAdd2(SymbolicaAcad.Symbolica_UiMain.getResStr("Failure to calculate plot-margins"), Nothing, TORTERIOMessaging.MsgTypes.Default, False, Nothing)
                     Else
                         Dim PaperSpaceBtr As BlockTableRecord = DirectCast(trans.GetObject(NewLayout.BlockTableRecordId, OpenMode.ForWrite), BlockTableRecord)
@@ -709,9 +701,6 @@ Public Class SymbolicaPlot
             TORTERIOMessaging.MessageAdd(SymbolicaAcad.Symbolica_UiMain.getResStr("reset ViewPoint failed"), "TORTERIO.Symbolica.SymbolicaPlot.PrintFile", ex, TORTERIOMessaging.MsgTypes.Default, False, Nothing)
         End Try
 
-        Dim WindowSize As Double() = {PLWindowUR(0) - PlWindowLL(0), PLWindowUR(1) - PlWindowLL(1)}
-        Dim WindowLL As Double() = {PlWindowLL(0), PlWindowLL(1)}
-
         Dim MediaOrientation As String = "h"
         ' A window wider than tall is "q"; equal or taller is "h".
         If Math.Abs(PLWindowUR(0) - PlWindowLL(0)) > Math.Abs(PLWindowUR(1) - PlWindowLL(1)) Then
@@ -816,7 +805,6 @@ Public Class SymbolicaPlot
 
                         PlotConfig.GetWindowToPlot(PlotWindowllExist, PlotWindowurExist)
 
-                        Dim BoolVName1 As Boolean = True
                         ' With background plotting off, PlotToFile and PlotToDevice run in the
                         ' foreground. The wait loop then only has to wait for the PDF output
                         ' file, not for the plot job.
@@ -843,7 +831,6 @@ Public Class SymbolicaPlot
                             Dim SourceFileList As Collection
 
                             Dim SourceFileFound As Boolean = False
-                            Dim FoundFiles As System.Collections.ObjectModel.ReadOnlyCollection(Of String) = Nothing
                             Dim sourcefilename As String = ""
 
                             ' ELVONIA_PlotDPI also serves as the wait count here. With 300
