@@ -189,7 +189,7 @@ Public Class UC_SymbolicaELVONIADwgToPartner
     End Sub
 
     ''' <summary>
-    ''' Runs the whole preparation. ErrFound is True while every stage so far has succeeded, and
+    ''' Runs the whole preparation. NoErrorFound is True while every stage so far has succeeded, and
     ''' each stage runs only while it stays True. The order matters: xrefs are copied first, then
     ''' drawings, and only when all copies exist are their reference paths rewritten, because that
     ''' step opens the copies and matches them against the original names.
@@ -209,54 +209,54 @@ Public Class UC_SymbolicaELVONIADwgToPartner
             ' check for other error-causes
             '
             ' [1] min 1 file must be defined to operate with
-            Dim ErrFound As Boolean = True
+            Dim NoErrorFound As Boolean = True
             If CHKLstBox_DwgsToPrepare.CheckedItems.Count > 0 Then
-                ErrFound = True
+                NoErrorFound = True
             Else
-                ErrFound = False
+                NoErrorFound = False
                 TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd(getResStr("no Drawings defined"), "TORTERIO.Symbolica.UC_SymbolicaELVONIADwgToPartner.CMD_PrepareStart_Click", Nothing, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
             End If
 
             ' [2] new projectnumber must be filled
-            If ErrFound Then
+            If NoErrorFound Then
                 If TXT_PrepareProjNr.Text.Trim.Length > 0 Then
-                    ErrFound = True
+                    NoErrorFound = True
                 Else
-                    ErrFound = False
+                    NoErrorFound = False
                     TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd(getResStr("no projectnumber defined"), "TORTERIO.Symbolica.UC_SymbolicaELVONIADwgToPartner.CMD_PrepareStart_Click", Nothing, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
                 End If
             End If
 
             ' [3] a destination-directory has to be defined
-            If ErrFound Then
+            If NoErrorFound Then
                 If TXT_Prepare_DestDir.Text.Trim.Length > 0 Then
-                    ErrFound = True
+                    NoErrorFound = True
                 Else
-                    ErrFound = False
+                    NoErrorFound = False
                     TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd(getResStr("no destination-directory specified"), "TORTERIO.Symbolica.UC_SymbolicaELVONIADwgToPartner.CMD_PrepareStart_Click", Nothing, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
                 End If
             End If
 
             ' [4] prepare target-directory if necessary
-            If ErrFound Then
+            If NoErrorFound Then
                 If My.Computer.FileSystem.DirectoryExists(TXT_Prepare_DestDir.Text) = False Then
                     ' Only Yes continues. The existence check afterwards stops the run if creating
                     ' the folder did not work.
-                    ErrFound = (MsgBox(getResStr("Destination-directory does not exist, create it?"), MsgBoxStyle.YesNoCancel) = MsgBoxResult.Yes)
-                    If ErrFound Then My.Computer.FileSystem.CreateDirectory(TXT_Prepare_DestDir.Text)
-                    If ErrFound Then ErrFound = My.Computer.FileSystem.DirectoryExists(TXT_Prepare_DestDir.Text)
+                    NoErrorFound = (MsgBox(getResStr("Destination-directory does not exist, create it?"), MsgBoxStyle.YesNoCancel) = MsgBoxResult.Yes)
+                    If NoErrorFound Then My.Computer.FileSystem.CreateDirectory(TXT_Prepare_DestDir.Text)
+                    If NoErrorFound Then NoErrorFound = My.Computer.FileSystem.DirectoryExists(TXT_Prepare_DestDir.Text)
                 End If
             End If
 
             ' [5] ckeck if destination-dir is empty (else ask user for deleting all dwg-files)
-            If ErrFound Then
+            If NoErrorFound Then
                 ' Searches all subfolders, including the XRef folder of an earlier run. Any DWG
                 ' left anywhere below the destination stops the run.
                 Dim FilesInDir As ReadOnlyCollection(Of String) = My.Computer.FileSystem.GetFiles(TXT_Prepare_DestDir.Text, FileIO.SearchOption.SearchAllSubDirectories, "*.dwg")
-                ErrFound = (FilesInDir Is Nothing OrElse FilesInDir.Count = 0)
-                If Not ErrFound Then
-                    ErrFound = (MsgBox(getResStr("Destination-directory contains DWG-files, delete?"), MsgBoxStyle.YesNoCancel) = MsgBoxResult.Yes)
-                    If ErrFound Then
+                NoErrorFound = (FilesInDir Is Nothing OrElse FilesInDir.Count = 0)
+                If Not NoErrorFound Then
+                    NoErrorFound = (MsgBox(getResStr("Destination-directory contains DWG-files, delete?"), MsgBoxStyle.YesNoCancel) = MsgBoxResult.Yes)
+                    If NoErrorFound Then
                         For Each FileToDelete As String In FilesInDir
                             Try
                                 My.Computer.FileSystem.DeleteFile(FileToDelete)
@@ -268,14 +268,14 @@ Public Class UC_SymbolicaELVONIADwgToPartner
                     ' Listed again after deleting. Files that could not be deleted, or a No or
                     ' Cancel answer, leave DWGs in place and stop the run.
                     FilesInDir = My.Computer.FileSystem.GetFiles(TXT_Prepare_DestDir.Text, FileIO.SearchOption.SearchAllSubDirectories, "*.dwg")
-                    ErrFound = (FilesInDir Is Nothing OrElse FilesInDir.Count = 0)
+                    NoErrorFound = (FilesInDir Is Nothing OrElse FilesInDir.Count = 0)
                 End If
             End If
 
             ' '''''''''''''''''''''''''''''''''''''''''
             ' collect all files to scan into a list
             '
-            If ErrFound Then
+            If NoErrorFound Then
                 DwgItems = New Collection()
                 ' loop over selected files and open them
                 For Each FileName As String In CHKLstBox_DwgsToPrepare.CheckedItems
@@ -283,13 +283,13 @@ Public Class UC_SymbolicaELVONIADwgToPartner
                     ' current directory text. Every drawing gets version "00".
                     DwgItems.Add(New DwgItem(My.Computer.FileSystem.CombinePath(TXT_Prepare_Directory.Text, FileName), TXT_Prepare_DestDir.Text, TXT_PrepareProjNr.Text.Trim, "00"))
                 Next
-                ErrFound = (DwgItems.Count > 0)
+                NoErrorFound = (DwgItems.Count > 0)
             End If
 
             ' '''''''''''''''''''''''''''''''''''''''''
             ' scan dwgs for embedded drawing-numbers
             '
-            If ErrFound Then
+            If NoErrorFound Then
                 XRefItems = getXRefs(DwgItems)
 
                 ' show info-form for changing
@@ -297,7 +297,7 @@ Public Class UC_SymbolicaELVONIADwgToPartner
                     ' Stays False unless the overview dialog is closed with OK and the numbers are
                     ' accepted or ContinueOnXRefError is set. Closing the dialog any other way
                     ' stops the run.
-                    ErrFound = False
+                    NoErrorFound = False
 
                     Dim XRefInfoForm As New F_ELVONIAXrefOverview
                     XRefInfoForm.setLocation(Bricscad.ApplicationServices.Application.MainWindow)
@@ -317,12 +317,12 @@ Public Class UC_SymbolicaELVONIADwgToPartner
                         If XRefInfoForm.ButtonPressed_OK Then
                             If XRefInfoForm.ValuesOK Then
                                 ' OK pressed and doc-numbers checked
-                                ErrFound = True
+                                NoErrorFound = True
                             Else
                                 ' OK pressed and doc-numbers not OK
                                 If My.Settings.Symbolica_DwgPrepare_ContinueOnXRefError Then
                                     TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd(getResStr("Datapreparation maybe invalid due to incorrect filenames/numbers"), "TORTERIO.Symbolica.UC_SymbolicaELVONIADwgToPartner.CMD_PrepareStart_Click", Nothing, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
-                                    ErrFound = True
+                                    NoErrorFound = True
                                 Else
                                     TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd(getResStr("Dataprepare cancelled due to incorrect filenames/numbers"), "TORTERIO.Symbolica.UC_SymbolicaELVONIADwgToPartner.CMD_PrepareStart_Click", Nothing, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
                                 End If
@@ -339,21 +339,21 @@ Public Class UC_SymbolicaELVONIADwgToPartner
 
                 Else
                     ' No xrefs at all is not an error; the drawings are still prepared.
-                    ErrFound = True
+                    NoErrorFound = True
                 End If
             End If
 
             ' ''''''''''''''''''''''''''''''''''''''''
             ' copy xrefs to prepare-dir and
             '    - save xrefs with new file-names and modified titleblock-attributes into 'prepare-dir'
-            If ErrFound AndAlso XRefItems IsNot Nothing AndAlso XRefItems.Count > 0 Then
+            If NoErrorFound AndAlso XRefItems IsNot Nothing AndAlso XRefItems.Count > 0 Then
                 ' An XRefItem whose file was not found fails here and is logged. Whether the run
                 ' goes on depends on ContinueOnXRefError.
                 For Each XRefItem As XRefItem In XRefItems
                     If Not prepareXRef(XRefItem.XRefFullName, XRefItem.XRefFullFileNameChanged, XRefItem.XRef_ELVONIADwgNr, XRefItem.XRef_ELVONIADwgNr_isChanged) Then
                         TORTERIO.TORTERIOTools.TORTERIOMessaging.MessageAdd(getResStr("Error creating XRef-duplicate") & vbCr & vbLf & XRefItem.XRefFullName & vbCr & vbLf & My.Computer.FileSystem.CombinePath(TXT_Prepare_DestDir.Text, XRefItem.XRefFileNameChanged_wExt), "TORTERIO.Symbolica.UC_SymbolicaELVONIADwgToPartner.CMD_PrepareStart_Click", Nothing, TORTERIO.TORTERIOTools.TORTERIOMessaging.MsgTypes.All, False, Nothing)
                         If Not My.Settings.Symbolica_DwgPrepare_ContinueOnXRefError Then
-                            ErrFound = False
+                            NoErrorFound = False
                             Exit For
                         End If
                     End If
@@ -362,13 +362,13 @@ Public Class UC_SymbolicaELVONIADwgToPartner
 
             ' ''''''''''''''''''''''''''''''''''''''''
             ' - save new dwgs with new file-names and modified titleblock-attributes into 'prepare-dir'
-            If ErrFound Then
+            If NoErrorFound Then
                 If DwgItems IsNot Nothing AndAlso DwgItems.Count > 0 Then
                     For Each DwgItem As DwgItem In DwgItems
                         TORTERIOAcConn.AcSendMessage(vbCr & getResStr("preparing file:") & " " & DwgItem.SourceFileName_wExt, True, False, True)
                         If Not prepareDwg(DwgItem) Then
                             If Not My.Settings.Symbolica_DwgPrepare_ContinueOnDwgError Then
-                                ErrFound = False
+                                NoErrorFound = False
                                 Exit For
                             End If
                         End If
@@ -378,13 +378,13 @@ Public Class UC_SymbolicaELVONIADwgToPartner
 
             ' ''''''''''''''''''''''
             ' set dwg- and xref-paths
-            If ErrFound Then
+            If NoErrorFound Then
                 ' set XRef-paths
                 If XRefItems IsNot Nothing AndAlso XRefItems.Count > 0 Then
                     For Each XRefItem As XRefItem In XRefItems
                         If Not prepareXRefXRefPaths(XRefItem, XRefItems) Then
                             If Not My.Settings.Symbolica_DwgPrepare_ContinueOnXRefError Then
-                                ErrFound = False
+                                NoErrorFound = False
                                 Exit For
                             End If
                         End If
@@ -396,7 +396,7 @@ Public Class UC_SymbolicaELVONIADwgToPartner
                     For Each DwgItem As DwgItem In DwgItems
                         If Not prepareDwgXRefPaths(DwgItem, XRefItems) Then
                             If Not My.Settings.Symbolica_DwgPrepare_ContinueOnDwgError Then
-                                ErrFound = False
+                                NoErrorFound = False
                                 Exit For
                             End If
                         End If
