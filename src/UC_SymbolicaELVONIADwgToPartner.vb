@@ -1123,11 +1123,11 @@ Public Class UC_SymbolicaELVONIADwgToPartner
     ''' sets the paths of all xref-blockdefinitions to the new xref-filenames
     ''' </summary>
     ''' <param name="AcadDocDB">opened DocObject that has to be xref-modified</param>
-    ''' <param name="OrigBaseFileDir">original file, whose directory is the base for relative xref-paths</param>
+    ''' <param name="OrigBaseFileName">original file, whose directory is the base for relative xref-paths</param>
     ''' <param name="XRefColl">Collection of original- and destination-xref-name to check in case of replace-routine and replacement has to be done</param>
     ''' <returns>contains information, if any xref-path was replaced</returns>
     ''' <remarks></remarks>
-    Private Function updateXRefPaths(ByRef AcadDocDB As Database, ByRef OrigBaseFileDir As String, ByRef XRefColl As Collection) As Boolean
+    Private Function updateXRefPaths(ByRef AcadDocDB As Database, ByRef OrigBaseFileName As String, ByRef XRefColl As Collection) As Boolean
         Dim ReturnValue As Boolean = False
 
         ' declare Teigha-objects
@@ -1160,7 +1160,7 @@ Public Class UC_SymbolicaELVONIADwgToPartner
                         OrigXRefFullName = OrigXRefLoc.ToUpper
                     Else
                         ' relative path
-                        OrigXRefFullName = My.Computer.FileSystem.CombinePath(TORTERIOAcTools.getDirName(OrigBaseFileDir), OrigXRefLoc).ToUpper
+                        OrigXRefFullName = My.Computer.FileSystem.CombinePath(TORTERIOAcTools.getDirName(OrigBaseFileName), OrigXRefLoc).ToUpper
                     End If
 
                     ' '''''''''''''''''''''''''''''''''''''''''''
