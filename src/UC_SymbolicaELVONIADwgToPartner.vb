@@ -20,7 +20,7 @@ Public Class UC_SymbolicaELVONIADwgToPartner
     Private Const DestDir_XRefSubDirName As String = "XRef"
 
     ' file-suffix for differences-dwg that will be created
-    Private Const CompareFileNamePrefix As String = "_TORTERIOCompareResult"
+    Private Const CompareFileNameSuffix As String = "_TORTERIOCompareResult"
 
     ' flag that is set to 'true' during form_load initial settings
     Private pIsInitializing As Boolean = False
@@ -1643,8 +1643,8 @@ Public Class UC_SymbolicaELVONIADwgToPartner
 
         Try
             ' File to save 
-            Dim CompareFullFile_dwg As String = Strings.Left(OrigFullFileName, OrigFullFileName.Length - 4) & CompareFileNamePrefix & ".dwg"
-            Dim CompareFullFile_txt As String = Strings.Left(OrigFullFileName, OrigFullFileName.Length - 4) & CompareFileNamePrefix & ".txt"
+            Dim CompareFullFile_dwg As String = Strings.Left(OrigFullFileName, OrigFullFileName.Length - 4) & CompareFileNameSuffix & ".dwg"
+            Dim CompareFullFile_txt As String = Strings.Left(OrigFullFileName, OrigFullFileName.Length - 4) & CompareFileNameSuffix & ".txt"
 
             ' check if exists 
             If My.Computer.FileSystem.FileExists(CompareFullFile_dwg) Then
