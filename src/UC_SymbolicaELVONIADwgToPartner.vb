@@ -523,12 +523,12 @@ Public Class UC_SymbolicaELVONIADwgToPartner
         ''' A name starting with "\\" or holding ':' after its first character is used as it is. Any
         ''' other name is taken relative to the referencing drawing's directory.
         ''' </summary>
-        Public Sub New(ByVal DwgFullFileName As String, ByVal XRefFullName As String, ByVal NewProjName As String, ByVal DestDir As String)
+        Public Sub New(ByVal DwgFullFileName As String, ByVal XRefFullName As String, ByVal NewProjNr As String, ByVal DestDir As String)
 
             ' Must be set before the path resolution below, because DwgDirName is derived from it.
             pDwgFullFileName = DwgFullFileName
             pXRefFullFileName = XRefFullName
-            pNewProjNr = NewProjName
+            pNewProjNr = NewProjNr
 
             ' if XRef-filename is not full-qualified then add-dir of dwg
             If pXRefFullFileName.StartsWith("\\") OrElse pXRefFullFileName.IndexOf(":") > 0 Then
