@@ -1293,13 +1293,13 @@ Public Class UC_SymbolicaELVONIADwgToPartner
                                                                 ' with wildcards
                                                                 If AttTag Like TitleBlockAttName_PROJNR Then
                                                                     ValuesChanged_PROJNR = True
-                                                                    CType(AcadAttRef, DBText).TextString = NewProjNr
+                                                                    AcadAttRef.TextString = NewProjNr
                                                                 End If
                                                             Else
                                                                 ' without wildcards
                                                                 If AttTag = TitleBlockAttName_PROJNR Then
                                                                     ValuesChanged_PROJNR = True
-                                                                    CType(AcadAttRef, DBText).TextString = NewProjNr
+                                                                    AcadAttRef.TextString = NewProjNr
                                                                 End If
                                                             End If
                                                         Next
@@ -1312,13 +1312,13 @@ Public Class UC_SymbolicaELVONIADwgToPartner
                                                                 ' with wildcards
                                                                 If AttTag Like TitleBlockAttName_ZNR Then
                                                                     ValuesChanged_ZNR = True
-                                                                    CType(AcadAttRef, DBText).TextString = NewZnr
+                                                                    AcadAttRef.TextString = NewZnr
                                                                 End If
                                                             Else
                                                                 ' without wildcards
                                                                 If AttTag = TitleBlockAttName_ZNR Then
                                                                     ValuesChanged_ZNR = True
-                                                                    CType(AcadAttRef, DBText).TextString = NewZnr
+                                                                    AcadAttRef.TextString = NewZnr
                                                                 End If
                                                             End If
                                                         Next
@@ -1331,13 +1331,13 @@ Public Class UC_SymbolicaELVONIADwgToPartner
                                                                 ' with wildcards
                                                                 If AttTag Like TitleBlockAttName_REV Then
                                                                     ValuesChanged_REV = True
-                                                                    CType(AcadAttRef, DBText).TextString = NewRevNr
+                                                                    AcadAttRef.TextString = NewRevNr
                                                                 End If
                                                             Else
                                                                 ' without wildcards
                                                                 If AttTag = TitleBlockAttName_REV Then
                                                                     ValuesChanged_REV = True
-                                                                    CType(AcadAttRef, DBText).TextString = NewRevNr
+                                                                    AcadAttRef.TextString = NewRevNr
                                                                 End If
                                                             End If
                                                         Next
@@ -1351,13 +1351,13 @@ Public Class UC_SymbolicaELVONIADwgToPartner
                                                                 ' with wildcards
                                                                 If AttTag Like TitleBlockAttName_BEZ Then
                                                                     ValuesChanged_BEZ = True
-                                                                    CType(AcadAttRef, DBText).TextString = NewBez
+                                                                    AcadAttRef.TextString = NewBez
                                                                 End If
                                                             Else
                                                                 ' without wildcards
                                                                 If AttTag = TitleBlockAttName_BEZ Then
                                                                     ValuesChanged_BEZ = True
-                                                                    CType(AcadAttRef, DBText).TextString = NewBez
+                                                                    AcadAttRef.TextString = NewBez
                                                                 End If
                                                             End If
                                                         Next
