@@ -562,7 +562,7 @@ Public Class UC_SymbolicaELVONIADwgToPartner
             ' matter.
             pELVONIAProjNr = getELVONIAProjNr_fromFileName(XRefFullName)
             pELVONIADwgNrOrig = getELVONIADwgNr_fromFileName(XRefFullName)
-            ' Starts equal to the original, so XRef_ELVONIA DwgNr_isChanged stays False until the
+            ' Starts equal to the original, so XRef_ELVONIADwgNr_isChanged stays False until the
             ' setter is used.
             pELVONIADwgNrChanged = pELVONIADwgNrOrig
             pELVONIARevNr = getELVONIARevNr_fromFileName(XRefFullName)
