@@ -25,15 +25,13 @@ Public Class F_ELVONIAXrefOverview
 
     End Sub
     Public Function setLocation(ByRef AcadWindow As Window) As Point
-        Dim ret As Point
         Dim myLocation As Point = TORTERIOAcadConn.AcadVersionSpecific.getAppWindowLocation(AcadWindow)
         ' StartPosition is Manual, so this centers the form on the CAD window. For a window at
         ' (100,50) sized 1200x800 and this 524x328 form, the result is (438,286).
         myLocation = Point.Add(myLocation, New Size(TORTERIOAcadConn.AcadVersionSpecific.getAppWindowSize(AcadWindow).Width / 2, TORTERIOAcadConn.AcadVersionSpecific.getAppWindowSize(AcadWindow).Height / 2))
         myLocation = Point.Subtract(myLocation, New Size(Me.Width / 2, Me.Height / 2))
         Me.Location = myLocation
-        ret = myLocation
-        Return ret
+        Return myLocation
     End Function
     Public Function setXRefs(ByRef XRefColl As Collection) As Boolean
         Dim ret As Boolean = False
