@@ -190,7 +190,7 @@ Public Class F_ELVONIAXrefOverview
                 ' A row is never compared with itself, so a single row can never conflict.
                 If Not cnt = myRow.Index Then
                     'check only rows not the same row
-                    If myXRefItemtoCheck.XRefFileNameChanged_wExt.ToUpper.ToUpper = myCurrentXRefName Then
+                    If myXRefItemtoCheck.XRefFileNameChanged_wExt.ToUpper = myCurrentXRefName Then
                         'check the name of the Xref if not the same row
                         If Not myXRefItemtoCheck.XRefDirName.ToUpper = myCurrentPath Then
                             'check path differnt
