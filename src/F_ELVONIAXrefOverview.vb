@@ -18,8 +18,8 @@ Public Class F_ELVONIAXrefOverview
     Private pValuesChanged As Boolean = False
     Private pButtonPressedOK As Boolean = False
 
-    Private pGridStyle1 As DataGridViewCellStyle = Nothing
-    Private pGridStyle2 As DataGridViewCellStyle = Nothing
+    Private pGridStyleConflict As DataGridViewCellStyle = Nothing
+    Private pGridStyleChanged As DataGridViewCellStyle = Nothing
 
     Private Sub F_ELVONIAXrefOverview_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
 
@@ -178,7 +178,7 @@ Public Class F_ELVONIAXrefOverview
                 Next
                 If myRowXRefItem.XRef_ELVONIADwgNr_isChanged Then
                     For Each myCell As DataGridViewCell In myRow.Cells
-                        myCell.Style = getGridStype2()
+                        myCell.Style = getGridStyleChanged()
                     Next
                 End If
             End If
@@ -196,7 +196,7 @@ Public Class F_ELVONIAXrefOverview
                             'check path differnt
                             If Not CheckOnly Then
                                 For Each myCell As DataGridViewCell In myRow.Cells
-                                    myCell.Style = getGridStype1()
+                                    myCell.Style = getGridStyleConflict()
 
                                 Next
                             End If
@@ -227,24 +227,24 @@ Public Class F_ELVONIAXrefOverview
         Return ret
     End Function
 
-    Private Function getGridStype1() As DataGridViewCellStyle
+    Private Function getGridStyleConflict() As DataGridViewCellStyle
         ' Created once and shared by every red cell. It copies the default row style as it was at
         ' first use.
-        If pGridStyle1 Is Nothing Then
-            pGridStyle1 = New DataGridViewCellStyle(DGV_XRefs.RowsDefaultCellStyle)
-            pGridStyle1.BackColor = Color.Red
-            pGridStyle1.ForeColor = Color.Yellow
+        If pGridStyleConflict Is Nothing Then
+            pGridStyleConflict = New DataGridViewCellStyle(DGV_XRefs.RowsDefaultCellStyle)
+            pGridStyleConflict.BackColor = Color.Red
+            pGridStyleConflict.ForeColor = Color.Yellow
         End If
 
-        Return pGridStyle1
+        Return pGridStyleConflict
     End Function
-    Private Function getGridStype2() As DataGridViewCellStyle
-        If pGridStyle2 Is Nothing Then
-            pGridStyle2 = New DataGridViewCellStyle(DGV_XRefs.RowsDefaultCellStyle)
-            pGridStyle2.ForeColor = Color.Blue
+    Private Function getGridStyleChanged() As DataGridViewCellStyle
+        If pGridStyleChanged Is Nothing Then
+            pGridStyleChanged = New DataGridViewCellStyle(DGV_XRefs.RowsDefaultCellStyle)
+            pGridStyleChanged.ForeColor = Color.Blue
         End If
 
-        Return pGridStyle2
+        Return pGridStyleChanged
     End Function
 
 
