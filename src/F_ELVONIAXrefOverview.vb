@@ -60,15 +60,15 @@ Public Class F_ELVONIAXrefOverview
                         ' Without this, every public XRefItem property would get its own extra
                         ' column.
                         DGV_XRefs.AutoGenerateColumns = False
-                        Dim myNewdwgInfoList As New SortableBindingList(Of UC_SymbolicaELVONIADwgToPartner.XRefItem)
+                        Dim myXRefItemList As New SortableBindingList(Of UC_SymbolicaELVONIADwgToPartner.XRefItem)
                         ' An element that is not an XRefItem throws here, is caught below, and
                         ' makes the call return False.
                         For Each XRef As UC_SymbolicaELVONIADwgToPartner.XRefItem In XRefColl
-                            myNewdwgInfoList.Add(XRef)
+                            myXRefItemList.Add(XRef)
                         Next
                         '******************* to avoid unbounded grids in windiw11 danger zone !!!!
                         Dim bs As New BindingSource
-                        bs.DataSource = myNewdwgInfoList
+                        bs.DataSource = myXRefItemList
                         DGV_XRefs.DataSource = bs
                         '***************************************************************************
                         ret = True
@@ -87,14 +87,14 @@ Public Class F_ELVONIAXrefOverview
     Private Function addDGVColoumn(ByRef DGV As DataGridView, ByVal PropName As String, ByVal ColumnName As String, ByVal FillWeight As Single) As Boolean
         Dim ret As Boolean = False
         Try
-            Dim ColName As New DataGridViewTextBoxColumn
-            DGV.Columns.Add(ColName)
-            ColName.DataPropertyName = PropName
-            ColName.HeaderText = ColumnName
-            ColName.FillWeight = FillWeight
+            Dim NewColumn As New DataGridViewTextBoxColumn
+            DGV.Columns.Add(NewColumn)
+            NewColumn.DataPropertyName = PropName
+            NewColumn.HeaderText = ColumnName
+            NewColumn.FillWeight = FillWeight
             ' Clicking a header sorts through SortableBindingList; the colors are recomputed when
             ' binding completes.
-            ColName.SortMode = DataGridViewColumnSortMode.Automatic
+            NewColumn.SortMode = DataGridViewColumnSortMode.Automatic
             ret = True
         Catch ex As Exception
             TORTERIOMessaging.MessageAdd(getResStr("Error adding coloumn to grid:") & ColumnName, "TORTERIO.Symbolica.F_ELVONIAXrefOverview.setXRefs", ex, TORTERIOMessaging.MsgTypes.Standard, False, Nothing)
