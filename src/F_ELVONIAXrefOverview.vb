@@ -165,7 +165,7 @@ Public Class F_ELVONIAXrefOverview
         ' through setXRefs.
         For Each myRow As DataGridViewRow In DGV_XRefs.Rows
             Dim myRowXRefItem As UC_SymbolicaELVONIADwgToPartner.XRefItem = myRow.DataBoundItem
-            Dim myCurrentNewName As String = myRowXRefItem.DwgFileName_wExt.ToUpper
+            Dim myCurrentDwgName As String = myRowXRefItem.DwgFileName_wExt.ToUpper
             Dim myCurrentPath As String = myRowXRefItem.XRefDirName.ToUpper
             Dim myCurrentXRefName As String = myRowXRefItem.XRefFileNameChanged_wExt.ToUpper
 
@@ -184,11 +184,11 @@ Public Class F_ELVONIAXrefOverview
             End If
 
             'second run to check if not unique
-            For cnt As Integer = 0 To DGV_XRefs.Rows.Count - 1
-                Dim myXRefItemtoCheck As UC_SymbolicaELVONIADwgToPartner.XRefItem = DGV_XRefs.Rows(cnt).DataBoundItem
+            For checkRowIndex As Integer = 0 To DGV_XRefs.Rows.Count - 1
+                Dim myXRefItemtoCheck As UC_SymbolicaELVONIADwgToPartner.XRefItem = DGV_XRefs.Rows(checkRowIndex).DataBoundItem
 
                 ' A row is never compared with itself, so a single row can never conflict.
-                If Not cnt = myRow.Index Then
+                If Not checkRowIndex = myRow.Index Then
                     'check only rows not the same row
                     If myXRefItemtoCheck.XRefFileNameChanged_wExt.ToUpper = myCurrentXRefName Then
                         'check the name of the Xref if not the same row
@@ -209,7 +209,7 @@ Public Class F_ELVONIAXrefOverview
                     End If
                 Else
                     'names itsself if equal ok
-                    If myXRefItemtoCheck.XRefFileNameChanged_wExt.ToUpper = myCurrentNewName Then
+                    If myXRefItemtoCheck.XRefFileNameChanged_wExt.ToUpper = myCurrentDwgName Then
                         'Different Dwg can have the same XRefName like VPLIN !!! That is ok and should be possible
 
 
