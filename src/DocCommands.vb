@@ -1332,25 +1332,25 @@ Public Class DocCommands
 
             'Get Properties from Titleblock
             Dim tmpFNR As String = ""
-            Dim tmpFTitleBlockAttName As ObjectId = Nothing
+            Dim tmpTitleBlockLayerId As ObjectId = Nothing
 
             'Delete old Insert
             If GO = True Then
-                Dim tmpRemoveBRefId As ObjectId = OMVspecific.getSkBlockRefID(TrAct, AcadDocDB)
-                If tmpRemoveBRefId.IsValid = True AndAlso tmpRemoveBRefId.IsErased = False Then
-                    Dim tmpRemoveBRef As BlockReference = getObjectByObjectID(TrAct, tmpRemoveBRefId, OpenMode.ForRead)
-                    tmpFNR = BlockRefGetAttValue(TrAct, tmpRemoveBRef.AttributeCollection, "F")
+                Dim tmpTitleBRefId As ObjectId = OMVspecific.getSkBlockRefID(TrAct, AcadDocDB)
+                If tmpTitleBRefId.IsValid = True AndAlso tmpTitleBRefId.IsErased = False Then
+                    Dim tmpTitleBRef As BlockReference = getObjectByObjectID(TrAct, tmpTitleBRefId, OpenMode.ForRead)
+                    tmpFNR = BlockRefGetAttValue(TrAct, tmpTitleBRef.AttributeCollection, "F")
                     ' The layer of the existing title block; the heating-circuit block is inserted
                     ' on this layer further down.
-                    tmpFTitleBlockAttName = tmpRemoveBRef.LayerId
-                    Dim tmpNewBRef As BlockReference = tmpRemoveBRef.Clone
+                    tmpTitleBlockLayerId = tmpTitleBRef.LayerId
+                    Dim tmpNewBRef As BlockReference = tmpTitleBRef.Clone
 
                     'Place to new space (during getTitleBlock the Current-layer may have changed to a non-layout-layer or other layout)
                     If CurSpace.IsWriteEnabled = False Then CurSpace = getObjectByObjectID(TrAct, CurSpace.ObjectId, OpenMode.ForWrite)
                     CurSpace.AppendEntity(tmpNewBRef)
                     TrAct.AddNewlyCreatedDBObject(tmpNewBRef, True)
                     ' The clone carries no attribute references: each one is copied onto it.
-                    For Each tmpAttId As ObjectId In tmpRemoveBRef.AttributeCollection
+                    For Each tmpAttId As ObjectId In tmpTitleBRef.AttributeCollection
                         Dim tmpNewAtt As AttributeReference = CType(TrAct.GetObject(tmpAttId, OpenMode.ForRead), AttributeReference).Clone
                         tmpNewBRef.AttributeCollection.AppendAttribute(tmpNewAtt)
                         TrAct.AddNewlyCreatedDBObject(tmpNewAtt, True)
@@ -1408,7 +1408,7 @@ Public Class DocCommands
                         InsertScale = New Scale3d(dwgToLayoutFactor, dwgToLayoutFactor, dwgToLayoutFactor) 'A3
                     End If
                 End If
-                Dim tmpBrefId As ObjectId = TORTERIOAcTools.BlockRefInsert(TrAct, CurSpace, BlockName2Insert, InsertPosition, tmpFTitleBlockAttName, InsertScale, 0, True, MsgTypes.Error)
+                Dim tmpBrefId As ObjectId = TORTERIOAcTools.BlockRefInsert(TrAct, CurSpace, BlockName2Insert, InsertPosition, tmpTitleBlockLayerId, InsertScale, 0, True, MsgTypes.Error)
                 'Place to readable
                 If tmpBrefId.IsValid = True Then
                     Dim tmpNewBRef As BlockReference = getObjectByObjectID(TrAct, tmpBrefId, OpenMode.ForRead)
