@@ -1334,7 +1334,7 @@ Public Class DocCommands
             Dim tmpFNR As String = ""
             Dim tmpTitleBlockLayerId As ObjectId = Nothing
 
-            'Delete old Insert
+            'Copy Title-Block into the layout
             If GO = True Then
                 Dim tmpTitleBRefId As ObjectId = OMVspecific.getSkBlockRefID(TrAct, AcadDocDB)
                 If tmpTitleBRefId.IsValid = True AndAlso tmpTitleBRefId.IsErased = False Then
