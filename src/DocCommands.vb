@@ -1685,7 +1685,7 @@ Public Class DocCommands
                 TrAct = Nothing
 
                 'call Moveing within command
-                Call AcSendCommand("(command ""_MOVE"" (handent """ & Hex(tmpBref.Handle.Value) & """) """" ""0,0,0"")" & Chr(13))
+                Call AcSendCommand("(command ""_MOVE"" (handent """ & Hex(tmpBref.Handle.Value) & """) """" ""0,0,0"")" & vbCr)
 
                 Res = True
 
@@ -1755,7 +1755,7 @@ Public Class DocCommands
                 TrAct = Nothing
 
                 'call Pline within command
-                Call AcSendCommand("(command ""_PLINE"")" & Chr(13))
+                Call AcSendCommand("(command ""_PLINE"")" & vbCr)
             Else
                 MessageAdd("Error loading Linetype '" & My.Settings.OMVspec_HeatingLinetype_Graphic & "', Function cancelled", "TORTERIO.Symbolica.SymbolicaAcad.Symbolica_UiMain.SymbolicaCommands.SymbolicaHeatingCircuit_DrawPLine")
             End If
@@ -1789,7 +1789,7 @@ Public Class DocCommands
                 ' FILEDIA 0 makes -PUBLISH read the DSD path from the command line. Afterwards
                 ' FILEDIA gets its earlier value back. Backslashes are turned into
                 ' slashes because a backslash is an escape character inside LISP strings.
-                AcSendCommand("(progn (setvar ""FILEDIA"" 0)(command ""-PUBLISH"" """ & tmpConfigFileName.Replace("\", "/") & """)(setvar ""FILEDIA"" " & CStr(Bricscad.ApplicationServices.Application.GetSystemVariable("FILEDIA")) & "))" & Chr(13))
+                AcSendCommand("(progn (setvar ""FILEDIA"" 0)(command ""-PUBLISH"" """ & tmpConfigFileName.Replace("\", "/") & """)(setvar ""FILEDIA"" " & CStr(Bricscad.ApplicationServices.Application.GetSystemVariable("FILEDIA")) & "))" & vbCr)
             Catch ex As System.Exception
                 MessageAdd("Error publishing PDF-File, Function cancelled", "TORTERIO.Symbolica.SymbolicaAcad.Symbolica_UiMain.SymbolicaCommands.createPublishConfigFile")
             End Try
