@@ -2107,53 +2107,53 @@ Public Class DocCommands
             ' added.
             If My.Computer.FileSystem.FileExists(DestFilename) = False Then
                 'Create New PDF File
-                Dim tmpColl As String = "[DWF6Version]" & vbCrLf
+                Dim tmpDsdText As String = "[DWF6Version]" & vbCrLf
 
-                tmpColl = tmpColl & "Ver=1" & vbCrLf
-                tmpColl = tmpColl & "[DWF6MinorVersion]" & vbCrLf
-                tmpColl = tmpColl & "MinorVer=1" & vbCrLf
+                tmpDsdText = tmpDsdText & "Ver=1" & vbCrLf
+                tmpDsdText = tmpDsdText & "[DWF6MinorVersion]" & vbCrLf
+                tmpDsdText = tmpDsdText & "MinorVer=1" & vbCrLf
 
                 'Übergabe der Dateinamen für die PDF
                 For Each strItem As String In ListOfDwgNames
                     Dim tmpFileName As String = My.Computer.FileSystem.GetFileInfo(strItem).Name & "-Model"
 
-                    tmpColl = tmpColl & "[DWF6Sheet:" & tmpFileName & "]" & vbCrLf
-                    tmpColl = tmpColl & "DWG=" & strItem & vbCrLf
-                    tmpColl = tmpColl & "Layout=Model" & vbCrLf
+                    tmpDsdText = tmpDsdText & "[DWF6Sheet:" & tmpFileName & "]" & vbCrLf
+                    tmpDsdText = tmpDsdText & "DWG=" & strItem & vbCrLf
+                    tmpDsdText = tmpDsdText & "Layout=Model" & vbCrLf
                     Dim tmpSetupName As String = "Setup="
                     ' Every sheet uses the page setup built from the first format name, taken from
                     ' the page setup drawing located relative to the application directory.
                     tmpSetupName = tmpSetupName & "ELVONIA_Model_" & FormatNames(0) & "_BC"
                     tmpSetupName = tmpSetupName & "|" & My.Computer.FileSystem.CombinePath(My.Application.Info.DirectoryPath, "..\PlotPagesetup\ELVONIA_PageSetup_01.dwg")
-                    tmpColl = tmpColl & tmpSetupName & vbCrLf
-                    tmpColl = tmpColl & "OriginalSheetPath=" & strItem & vbCrLf
+                    tmpDsdText = tmpDsdText & tmpSetupName & vbCrLf
+                    tmpDsdText = tmpDsdText & "OriginalSheetPath=" & strItem & vbCrLf
                 Next
 
                 'Hier ist der Übergabeplfad an die PDF anzupassen
-                tmpColl = tmpColl & "[Target]" & vbCrLf
-                tmpColl = tmpColl & "Type=6" & vbCrLf
-                tmpColl = tmpColl & "DWF=" & DestFilename & vbCrLf
-                tmpColl = tmpColl & "OUT=" & DestFullPath & vbCrLf
-                tmpColl = tmpColl & "LocationType=2" & vbCrLf
-                tmpColl = tmpColl & "[SheetSet Properties]" & vbCrLf
-                tmpColl = tmpColl & "NoOfCopies=1" & vbCrLf
-                tmpColl = tmpColl & "PlotStampOn=FALSE" & vbCrLf
-                tmpColl = tmpColl & "PromptForDwfName=FALSE" & vbCrLf
-                tmpColl = tmpColl & "GenerateDwfName=TRUE" & vbCrLf
-                tmpColl = tmpColl & "IncludeLayer=FALSE" & vbCrLf
-                tmpColl = tmpColl & "[PdfOptions]" & vbCrLf
-                tmpColl = tmpColl & "ConvertTextToGeometry=FALSE" & vbCrLf
-                tmpColl = tmpColl & "LineMerge=FALSE" & vbCrLf
-                tmpColl = tmpColl & "EmbedTtf=TRUE" & vbCrLf
-                tmpColl = tmpColl & "ImageAntiAliasing=TRUE" & vbCrLf
-                tmpColl = tmpColl & "JPEGImageCompression=TRUE" & vbCrLf
-                tmpColl = tmpColl & "VectorResolution=2400" & vbCrLf
-                tmpColl = tmpColl & "RasterResolution=300" & vbCrLf
+                tmpDsdText = tmpDsdText & "[Target]" & vbCrLf
+                tmpDsdText = tmpDsdText & "Type=6" & vbCrLf
+                tmpDsdText = tmpDsdText & "DWF=" & DestFilename & vbCrLf
+                tmpDsdText = tmpDsdText & "OUT=" & DestFullPath & vbCrLf
+                tmpDsdText = tmpDsdText & "LocationType=2" & vbCrLf
+                tmpDsdText = tmpDsdText & "[SheetSet Properties]" & vbCrLf
+                tmpDsdText = tmpDsdText & "NoOfCopies=1" & vbCrLf
+                tmpDsdText = tmpDsdText & "PlotStampOn=FALSE" & vbCrLf
+                tmpDsdText = tmpDsdText & "PromptForDwfName=FALSE" & vbCrLf
+                tmpDsdText = tmpDsdText & "GenerateDwfName=TRUE" & vbCrLf
+                tmpDsdText = tmpDsdText & "IncludeLayer=FALSE" & vbCrLf
+                tmpDsdText = tmpDsdText & "[PdfOptions]" & vbCrLf
+                tmpDsdText = tmpDsdText & "ConvertTextToGeometry=FALSE" & vbCrLf
+                tmpDsdText = tmpDsdText & "LineMerge=FALSE" & vbCrLf
+                tmpDsdText = tmpDsdText & "EmbedTtf=TRUE" & vbCrLf
+                tmpDsdText = tmpDsdText & "ImageAntiAliasing=TRUE" & vbCrLf
+                tmpDsdText = tmpDsdText & "JPEGImageCompression=TRUE" & vbCrLf
+                tmpDsdText = tmpDsdText & "VectorResolution=2400" & vbCrLf
+                tmpDsdText = tmpDsdText & "RasterResolution=300" & vbCrLf
 
                 'Provide a temp filename to hold script file.
                 Dim sTempFileName As String = My.Computer.FileSystem.CombinePath(My.Computer.FileSystem.SpecialDirectories.Temp, "PdfExport.DSD")
                 ' Write script to a text file.
-                My.Computer.FileSystem.WriteAllText(sTempFileName, tmpColl, False)
+                My.Computer.FileSystem.WriteAllText(sTempFileName, tmpDsdText, False)
 
                 ' BACKGROUNDPLOT and FILEDIA are stored, set to 0 for the publish run and restored
                 ' after RunCommand, also when it throws.
