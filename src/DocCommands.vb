@@ -1874,9 +1874,9 @@ Public Class DocCommands
     Private Shared Function createPublishConfigFile_LayoutStr(ByVal DwgFullFileName As String, ByVal LayoutName As String) As String
         Dim DwgFileName As String = TORTERIO.TORTERIOTools.TORTERIOString.TORTERIO_StringPart(DwgFullFileName, -1, "\")
         ' Each sheet section is named "drawing file-layout", for example "A.dwg-HCNR_12".
-        Dim FileNameX As String = DwgFileName & "-" & LayoutName
+        Dim SheetName As String = DwgFileName & "-" & LayoutName
         Dim FileNameY As String = LayoutName
-        Dim Res As String = "[DWF6Sheet:" & FileNameX & "]" & vbNewLine
+        Dim Res As String = "[DWF6Sheet:" & SheetName & "]" & vbNewLine
         Res = Res & "DWG=" & DwgFullFileName & vbNewLine
         Res = Res & "Layout = " & FileNameY & vbNewLine
         Res = Res & "Setup = " & vbNewLine
