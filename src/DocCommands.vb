@@ -1875,10 +1875,9 @@ Public Class DocCommands
         Dim DwgFileName As String = TORTERIO.TORTERIOTools.TORTERIOString.TORTERIO_StringPart(DwgFullFileName, -1, "\")
         ' Each sheet section is named "drawing file-layout", for example "A.dwg-HCNR_12".
         Dim SheetName As String = DwgFileName & "-" & LayoutName
-        Dim FileNameY As String = LayoutName
         Dim Res As String = "[DWF6Sheet:" & SheetName & "]" & vbNewLine
         Res = Res & "DWG=" & DwgFullFileName & vbNewLine
-        Res = Res & "Layout = " & FileNameY & vbNewLine
+        Res = Res & "Layout = " & LayoutName & vbNewLine
         Res = Res & "Setup = " & vbNewLine
         Res = Res & "OriginalSheetPath=" & DwgFullFileName & vbNewLine
         Res = Res & "Has Plot Port=0" & vbNewLine
