@@ -227,12 +227,12 @@ Public Class DocCommands
                             ' Characters are kept only when their Y lies within the tolerance of
                             ' the leftmost character's Y. With Y=100 and a tolerance of 0.5, the
                             ' kept range is 99.5 to 100.5.
-                            Dim tmpMinYm1 As Double = tmpMinY - Symbolica_UiMain.MainUI.SingleCharToTextLine_Tolerance
-                            Dim tmpMinYp1 As Double = tmpMinY + Symbolica_UiMain.MainUI.SingleCharToTextLine_Tolerance
+                            Dim tmpYLow As Double = tmpMinY - Symbolica_UiMain.MainUI.SingleCharToTextLine_Tolerance
+                            Dim tmpYHigh As Double = tmpMinY + Symbolica_UiMain.MainUI.SingleCharToTextLine_Tolerance
                             'Remove all Characters outside tolerance
                             For tmpIdx As Integer = tmpDBObjects.Count - 1 To 0 Step -1
                                 Dim p As Point3d = getTextPositionPoint(tmpDBObjects.Item(tmpIdx))
-                                If p.Y > tmpMinYp1 OrElse p.Y < tmpMinYm1 Then
+                                If p.Y > tmpYHigh OrElse p.Y < tmpYLow Then
                                     tmpDBObjects.RemoveAt(tmpIdx)
                                 End If
                             Next
