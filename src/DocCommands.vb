@@ -362,8 +362,8 @@ Public Class DocCommands
                     If BREF.AttributeCollection IsNot Nothing AndAlso BREF.AttributeCollection.Count > 0 Then
                         ' Attributes are matched to their definitions by tag through the block
                         ' table record, so attributes without a definition are not changed.
-                        For Each id3 As ObjectId In BTR
-                            Dim tmpEnt As DBObject = getObjectByObjectID(TrAct, id3, OpenMode.ForRead)
+                        For Each DefEntId As ObjectId In BTR
+                            Dim tmpEnt As DBObject = getObjectByObjectID(TrAct, DefEntId, OpenMode.ForRead)
                             If tmpEnt.GetType.Equals(GetType(AttributeDefinition)) = True Then
                                 'Vorlage einlesen
                                 Dim AttDef As AttributeDefinition = tmpEnt
