@@ -911,8 +911,6 @@ Public Class DocCommands
         Dim DrawingLock As DocumentLock = Nothing
         Dim TrAct As Transaction = Nothing
 
-        Dim tmpForm As F_PlantCodeOverwrite = Nothing
-
         Try
             Call AcSetFocus()
             'Check for existence of Object
