@@ -212,7 +212,7 @@ Partial Public Class DocEvents
                 ' An exact type comparison, so types derived from BlockReference are not queued.
                 If (e.DBObject).GetType.Equals(BlRefType) Then
                     Dim bla As Boolean = True
-                    Debug.Print("Appended BlockReference: " & (e.DBObject).GetType.ToString & " " & Hex(CLng(e.DBObject.Handle.Value)))
+                    Debug.Print("Appended BlockReference: " & (e.DBObject).GetType.ToString & " " & Hex(e.DBObject.Handle.Value))
                     AppendedColl_AddObjID(e.DBObject.ObjectId)
 
                 ElseIf (e.DBObject).GetType.Equals(SeqEndType) Then
@@ -231,7 +231,7 @@ Partial Public Class DocEvents
                 If (e.DBObject).GetType.Equals(AttRefType) Then
                     ModifiedColl_AddFromAttRef(CType(e.DBObject, AttributeReference))
                     Dim bla As Boolean = True
-                    Debug.Print("Handled ObjectModified: " & (e.DBObject).GetType.ToString & " " & Hex(CLng(e.DBObject.Handle.Value)))
+                    Debug.Print("Handled ObjectModified: " & (e.DBObject).GetType.ToString & " " & Hex(e.DBObject.Handle.Value))
 
                 Else
                     Dim bla As Boolean = False
@@ -342,7 +342,7 @@ Partial Public Class DocEvents
                         If (dbObj).GetType.Equals(BlRefType) Then
                             ' handent expects the handle as a hex string. For example, a handle
                             ' value of 677 gives "2A5".
-                            Dim blHandle As String = Hex(CLng(dbObj.Handle.Value))
+                            Dim blHandle As String = Hex(dbObj.Handle.Value)
                             Dim mystring As String = "(adr_textclone_block_mit_ersatztext (handent """ & blHandle & """) 'adr_textconvert ""III"" """")"
                             Dim lispResult As IntPtr
                             TORTERIOAcadConn.AcadVersionSpecific.acedEvaluateLisp(mystring, lispResult)
