@@ -333,20 +333,20 @@ Partial Public Class DocEvents
                 ' routine changes the drawing.
                 AcadDocLock = AcadDoc.LockDocument
                 blBlockTransaction = AcadDoc.TransactionManager.StartTransaction
-                Dim myStringsColl As New ObjectIdCollection
+                Dim clonedBlIds As New ObjectIdCollection
                 For Each Obj As ObjectId In ObjIDColl
-                    ' myStringsColl makes sure each block gets the LISP call only once, even if
+                    ' clonedBlIds makes sure each block gets the LISP call only once, even if
                     ' the same ID appears twice in the input.
-                    If Obj.IsValid AndAlso Not (Obj.IsErased) AndAlso Not (myStringsColl.Contains(Obj)) Then
+                    If Obj.IsValid AndAlso Not (Obj.IsErased) AndAlso Not (clonedBlIds.Contains(Obj)) Then
                         Dim dbObj As DBObject = TORTERIOAcadConn.TORTERIOAcTools.getObjectByObjectID(blBlockTransaction, Obj, OpenMode.ForRead)
                         If (dbObj).GetType.Equals(BlRefType) Then
                             ' handent expects the handle as a hex string. For example, a handle
                             ' value of 677 gives "2A5".
                             Dim blHandle As String = Hex(dbObj.Handle.Value)
-                            Dim mystring As String = "(adr_textclone_block_mit_ersatztext (handent """ & blHandle & """) 'adr_textconvert ""III"" """")"
+                            Dim lispExpr As String = "(adr_textclone_block_mit_ersatztext (handent """ & blHandle & """) 'adr_textconvert ""III"" """")"
                             Dim lispResult As IntPtr
-                            TORTERIOAcadConn.AcadVersionSpecific.acedEvaluateLisp(mystring, lispResult)
-                            myStringsColl.Add(dbObj.ObjectId)
+                            TORTERIOAcadConn.AcadVersionSpecific.acedEvaluateLisp(lispExpr, lispResult)
+                            clonedBlIds.Add(dbObj.ObjectId)
                         End If
                     End If
                 Next
