@@ -990,7 +990,7 @@ Public Class ELVONIAInternal
                         ' match. The loop ends at the first entity other than the curve, whether
                         ' or not that entity is a block.
                         If SymbolEnt.GetType.Equals(GetType(BlockReference)) Then
-                            Dim Pnts As Point3dCollection = getIntersectPoints(DirectCast(Curve, Entity), DirectCast(SymbolEnt, Entity), Intersect.ExtendThis)
+                            Dim Pnts As Point3dCollection = getIntersectPoints(Curve, SymbolEnt, Intersect.ExtendThis)
                             If Pnts IsNot Nothing AndAlso Pnts.Count > 0 Then
                                 Dim NearestPnt As Point3d = getNearestPointInCollection(Pnt, Pnts)
                                 ' A distance of zero means the end already lies on the symbol and
