@@ -505,8 +505,7 @@ Public Class ELVONIAInternal
                                         AttributeReference.Draw()
                                     Next
                                     Try
-                                        Dim ObjectId As ObjectId = createLayer(TrAct, AcadDoc.Database, TextRemoveLayerName)
-                                        DBTextObject.LayerId = ObjectId
+                                        DBTextObject.LayerId = createLayer(TrAct, AcadDoc.Database, TextRemoveLayerName)
                                     Catch ex As Exception
                                         MessageAdd(getResStr(getResStr("Error changing text-layer to ") & "'AN_OLD_SYMB'"), "TORTERIO.Symbolica.ELVONIAInternal.AttAllMoveRotate_Reduktion", ex, MsgTypes.All, False)
                                     End Try
@@ -1025,10 +1024,9 @@ Public Class ELVONIAInternal
         Try
             Dim EntCollection As ObjectIdCollection
             Dim EntDBObject As DBObject
-            Dim Tolerance As Double = Tol
             Dim alEntity As Entity
 
-            EntCollection = getSelectionSet_atPoint(AcadDoc.Editor, Pnt, Tolerance)
+            EntCollection = getSelectionSet_atPoint(AcadDoc.Editor, Pnt, Tol)
             If EntCollection IsNot Nothing AndAlso EntCollection.Count > 1 Then
                 ' Walks the collection backwards because entries are removed inside the loop.
                 ' Removing while walking forward would skip the entry after each removed one.
@@ -1216,7 +1214,6 @@ Public Class ELVONIAInternal
     Private Shared Function getGeomCenterPoint(ByRef Ent As Entity) As Point3d
         getGeomCenterPoint = Point3d.Origin
         Try
-            Dim FoundPnts As Boolean = False
             Dim SP As New Point3d
             Dim EP As New Point3d
             If getObjectExtents(Ent, SP, EP) Then
