@@ -584,13 +584,13 @@ Public Class ELVONIAInternal
                 Dim T1CenterPnt As Point3d = getGeomCenterPoint(TextObject1)
                 Dim T2CenterPnt As Point3d = getGeomCenterPoint(TextObject2)
 
-                Dim enyPnts As Point3dCollection = New Point3dCollection
-                enyPnts.Add(T1CenterPnt)
-                enyPnts.Add(T2CenterPnt)
+                Dim FencePnts As Point3dCollection = New Point3dCollection
+                FencePnts.Add(T1CenterPnt)
+                FencePnts.Add(T2CenterPnt)
 
                 ' The fence runs between the centres of the two texts. The first Curve crossed by
                 ' it is used, and any further curves are ignored.
-                Dim SelSet As Bricscad.EditorInput.SelectionSet = getSelectionSet_Fence(AcadDoc.Editor, "*", True, enyPnts)
+                Dim SelSet As Bricscad.EditorInput.SelectionSet = getSelectionSet_Fence(AcadDoc.Editor, "*", True, FencePnts)
                 If SelSet IsNot Nothing AndAlso
                     SelSet.Count > 0 Then
                     For Each ObjId As ObjectId In SelSet.GetObjectIds
@@ -606,19 +606,19 @@ Public Class ELVONIAInternal
                 Dim DocRotAngle As Double = 0
 
                 If CurveObject IsNot Nothing Then
-                    Dim EnyLine As New Line(T1CenterPnt, T2CenterPnt)
-                    Dim Pnts As Point3dCollection = getIntersectPoints(CurveObject, EnyLine, Intersect.OnBothOperands)
+                    Dim FenceLine As New Line(T1CenterPnt, T2CenterPnt)
+                    Dim Pnts As Point3dCollection = getIntersectPoints(CurveObject, FenceLine, Intersect.OnBothOperands)
                     If Pnts IsNot Nothing AndAlso Pnts.Count > 0 Then
                         DocRotPnt = Pnts(0)
-                        Dim CrvPnt As Double = CurveObject.GetDistAtPoint(DocRotPnt)
+                        Dim CrvDist As Double = CurveObject.GetDistAtPoint(DocRotPnt)
                         ' The direction is taken from points 0.1 before and after the crossing
                         ' along the curve.
-                        DocRotAngle = getAngle(CurveObject.GetPointAtDist(CrvPnt - 0.1), CurveObject.GetPointAtDist(CrvPnt + 0.1))
+                        DocRotAngle = getAngle(CurveObject.GetPointAtDist(CrvDist - 0.1), CurveObject.GetPointAtDist(CrvDist + 0.1))
                     End If
 
-                    If EnyLine IsNot Nothing Then
-                        EnyLine.Dispose()
-                        EnyLine = Nothing
+                    If FenceLine IsNot Nothing Then
+                        FenceLine.Dispose()
+                        FenceLine = Nothing
                     End If
                 End If
 
