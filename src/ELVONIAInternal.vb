@@ -694,7 +694,7 @@ Public Class ELVONIAInternal
             TrAct = AcadDoc.TransactionManager.StartTransaction()
 
             Dim OldLtgNoString As String
-            Dim NewLtgNoString As String
+            Dim NewLayerName As String
             Dim BlockBaseNameString As String
             Dim SelSet As Bricscad.EditorInput.SelectionSet = getSelectionSet_ByBlockNames(AcadDoc.Editor, "ELVONIA_WF1F01,ELVONIA_WF1I01", "*", True, False)
 
@@ -720,9 +720,9 @@ Public Class ELVONIAInternal
                                 Dim StrArr() As String = OldLtgNoString.Split("-")
                                 Dim LineNo As Integer = Val(StrArr(1))
                                 Dim LtgCode As String = Mid(StrArr(0), 3, 1)
-                                NewLtgNoString = getLayerNameByFluidCode(LtgCode, LineNo, False)
-                                If NewLtgNoString IsNot Nothing AndAlso NewLtgNoString.Length > 0 Then
-                                    Dim NewLayerId As ObjectId = createLayer(TrAct, AcadDoc.Database, NewLtgNoString)
+                                NewLayerName = getLayerNameByFluidCode(LtgCode, LineNo, False)
+                                If NewLayerName IsNot Nothing AndAlso NewLayerName.Length > 0 Then
+                                    Dim NewLayerId As ObjectId = createLayer(TrAct, AcadDoc.Database, NewLayerName)
                                     If NewLayerId.IsValid Then
                                         BlkRef.LayerId = NewLayerId
                                     End If
