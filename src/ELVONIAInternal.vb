@@ -74,9 +74,9 @@ Public Class ELVONIAInternal
                             ' Runs after AddAttRef, so the newly appended attribute is included.
                             ' The layer name is the block's layer, "_", then the tag. Block layer
                             ' "PIPE" with tag "END_1_NOM_DIA" gives "PIPE_END_1_NOM_DIA".
-                            For Each ObjectID2 As ObjectId In BlockReference.AttributeCollection
-                                If ObjectID2.IsValid AndAlso Not ObjectID2.IsErased Then
-                                    Dim AttributeReference As AttributeReference = getObjectByObjectID(TrAct, ObjectID2, OpenMode.ForWrite)
+                            For Each AttId As ObjectId In BlockReference.AttributeCollection
+                                If AttId.IsValid AndAlso Not AttId.IsErased Then
+                                    Dim AttributeReference As AttributeReference = getObjectByObjectID(TrAct, AttId, OpenMode.ForWrite)
                                     AttributeReference.LayerId = createLayer(TrAct, AcadDoc.Database, BlockReference.Layer & "_" & AttributeReference.Tag)
                                 End If
                             Next
@@ -473,33 +473,33 @@ Public Class ELVONIAInternal
                         Dim DBTextObject As DBText = selectSingle_byGeomName(TrAct, AcadDoc, "Select Text: ", DBObjTypeStringDBText, OpenMode.ForWrite)
                         If DBTextObject IsNot Nothing Then
                             If DBTextObject.TextString.IndexOf("/") >= 0 Then
-                                Dim SearchObjectfix As New DBObjectCollection     'für den Ziel-Text
-                                Dim SearchObject2 As AttributeReference = Nothing 'für den 2.Separator (oberen Wert)
-                                For Each ObjectID2 As ObjectId In BlockReference.AttributeCollection
-                                    If ObjectID2.IsValid AndAlso Not ObjectID2.IsErased Then
-                                        Dim AttributeReference As AttributeReference = getObjectByObjectID(TrAct, ObjectID2, OpenMode.ForWrite)
-                                        SearchObjectfix.Add(AttributeReference)
+                                Dim BlockAtts As New DBObjectCollection      'für den Ziel-Text
+                                Dim SlashAtt As AttributeReference = Nothing 'für den 2.Separator (oberen Wert)
+                                For Each AttId As ObjectId In BlockReference.AttributeCollection
+                                    If AttId.IsValid AndAlso Not AttId.IsErased Then
+                                        Dim AttributeReference As AttributeReference = getObjectByObjectID(TrAct, AttId, OpenMode.ForWrite)
+                                        BlockAtts.Add(AttributeReference)
                                         ' The attribute whose trimmed text is "/" is the anchor.
                                         ' If several match, the last one in collection order wins.
                                         If AttributeReference.TextString.Trim = "/" Then
-                                            SearchObject2 = AttributeReference
+                                            SlashAtt = AttributeReference
                                         End If
                                     End If
                                 Next
-                                If SearchObject2 IsNot Nothing Then
+                                If SlashAtt IsNot Nothing Then
                                     Dim PositionPoint As Point3d = DBTextObject.Position
                                     ' The target point lies along the text's direction, at 2.1 per
                                     ' character before the slash minus 1. For "100/80" the slash
                                     ' is at index 3, so the distance is 2.1 * 3 - 1 = 5.3.
                                     Dim OutPoint As Point3d = getPolarPoint(PositionPoint, 2.1 * DBTextObject.TextString.IndexOf("/") - 1, DBTextObject.Rotation)
                                     DBTextObject.Position = PositionPoint
-                                    PositionPoint = SearchObject2.Position
+                                    PositionPoint = SlashAtt.Position
                                     Dim ResultMatrix = Matrix3d.Displacement(PositionPoint.GetVectorTo(OutPoint))
                                     ' The rotation is built about OutPoint and applied after the
                                     ' displacement, so the anchor attribute turns in place once it
                                     ' has been moved onto OutPoint.
-                                    Dim ResultMatrix2 As Matrix3d = Matrix3d.Rotation(DBTextObject.Rotation - SearchObject2.Rotation, New Vector3d(0, 0, 1), OutPoint)
-                                    For Each AttributeReference As AttributeReference In SearchObjectfix
+                                    Dim ResultMatrix2 As Matrix3d = Matrix3d.Rotation(DBTextObject.Rotation - SlashAtt.Rotation, New Vector3d(0, 0, 1), OutPoint)
+                                    For Each AttributeReference As AttributeReference In BlockAtts
                                         AttributeReference.TransformBy(ResultMatrix)
                                         AttributeReference.TransformBy(ResultMatrix2)
                                         AttributeReference.Draw()
@@ -512,8 +512,8 @@ Public Class ELVONIAInternal
                                 Else
                                     AcSendMessage(vbCr & "Reduction-symbol has no attribute with '/'")
                                 End If
-                                SearchObjectfix.Dispose()
-                                SearchObjectfix = Nothing
+                                BlockAtts.Dispose()
+                                BlockAtts = Nothing
                             Else
                                 AcSendMessage(vbCr & "Text has no '/' included")
                             End If
