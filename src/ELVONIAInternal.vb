@@ -1231,131 +1231,131 @@ Public Class ELVONIAInternal
     ''' chosen by IsText. Code 12 gives "H_KWG_GRA_BES_", or "H_KWG_GRA_TXT_" with IsText.
     ''' </summary>
     Private Shared Function getLayerNameByFluidCode(Druck As String, FluidCode As Integer, Optional IsText As Boolean = False) As String
-        Dim TT As String = "H_"
-        Dim TT2 As String = IIf(IsText, "_GRA_TXT_", "_GRA_BES_").ToString
-        Dim TTC As String = ""
+        Dim LayerPrefix As String = "H_"
+        Dim LayerSuffix As String = IIf(IsText, "_GRA_TXT_", "_GRA_BES_").ToString
+        Dim FluidAbbr As String = ""
         Select Case FluidCode
             Case 11
-                TTC = "EG3"
+                FluidAbbr = "EG3"
             Case 12
-                TTC = "KWG"
+                FluidAbbr = "KWG"
             Case 13
-                TTC = "KWF"
+                FluidAbbr = "KWF"
             Case 14
-                TTC = "FLG"
+                FluidAbbr = "FLG"
             Case 15
-                TTC = "BIT"
+                FluidAbbr = "BIT"
             Case 16
-                TTC = "HGA"
+                FluidAbbr = "HGA"
 
             Case 21
                 ' Only code 21 depends on Druck: "7" gives 70D, anything else gives 99D.
-                TTC = IIf(Druck = "7", "70D", "99D").ToString
+                FluidAbbr = IIf(Druck = "7", "70D", "99D").ToString
             Case 23
-                TTC = "12D"
+                FluidAbbr = "12D"
             Case 25
-                TTC = "04D"
+                FluidAbbr = "04D"
             Case 26
-                TTC = "04K"
+                FluidAbbr = "04K"
             Case 24
-                TTC = "12K"
+                FluidAbbr = "12K"
             Case 29
-                TTC = "DKO"
+                FluidAbbr = "DKO"
             Case 22
-                TTC = "HDK"
+                FluidAbbr = "HDK"
 
             Case 31
-                TTC = "DEO"
+                FluidAbbr = "DEO"
             Case 32
-                TTC = "PRW"
+                FluidAbbr = "PRW"
             Case 33
-                TTC = "KWV"
+                FluidAbbr = "KWV"
             Case 34
-                TTC = "KWR"
+                FluidAbbr = "KWR"
             Case 35
-                TTC = "KZW"
+                FluidAbbr = "KZW"
             Case 36
-                TTC = "ROW"
+                FluidAbbr = "ROW"
             Case 37
-                TTC = "TRW"
+                FluidAbbr = "TRW"
             Case 38
-                TTC = "KSW"
+                FluidAbbr = "KSW"
             Case 39
-                TTC = "BFL"
+                FluidAbbr = "BFL"
                 ' Code 39 is the only one with the "M_" prefix instead of "H_".
-                TT = "M_"
+                LayerPrefix = "M_"
 
             Case 41
-                TTC = "FLU"
+                FluidAbbr = "FLU"
             Case 42
-                TTC = "ILU"
+                FluidAbbr = "ILU"
             Case 44
-                TTC = "STS"
+                FluidAbbr = "STS"
             Case 45
-                TTC = "TLU"
+                FluidAbbr = "TLU"
             Case 49
-                TTC = "VLU"
+                FluidAbbr = "VLU"
 
             Case 59
-                TTC = "RAG"
+                FluidAbbr = "RAG"
             Case 61
-                TTC = "ESG"
+                FluidAbbr = "ESG"
             Case 62
-                TTC = "ESF"
+                FluidAbbr = "ESF"
             Case 67
-                TTC = "FGA"
+                FluidAbbr = "FGA"
 
             Case 71
-                TTC = "AOF"
+                FluidAbbr = "AOF"
             Case 72
-                TTC = "AOH"
+                FluidAbbr = "AOH"
             Case 73
-                TTC = "SLO"
+                FluidAbbr = "SLO"
             Case 74
-                TTC = "SLM"
+                FluidAbbr = "SLM"
             Case 79
-                TTC = "DSL"
+                FluidAbbr = "DSL"
 
             Case 81
-                TTC = "LAU"
+                FluidAbbr = "LAU"
             Case 82
-                TTC = "SAE"
+                FluidAbbr = "SAE"
             Case 83
-                TTC = "INH"
+                FluidAbbr = "INH"
             Case 84
-                TTC = "PHP"
+                FluidAbbr = "PHP"
             Case 85
-                TTC = "AMM"
+                FluidAbbr = "AMM"
             Case 86
-                TTC = "WST"
+                FluidAbbr = "WST"
             Case 88
-                TTC = "SCH"
+                FluidAbbr = "SCH"
             Case 89
-                TTC = "DEA"
+                FluidAbbr = "DEA"
 
             Case 91
-                TTC = "SWF"
+                FluidAbbr = "SWF"
             Case 92
-                TTC = "PEG"
+                FluidAbbr = "PEG"
             Case 94
-                TTC = "MEH"
+                FluidAbbr = "MEH"
             Case 95
-                TTC = "SAW"
+                FluidAbbr = "SAW"
             Case 96
-                TTC = "TEW"
+                FluidAbbr = "TEW"
             Case 99
-                TTC = "EKG"
+                FluidAbbr = "EKG"
 
             ' Unknown codes still give a non-empty name, "H_ERR_________". The empty-string return
             ' below is therefore never reached, and callers still create that layer.
             Case Else
-                TTC = "ERR"
-                TT2 = "_________"
+                FluidAbbr = "ERR"
+                LayerSuffix = "_________"
 
         End Select
 
-        If TTC.Length > 0 Then
-            Return TT & TTC & TT2
+        If FluidAbbr.Length > 0 Then
+            Return LayerPrefix & FluidAbbr & LayerSuffix
         End If
 
         Return ""
