@@ -136,8 +136,8 @@ Public Class ELVONIAInternal
 
             If PromptResult.Status = PromptStatus.OK Then
 
-                Dim LI As Double = PromptResult.Value
-                My.Settings.Symbolica_AttSetWidth_LastInput = LI
+                Dim NewWidthFactor As Double = PromptResult.Value
+                My.Settings.Symbolica_AttSetWidth_LastInput = NewWidthFactor
 
                 DocLock = AcadDoc.LockDocument()
                 TrAct = AcadDoc.TransactionManager.StartTransaction()
@@ -147,7 +147,7 @@ Public Class ELVONIAInternal
                 Do
                     Dim AttributeReference As AttributeReference = selectSingleNested_byGeomName(TrAct, AcadDoc, "Select Attribute: ", DBObjTypeString, OpenMode.ForWrite)
                     If AttributeReference IsNot Nothing Then
-                        AttributeReference.WidthFactor = LI
+                        AttributeReference.WidthFactor = NewWidthFactor
                         AttributeReference.Draw()
                     Else
                         Exit Do
@@ -1024,7 +1024,7 @@ Public Class ELVONIAInternal
         Try
             Dim EntCollection As ObjectIdCollection
             Dim EntDBObject As DBObject
-            Dim alEntity As Entity
+            Dim NeighbourEnt As Entity
 
             EntCollection = getSelectionSet_atPoint(AcadDoc.Editor, Pnt, Tol)
             If EntCollection IsNot Nothing AndAlso EntCollection.Count > 1 Then
@@ -1052,20 +1052,20 @@ Public Class ELVONIAInternal
             ' filtering ran, so the base becomes its own neighbour and the layer comparisons below
             ' prevent any change.
             If EntCollection IsNot Nothing AndAlso EntCollection.Count = 1 Then
-                alEntity = getObjectByObjectID(TrAct, EntCollection(0), OpenMode.ForWrite)
+                NeighbourEnt = getObjectByObjectID(TrAct, EntCollection(0), OpenMode.ForWrite)
 
                 ' Forward mode: a base entity pushes its layer onto the single neighbour, unless
                 ' that neighbour is already on a live-pipe layer. Reverse mode: a base that is not
                 ' on a live-pipe layer takes the neighbour's layer instead.
                 If Not Reverse Then
-                    If Not alEntity.Layer Like "?_???_???_???*" Then  'No Live-Pipe found / just changing layer if this is not already
+                    If Not NeighbourEnt.Layer Like "?_???_???_???*" Then  'No Live-Pipe found / just changing layer if this is not already
                         ' The type test is done on the type name. Any type whose full name
                         ' contains LINE (Line, Polyline, Polyline2d, Spline) or BLOCKREFERENCE
                         ' qualifies.
-                        If (alEntity.GetType.ToString.ToUpper Like "*LINE*" OrElse
-                        alEntity.GetType.ToString.ToUpper Like "*BLOCKREFERENCE*") AndAlso
-                            Not alEntity.Layer = BaseEnt.Layer Then
-                            alEntity.Layer = BaseEnt.Layer
+                        If (NeighbourEnt.GetType.ToString.ToUpper Like "*LINE*" OrElse
+                        NeighbourEnt.GetType.ToString.ToUpper Like "*BLOCKREFERENCE*") AndAlso
+                            Not NeighbourEnt.Layer = BaseEnt.Layer Then
+                            NeighbourEnt.Layer = BaseEnt.Layer
                             checkEntAtPnt = True
                         End If
                     End If
@@ -1074,12 +1074,12 @@ Public Class ELVONIAInternal
                     'Reverse
                     If Not ReverseIncludeBlockRefs Then
                         If Not BaseEnt.Layer Like "?_???_???_???*" Then  'No Live-Pipe found
-                            If alEntity.GetType.ToString.ToUpper Like "*LINE*" AndAlso
-                            Not alEntity.Layer = BaseEnt.Layer Then
+                            If NeighbourEnt.GetType.ToString.ToUpper Like "*LINE*" AndAlso
+                            Not NeighbourEnt.Layer = BaseEnt.Layer Then
                                 ' Reopens the base entity for write through its ObjectId, because
                                 ' callers such as NeighboursLayerSet pass it opened for read only.
                                 Dim dbEnt As Entity = getEntityByObjectID(TrAct, BaseEnt.ObjectId, OpenMode.ForWrite)
-                                dbEnt.Layer = alEntity.Layer
+                                dbEnt.Layer = NeighbourEnt.Layer
                                 checkEntAtPnt = True
                             End If
                         End If
@@ -1087,11 +1087,11 @@ Public Class ELVONIAInternal
                     Else
                         'Reverse
                         If Not BaseEnt.Layer Like "?_???_???_???*" Then  'No Live-Pipe found
-                            If (alEntity.GetType.ToString.ToUpper Like "*LINE*" OrElse
-                            alEntity.GetType.ToString.ToUpper Like "*BLOCKREFERENCE*") AndAlso
-                            Not alEntity.Layer = BaseEnt.Layer Then
+                            If (NeighbourEnt.GetType.ToString.ToUpper Like "*LINE*" OrElse
+                            NeighbourEnt.GetType.ToString.ToUpper Like "*BLOCKREFERENCE*") AndAlso
+                            Not NeighbourEnt.Layer = BaseEnt.Layer Then
                                 Dim dbEnt As Entity = getEntityByObjectID(TrAct, BaseEnt.ObjectId, OpenMode.ForWrite)
-                                dbEnt.Layer = alEntity.Layer
+                                dbEnt.Layer = NeighbourEnt.Layer
                                 checkEntAtPnt = True
                             End If
                         End If
