@@ -367,14 +367,13 @@ Partial Public Class ELVONIAAttributeTranslate
         Dim ELVONIAStartNumber As Integer = -1
 
         If Not ELVONIA01Att Is Nothing Then
-            ' AttributeReference derives from DBText, so this cast always succeeds.
-            SearchAtt = DirectCast(ELVONIA01Att, DBText).TextString.Trim
+            SearchAtt = ELVONIA01Att.TextString.Trim
             ELVONIAStartNumber = 0
         ElseIf Not ELVONIA02Att Is Nothing Then
             ' The start number is 0 when ELVONIA01 exists and 1 when only ELVONIA02 exists. If neither
             ' exists it stays -1 and the empty array is returned.
             ELVONIAStartNumber = 1
-            SearchAtt = DirectCast(ELVONIA02Att, DBText).TextString.Trim
+            SearchAtt = ELVONIA02Att.TextString.Trim
         End If
 
         ' cleaning up the SearchString
@@ -400,7 +399,7 @@ Partial Public Class ELVONIAAttributeTranslate
                 If Not ELVONIA01Att Is Nothing AndAlso Not ELVONIA02Att Is Nothing Then
                     ' If both attributes are present with these exact tags and ELVONIA02 is empty, the
                     ' block yields an empty array.
-                    If ELVONIA01Att.Tag.ToUpper = "MESSGROESSE_ELVONIA01" AndAlso ELVONIA02Att.Tag.ToUpper = "GERAETETYP_ELVONIA02" AndAlso DirectCast(ELVONIA02Att, DBText).TextString.Trim.Length = 0 Then
+                    If ELVONIA01Att.Tag.ToUpper = "MESSGROESSE_ELVONIA01" AndAlso ELVONIA02Att.Tag.ToUpper = "GERAETETYP_ELVONIA02" AndAlso ELVONIA02Att.TextString.Trim.Length = 0 Then
                         ' Hardcode-Exception for old-Heizkreis-Problem. Was corrected in part_export.xml for newer drawings
                         OkFlag = False
                     End If
@@ -426,7 +425,7 @@ Partial Public Class ELVONIAAttributeTranslate
                                     If Not ReplaceAtt Is Nothing Then
                                         ' Replace swaps every occurrence of the mark in the field,
                                         ' not just the first.
-                                        AttStrings(FieldIdx) = Replace(AttStrings(FieldIdx), TransAttNumberSeparator & Format(AttIdx + ELVONIAStartNumber, "00") & TransAttNumberSeparator, DirectCast(ReplaceAtt, DBText).TextString.Trim)
+                                        AttStrings(FieldIdx) = Replace(AttStrings(FieldIdx), TransAttNumberSeparator & Format(AttIdx + ELVONIAStartNumber, "00") & TransAttNumberSeparator, ReplaceAtt.TextString.Trim)
                                     Else
                                         ' A mark with no matching attribute is removed, and the
                                         ' rest of the field is kept.
@@ -631,11 +630,11 @@ Partial Public Class ELVONIAAttributeTranslate
         Dim ELVONIAStartNumber As Integer = -1
 
         If Not ELVONIA01Att Is Nothing Then
-            SearchAtt = DirectCast(ELVONIA01Att, DBText).TextString.Trim
+            SearchAtt = ELVONIA01Att.TextString.Trim
             ELVONIAStartNumber = 0
         ElseIf Not ELVONIA02Att Is Nothing Then
             ELVONIAStartNumber = 1
-            SearchAtt = DirectCast(ELVONIA02Att, DBText).TextString.Trim
+            SearchAtt = ELVONIA02Att.TextString.Trim
         End If
 
         ' cleaning up the SearchString
@@ -654,7 +653,7 @@ Partial Public Class ELVONIAAttributeTranslate
                 ' Now reading attribute-strings depending of the occurrences of the attribute-number-marks
                 Dim OkFlag As Boolean = True
                 If Not ELVONIA01Att Is Nothing AndAlso Not ELVONIA02Att Is Nothing Then
-                    If ELVONIA01Att.Tag.ToUpper = "MESSGROESSE_ELVONIA01" AndAlso ELVONIA02Att.Tag.ToUpper = "GERAETETYP_ELVONIA02" AndAlso DirectCast(ELVONIA02Att, DBText).TextString.Trim.Length = 0 Then
+                    If ELVONIA01Att.Tag.ToUpper = "MESSGROESSE_ELVONIA01" AndAlso ELVONIA02Att.Tag.ToUpper = "GERAETETYP_ELVONIA02" AndAlso ELVONIA02Att.TextString.Trim.Length = 0 Then
                         ' Hardcode-Exception for old-Heizkreis-Problem. Was corrected in part_export.xml for newer drawings
                         OkFlag = False
                     End If
@@ -672,7 +671,7 @@ Partial Public Class ELVONIAAttributeTranslate
                                     Dim ReplaceAtt As AttributeReference = GetELVONIAAttRef(TrAct, Attributes, COOAttributeELVONIASubString & Format(AttIdx + ELVONIAStartNumber, "00") _
                                                                                          )
                                     If Not ReplaceAtt Is Nothing Then
-                                        AttStrings(FieldIdx) = Replace(AttStrings(FieldIdx), TransAttNumberSeparator & Format(AttIdx + ELVONIAStartNumber, "00") & TransAttNumberSeparator, DirectCast(ReplaceAtt, DBText).TextString.Trim)
+                                        AttStrings(FieldIdx) = Replace(AttStrings(FieldIdx), TransAttNumberSeparator & Format(AttIdx + ELVONIAStartNumber, "00") & TransAttNumberSeparator, ReplaceAtt.TextString.Trim)
                                     Else
                                         AttStrings(FieldIdx) = Replace(AttStrings(FieldIdx), TransAttNumberSeparator & Format(AttIdx + ELVONIAStartNumber, "00") & TransAttNumberSeparator, "")
                                     End If
@@ -808,18 +807,18 @@ Partial Public Class ELVONIAAttributeTranslate
                     pAtt_TAG_NUMMER_NORM = BlockRefGetAttValueLike(TrAct, BlRef.AttributeCollection, "ELVONIA_NORMTAG").Replace("%%190", Chr(190))
                     Dim SAPRef As AttributeReference = BlockRefGetAttRef(TrAct, BlRef.AttributeCollection, "SP_ObjectID", OpenMode.ForRead)
                     If Not SAPRef Is Nothing Then
-                        pAtt_SAPGUID_ELVONIA = DirectCast(SAPRef, DBText).TextString.Replace("%%190", Chr(190))
+                        pAtt_SAPGUID_ELVONIA = SAPRef.TextString.Replace("%%190", Chr(190))
                         ' The attribute ID is kept so Att_SAPGUID_ELVONIA can write a new value back
                         ' later.
-                        pAttRefID_SAPGUID_ELVONIA = DirectCast(SAPRef, DBObject).ObjectId
+                        pAttRefID_SAPGUID_ELVONIA = SAPRef.ObjectId
                     End If
                 Else
                     ' normal
                     pAtt_TAG_NUMMER_NORM = BlockRefGetAttValueLike(TrAct, BlRef.AttributeCollection, "TAG_NUMMER_NORM").Replace("%%190", Chr(190))
                     Dim SAPRef As AttributeReference = BlockRefGetAttRefLike(TrAct, BlRef.AttributeCollection, "SAPGUID_ELVONIA", OpenMode.ForRead)
                     If Not SAPRef Is Nothing Then
-                        pAtt_SAPGUID_ELVONIA = DirectCast(SAPRef, DBText).TextString.Replace("%%190", Chr(190))
-                        pAttRefID_SAPGUID_ELVONIA = DirectCast(SAPRef, DBObject).ObjectId
+                        pAtt_SAPGUID_ELVONIA = SAPRef.TextString.Replace("%%190", Chr(190))
+                        pAttRefID_SAPGUID_ELVONIA = SAPRef.ObjectId
                     End If
                 End If
 
@@ -1000,7 +999,7 @@ Partial Public Class ELVONIAAttributeTranslate
                         ELVONIABlRefTrans = pAttRefID_SAPGUID_ELVONIA.Database().TransactionManager.StartTransaction()
                         Dim AttRef As AttributeReference = getObjectByObjectID(ELVONIABlRefTrans, pAttRefID_SAPGUID_ELVONIA, OpenMode.ForWrite)
 
-                        DirectCast(AttRef, DBText).TextString = Value
+                        AttRef.TextString = Value
                         ' This transaction is the setter's own and is committed here, apart from
                         ' any transaction the caller holds.
                         ELVONIABlRefTrans.Commit()
