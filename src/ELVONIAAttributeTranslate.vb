@@ -585,11 +585,9 @@ Partial Public Class ELVONIAAttributeTranslate
                         Dim translItem As TranslationItem = Nothing
                         Select Case CurrentText.GetType.ToString
                             Case GetType(DBText).ToString
-                                Dim TextObj As DBText = DirectCast(CurrentText, DBText)
-                                translItem = New TranslationItem(BlRefTrans, TextObj)
+                                translItem = New TranslationItem(BlRefTrans, DirectCast(CurrentText, DBText))
                             Case GetType(MText).ToString
-                                Dim MTextObj As MText = DirectCast(CurrentText, MText)
-                                translItem = New TranslationItem(BlRefTrans, MTextObj)
+                                translItem = New TranslationItem(BlRefTrans, DirectCast(CurrentText, MText))
                         End Select
                         If Not translItem Is Nothing AndAlso translItem.isValid AndAlso Not getTranslatedObjectsCOO_V02.Contains(translItem.Key) Then
                             getTranslatedObjectsCOO_V02.Add(translItem, translItem.Key)
