@@ -279,7 +279,7 @@ Public Class ELVONIAInternal
                                         ' attributes keep their relative angles. First attribute
                                         ' at 0.3 rad and a picked angle of 1.0 rad rotates every
                                         ' attribute by 0.7 rad about AngleBase.
-                                        ResultMatrix = Matrix3d.Rotation(nAngle - AttributeReference.Rotation, New Vector3d(0, 0, 1), AngleBase)
+                                        ResultMatrix = Matrix3d.Rotation(nAngle - AttributeReference.Rotation, Vector3d.ZAxis, AngleBase)
                                         First = False
                                     End If
                                     AttributeReference.TransformBy(ResultMatrix)
@@ -498,7 +498,7 @@ Public Class ELVONIAInternal
                                     ' The rotation is built about OutPoint and applied after the
                                     ' displacement, so the anchor attribute turns in place once it
                                     ' has been moved onto OutPoint.
-                                    Dim ResultMatrix2 As Matrix3d = Matrix3d.Rotation(DBTextObject.Rotation - SlashAtt.Rotation, New Vector3d(0, 0, 1), OutPoint)
+                                    Dim ResultMatrix2 As Matrix3d = Matrix3d.Rotation(DBTextObject.Rotation - SlashAtt.Rotation, Vector3d.ZAxis, OutPoint)
                                     For Each AttributeReference As AttributeReference In BlockAtts
                                         AttributeReference.TransformBy(ResultMatrix)
                                         AttributeReference.TransformBy(ResultMatrix2)
@@ -1154,9 +1154,9 @@ Public Class ELVONIAInternal
                                 RotToggle = PromptResult.StringResult
                                 Dim ResultMatrix As Matrix3d
                                 If RotToggle = "+" Then
-                                    ResultMatrix = Matrix3d.Rotation(0.5 * Math.PI, New Vector3d(0, 0, 1), BasePnt)
+                                    ResultMatrix = Matrix3d.Rotation(0.5 * Math.PI, Vector3d.ZAxis, BasePnt)
                                 Else
-                                    ResultMatrix = Matrix3d.Rotation(-0.5 * Math.PI, New Vector3d(0, 0, 1), BasePnt)
+                                    ResultMatrix = Matrix3d.Rotation(-0.5 * Math.PI, Vector3d.ZAxis, BasePnt)
                                 End If
                                 Ent.TransformBy(ResultMatrix)
                                 Ent.Draw()
